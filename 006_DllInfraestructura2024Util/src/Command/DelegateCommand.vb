@@ -291,6 +291,11 @@ Namespace Command
 
         Private campoDisposedValue As Boolean ' Para detectar llamadas redundantes.
 
+        ''' <summary>
+        ''' Flag for the Dispose(Boolean) overrides of the derived commands.
+        ''' </summary>
+        Protected _disposedValue As Boolean
+
         ' IDisposable
         Protected Overridable Sub Dispose(paramQuienMeLLama As Boolean)
             ' Makes a second Dispose call do nothing.

@@ -10,8 +10,8 @@ Public NotInheritable Class OpcionNoImplementadaCommand
     Public Sub New()
         MyBase.New()
 
-        MyBase.campoExecuteAction = AddressOf Me.Execute
-        MyBase.campoCanExecuteAction = Function(ByVal param) Me.CanExecute(param)
+        MyBase.campoExecuteAction = AddressOf CmdExecute
+        MyBase.campoCanExecuteAction = Function(ByVal param) CmdCanExecute(param)
 
         ' No KeyGesture or TextoParaInterfazUsuario is set here, so this command carries no
         ' shortcut of its own.

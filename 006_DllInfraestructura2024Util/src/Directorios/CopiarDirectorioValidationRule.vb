@@ -55,7 +55,7 @@ Public Class CopiarDirectorioValidationRule
 
         ' Nothing fails at once. No further check runs.
         If paramValue Is Nothing Then
-            Using sw As New IO.StringWriter(paramCultureInfo)
+            Using sw As New System.IO.StringWriter(paramCultureInfo)
                 sw.WriteLine("En teoría... el objeto [paramValue] debe contener un objeto [HacerUnaCopiaSeguridadDeUnDirectorioGALVAREL]")
                 sw.WriteLine("y en realidad contiene un valor [Nothing] ")
                 sw.Flush()
@@ -70,7 +70,7 @@ Public Class CopiarDirectorioValidationRule
             ' propagating.
             itemDatos = CType(paramValue, CopiarDirectorioGALVAREL)
         Catch ex As Exception
-            Using sw As New IO.StringWriter(paramCultureInfo)
+            Using sw As New System.IO.StringWriter(paramCultureInfo)
                 sw.WriteLine("Problemas de conversión")
                 sw.WriteLine("En teoría... el objeto [paramValue] debe contener (en realidad) un objeto [HacerUnaCopiaSeguridadDeUnDirectorioGALVAREL]")
                 sw.WriteLine("Problema: {0}", ex.Message)
@@ -105,7 +105,7 @@ Public Class CopiarDirectorioValidationRule
         If itemDatos.ValorEntradaDirectorioOriginalDI.Exists = False Then
             ' Each problem block starts with an empty line, carries a number ([21], [22], [23])
             ' and ends with /Eof.
-            Using sw As New IO.StringWriter
+            Using sw As New System.IO.StringWriter
                 sw.WriteLine("")
                 sw.WriteLine("[21] Problema: El Directorio original")
                 sw.WriteLine("Original: [{0}]", itemDatos.ValorEntradaDirectorioOriginalDI.FullName)
@@ -122,7 +122,7 @@ Public Class CopiarDirectorioValidationRule
         ' una copia exacta que a lo mejor queremos conserva?
         If itemDatos.ValorEntradaDirectorioDestinoDI.Exists = True Then
             ' An existing destination is a problem, because the copy never overwrites.
-            Using sw As New IO.StringWriter
+            Using sw As New System.IO.StringWriter
                 sw.WriteLine("")
                 sw.WriteLine("[22] Problema: El Directorio de la Copia (de seguridad)")
                 sw.WriteLine("Copia...: [{0}]", itemDatos.ValorEntradaDirectorioDestinoDI.FullName)
@@ -141,7 +141,7 @@ Public Class CopiarDirectorioValidationRule
         If UtilDirectorios.Equals(
                 itemDatos.ValorEntradaDirectorioOriginalDI,
                 itemDatos.ValorEntradaDirectorioDestinoDI) Then
-            Using sw As New IO.StringWriter
+            Using sw As New System.IO.StringWriter
                 sw.WriteLine("")
                 sw.WriteLine("[23] Problema: Directorios con el mismo nombre")
                 sw.WriteLine("Original: [{0}]", itemDatos.ValorEntradaDirectorioOriginalDI.FullName)
@@ -165,7 +165,7 @@ Public Class CopiarDirectorioValidationRule
         ' Final report: "PROBLEMAS:" followed by each problem in the order found.
         If listaDeProblemasEncontrados.Count > 0 Then
             Dim textoValidacion As String
-            Using sw As New IO.StringWriter(paramCultureInfo)
+            Using sw As New System.IO.StringWriter(paramCultureInfo)
                 sw.WriteLine("PROBLEMAS:")
                 For Each item In listaDeProblemasEncontrados
                     sw.WriteLine(item)

@@ -33,21 +33,21 @@ Public Class DirectorioRename2024Galvarel
     ''' different instance from the one assigned. A path equal to the stored one, ignoring case, is
     ''' not replaced.
     ''' </summary>
-    Public Property ValorEntradaNombreDirectorioViejoFI As IO.DirectoryInfo
+    Public Property ValorEntradaNombreDirectorioViejoFI As System.IO.DirectoryInfo
         Get
             Return Me.objetoContenidoValorEntradaNombreDirectorioViejoFI.ValorEntradaNombreDirectorioDI
         End Get
-        Set(value As IO.DirectoryInfo)
+        Set(value As System.IO.DirectoryInfo)
 
             Me.objetoContenidoValorEntradaNombreDirectorioViejoFI.ValorEntradaNombreDirectorioDI = value
 
         End Set
     End Property
-    Public Property ValorEntradaNombreDirectorioNuevoFI As IO.DirectoryInfo
+    Public Property ValorEntradaNombreDirectorioNuevoFI As System.IO.DirectoryInfo
         Get
             Return Me.objetoContenidoValorEntradaNombreDirectorioNuevoFI.ValorEntradaNombreDirectorioDI
         End Get
-        Set(value As IO.DirectoryInfo)
+        Set(value As System.IO.DirectoryInfo)
 
             Me.objetoContenidoValorEntradaNombreDirectorioNuevoFI.ValorEntradaNombreDirectorioDI = value
 
@@ -73,8 +73,8 @@ Public Class DirectorioRename2024Galvarel
     Public Shared Function CreateNew() As DirectorioRename2024Galvarel
         Return New DirectorioRename2024Galvarel
     End Function
-    Public Shared Function Create(paramValorEntradaNombreDirectorioViejoFI As IO.DirectoryInfo,
-                                  paramValorEntradaNombreDirectorioNuevoFI As IO.DirectoryInfo) As DirectorioRename2024Galvarel
+    Public Shared Function Create(paramValorEntradaNombreDirectorioViejoFI As System.IO.DirectoryInfo,
+                                  paramValorEntradaNombreDirectorioNuevoFI As System.IO.DirectoryInfo) As DirectorioRename2024Galvarel
         ' The object initializer runs the setters after the parameterless constructor has created
         ' both wrappers.
         Dim newObj As New DirectorioRename2024Galvarel With {
@@ -87,8 +87,8 @@ Public Class DirectorioRename2024Galvarel
     ''' <summary>
     ''' Constructor SobreCargado.
     ''' </summary>
-    Public Sub New(paramValorEntradaNombreDirectorioViejoFI As IO.DirectoryInfo,
-                   paramValorEntradaNombreDirectorioNuevoFI As IO.DirectoryInfo)
+    Public Sub New(paramValorEntradaNombreDirectorioViejoFI As System.IO.DirectoryInfo,
+                   paramValorEntradaNombreDirectorioNuevoFI As System.IO.DirectoryInfo)
         ' Me.New() must run first so the wrappers exist before the two assignments below.
         Me.New()
 
@@ -182,7 +182,7 @@ Public Class DirectorioRename2024Galvarel
             Dim textoValidacion As String
             ' Report layout: a header with class, method and local time in long format ("F"), then
             ' the problems. The count line appears only when there is more than one problem.
-            Using sw As New IO.StringWriter(CultureInfo.CurrentCulture)
+            Using sw As New System.IO.StringWriter(CultureInfo.CurrentCulture)
                 sw.WriteLine("----")
                 ' GetCurrentMethod here names AuxFuncionValidadora and its class, not the caller.
                 ' The {0,-11} pads each label to 11 characters.

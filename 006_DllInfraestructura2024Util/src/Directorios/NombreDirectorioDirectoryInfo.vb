@@ -34,13 +34,13 @@ Public Class NombreDirectorioDirectoryInfo
     ''' <summary>
     ''' Campo ( Private )
     ''' </summary>
-    Private campoNombreDirectorioDI As IO.DirectoryInfo
+    Private campoNombreDirectorioDI As System.IO.DirectoryInfo
 
 #End Region ' Campos 
 
 #Region "Propiedades de Acceso a los Campos"
 
-    Public Property ValorEntradaNombreDirectorioDI As IO.DirectoryInfo
+    Public Property ValorEntradaNombreDirectorioDI As System.IO.DirectoryInfo
         Get
             If campoNombreDirectorioDI Is Nothing Then
                 Return Nothing
@@ -49,7 +49,7 @@ Public Class NombreDirectorioDirectoryInfo
             End If
 
         End Get
-        Set(value As IO.DirectoryInfo)
+        Set(value As System.IO.DirectoryInfo)
 
             ' The four If blocks are not exclusive and each tests the field as left by the ones
             ' before. After the second block stores a value, the fourth sees equal paths and
@@ -102,7 +102,7 @@ Public Class NombreDirectorioDirectoryInfo
         ' The field is already Nothing here, so this assignment raises no event.
         Me.ValorEntradaNombreDirectorioDI = Nothing
     End Sub
-    Public Sub New(paramNombreDirectorioDI As IO.DirectoryInfo)
+    Public Sub New(paramNombreDirectorioDI As System.IO.DirectoryInfo)
 
         Me.new()
         Me.ValorEntradaNombreDirectorioDI = paramNombreDirectorioDI
@@ -112,7 +112,7 @@ Public Class NombreDirectorioDirectoryInfo
     Public Shared Function CreateNew() As NombreDirectorioDirectoryInfo
         Return New NombreDirectorioDirectoryInfo
     End Function
-    Public Shared Function Create(paramNombreDirectorioDI As IO.DirectoryInfo) As NombreDirectorioDirectoryInfo
+    Public Shared Function Create(paramNombreDirectorioDI As System.IO.DirectoryInfo) As NombreDirectorioDirectoryInfo
         ' The initializer runs the setter after the protected constructor, so one change event
         ' fires when the value is not Nothing.
         Dim newObj As New NombreDirectorioDirectoryInfo With {

@@ -71,7 +71,7 @@ Public Class UnDirectoryInfoValidacionRule
 
         If (paramValue Is Nothing) Then
 
-            Using miValidacion As New IO.StringWriter(paramCultureInfo)
+            Using miValidacion As New System.IO.StringWriter(paramCultureInfo)
 
                 miValidacion.WriteLine("")
                 miValidacion.WriteLine("Problemas valor  [Nothing]")
@@ -96,7 +96,7 @@ Public Class UnDirectoryInfoValidacionRule
 
         Catch errorAlCopnvertirEnUnDirectoryInfo As Exception
 
-            Using miValidacion As New IO.StringWriter(paramCultureInfo)
+            Using miValidacion As New System.IO.StringWriter(paramCultureInfo)
 
                 miValidacion.WriteLine("")
                 miValidacion.WriteLine("Problemas de conversión")
@@ -153,7 +153,7 @@ Public Class UnDirectoryInfoValidacionRule
         End If
         '---------------------------------------------------------------------------------------------
 
-        Dim z1 As Task = New Task(Sub()
+        Dim z1 As Threading.Tasks.Task = New Threading.Tasks.Task(Sub()
 
                                       Dim nombreUnidadDisco As String = String.Empty
 
@@ -593,7 +593,7 @@ Public Class UnDirectoryInfoValidacionRule
                                               '********************************************************************************************************************************
                                               '****** Comprobamos los caracteres prohibidos por Windows para un nombre de Carpeta
                                               '********************************************************************************************************************************
-                                              'for each char that you are trying to validate using IO.Path.InvalidPathChars, you will have to do a check using Char.Equals, 
+                                              'for each char that you are trying to validate using System.IO.Path.InvalidPathChars, you will have to do a check using Char.Equals, 
                                               'while you will have to use String.Equals for the Invalid filenames. Also, you can combine both the arrays and then use the Char.Equals to test for invalid characters.
 
 
@@ -621,7 +621,7 @@ Public Class UnDirectoryInfoValidacionRule
 
                                                       If Char.Equals(caracterRuta, caracterInvalidoSistema) Then
 
-                                                          Using sSalida As New IO.StringWriter
+                                                          Using sSalida As New System.IO.StringWriter
 
                                                               sSalida.WriteLine("[16] [La Ruta] Problema: [{0}] Carácter [({1:c})-- ({2:X4}) ] es un caracter no valido del sistema", paramTextoInfo, caracterInvalidoSistema, AscW(caracterInvalidoSistema))
 
@@ -640,7 +640,7 @@ Public Class UnDirectoryInfoValidacionRule
 
                                                       If Char.Equals(caracterRuta, caracterInvalidoObjeto) Then
 
-                                                          Using sSalida As New IO.StringWriter
+                                                          Using sSalida As New System.IO.StringWriter
 
                                                               sSalida.WriteLine("[16] [La Ruta] Problema: Carácter [({1:c})-- ({2:X4}) ] es un caracter no valido declarado por mi", paramTextoInfo, caracterInvalidoObjeto, AscW(caracterInvalidoObjeto))
 
@@ -716,7 +716,7 @@ Public Class UnDirectoryInfoValidacionRule
 
                                       If listaProblemasEncontrados.Count > 0 Then
 
-                                          Using sSalida As New IO.StringWriter(CultureInfo.CurrentCulture)
+                                          Using sSalida As New System.IO.StringWriter(CultureInfo.CurrentCulture)
 
                                               sSalida.WriteLine("")
 

@@ -9,7 +9,6 @@ Imports System.Windows.Media
 Imports Dll_Infraestructura2024.Util.Ini
 Imports Dll_Infraestructura2024.Util.Lanzar
 
-Namespace Global.Dll_Infraestructura2024
 ''' <summary>
 ''' Font picker dialog. The caller sets the Z properties before ShowDialog and reads them back after
 ''' it returns True. Each getter reads the preview box, so it returns whatever the preview currently
@@ -377,4 +376,3 @@ Public Class WindowFuentesDialog
     End Sub
 
 End Class
-End Namespace

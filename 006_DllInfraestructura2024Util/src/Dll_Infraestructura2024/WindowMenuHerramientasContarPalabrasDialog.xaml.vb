@@ -4,7 +4,6 @@ Imports Dll_Infraestructura2024.Util.Ini
 Imports System.Reflection
 Imports System.Text.RegularExpressions
 
-Namespace Global.Dll_Infraestructura2024
 ''' <summary>
 ''' Dialog that shows text counts and keeps its bounds, Topmost and state in an ini file.
 ''' </summary>
@@ -45,7 +44,7 @@ Public Class WindowMenuHerramientasContarPalabrasDialog
             ' The file name comes from the module name without its extension, and the section
             ' comes from the class name. Renaming the assembly or the class starts over with
             ' defaults.
-            Dim nombreArchivoIni As String = IO.Path.GetFileNameWithoutExtension(MethodBase.GetCurrentMethod().Module.Name)
+            Dim nombreArchivoIni As String = System.IO.Path.GetFileNameWithoutExtension(MethodBase.GetCurrentMethod().Module.Name)
             Dim nombreSeccionIni As String = MethodBase.GetCurrentMethod().DeclaringType.Name
 
             Using archivoIni As IniFile = New IniFile(nombreArchivoIni)
@@ -72,7 +71,7 @@ Public Class WindowMenuHerramientasContarPalabrasDialog
             Dim titulo As String = "Error"
             Dim mensaje As String
 
-            Using sw As New IO.StringWriter
+            Using sw As New System.IO.StringWriter
                 sw.WriteLine("ERROR EN: >{0}>{1}>{2}", MethodBase.GetCurrentMethod().Module.Name, MethodBase.GetCurrentMethod().DeclaringType.Name, MethodBase.GetCurrentMethod().Name)
                 sw.WriteLine(" Fecha (UTC) : {0}", Now.ToUniversalTime())
 
@@ -102,7 +101,7 @@ Public Class WindowMenuHerramientasContarPalabrasDialog
 
         Try
 
-            Dim nombreArchivoIni As String = IO.Path.GetFileNameWithoutExtension(MethodBase.GetCurrentMethod().Module.Name)
+            Dim nombreArchivoIni As String = System.IO.Path.GetFileNameWithoutExtension(MethodBase.GetCurrentMethod().Module.Name)
             Dim nombreSeccionIni As String = MethodBase.GetCurrentMethod().DeclaringType.Name
 
             Using archivoIni As IniFile = New IniFile(nombreArchivoIni)
@@ -133,7 +132,7 @@ Public Class WindowMenuHerramientasContarPalabrasDialog
             Dim titulo As String = "Error"
             Dim mensaje As String
 
-            Using sw As New IO.StringWriter
+            Using sw As New System.IO.StringWriter
                 sw.WriteLine("ERROR EN: >{0}>{1}>{2}", MethodBase.GetCurrentMethod().Module.Name, MethodBase.GetCurrentMethod().DeclaringType.Name, MethodBase.GetCurrentMethod().Name)
                 sw.WriteLine(" Fecha (UTC) : {0}", Now.ToUniversalTime())
 
@@ -248,4 +247,3 @@ Public Class WindowMenuHerramientasContarPalabrasDialog
 #End Region
 
 End Class
-End Namespace

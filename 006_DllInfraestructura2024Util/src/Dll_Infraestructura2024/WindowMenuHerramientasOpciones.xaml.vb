@@ -3,7 +3,6 @@ Imports System.ComponentModel
 Imports System.IO
 Imports Dll_Infraestructura2024.Util.Ini
 
-Namespace Global.Dll_Infraestructura2024
 Partial Public Class WindowMenuHerramientasOpciones
 
     Public Sub New()
@@ -136,4 +135,3 @@ Partial Public Class WindowMenuHerramientasOpciones
         e.CanExecute = True
     End Sub
 End Class
-End Namespace

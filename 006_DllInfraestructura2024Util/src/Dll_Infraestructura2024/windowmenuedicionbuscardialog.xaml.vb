@@ -8,7 +8,6 @@ Imports System.Windows.Input
 
 Imports Dll_Infraestructura2024.Util.Ini
 
-Namespace Global.Dll_Infraestructura2024
 	''' <summary>
 	''' This is a find-and-replace dialog. It exposes its texts and options as properties and
 	''' reports each button or shortcut through an event, leaving the search itself to the owner.
@@ -446,4 +445,3 @@ Namespace Global.Dll_Infraestructura2024
 
 
 	End Class
-End Namespace

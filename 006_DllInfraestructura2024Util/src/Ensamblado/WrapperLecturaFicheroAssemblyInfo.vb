@@ -64,9 +64,9 @@ Namespace Ensamblado
                     Dim UTCCreation As DateTime = DateTime.Now
 
                     If _ensambladoEnEjecucion IsNot Nothing Then
-                        If IO.File.Exists(_ensambladoEnEjecucion.Location) Then
-                            UTCCreation = IO.File.GetCreationTimeUtc(_ensambladoEnEjecucion.Location)
-                        End If 'IO.File.Exists
+                        If System.IO.File.Exists(_ensambladoEnEjecucion.Location) Then
+                            UTCCreation = System.IO.File.GetCreationTimeUtc(_ensambladoEnEjecucion.Location)
+                        End If 'System.IO.File.Exists
                     End If '_ensambladoEnEjecucion IsNot Nothing
 
                     Return UTCCreation

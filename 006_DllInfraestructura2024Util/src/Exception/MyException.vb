@@ -2,7 +2,7 @@ Imports System.Globalization
 Imports System.IO
 Imports System.Reflection
 
-Namespace Exception
+Namespace Excepciones
 ''' <summary>
 ''' Exception whose Message, when built through the four-argument constructor, is a multi-line
 ''' report of the given context and the inner exception.

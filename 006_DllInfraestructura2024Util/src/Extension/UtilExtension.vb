@@ -64,7 +64,7 @@ Namespace Extension
             ByVal paramNombreCompletoFichero As NomFic.NombreDeFichero2020,
             ByVal paramNuevaExtension As String) As String
 
-            Return IO.Path.ChangeExtension(paramNombreCompletoFichero.FullName, paramNuevaExtension)
+            Return System.IO.Path.ChangeExtension(paramNombreCompletoFichero.FullName, paramNuevaExtension)
         End Function
 
         ''' <summary>
@@ -79,7 +79,7 @@ Namespace Extension
 
             ' Path.ChangeExtension accepts the new extension with or without its dot: "a.txt" with
             ' "bak" gives "a.bak". Nothing as the extension removes it.
-            Return IO.Path.ChangeExtension(paramNombreCompletoFichero, paramNuevaExtension)
+            Return System.IO.Path.ChangeExtension(paramNombreCompletoFichero, paramNuevaExtension)
         End Function
 
         ''' <summary>
@@ -92,7 +92,7 @@ Namespace Extension
             ByVal paramNombreCompletoFichero As System.IO.FileInfo,
             ByVal paramNuevaExtension As String) As String
 
-            Return IO.Path.ChangeExtension(paramNombreCompletoFichero.FullName, paramNuevaExtension)
+            Return System.IO.Path.ChangeExtension(paramNombreCompletoFichero.FullName, paramNuevaExtension)
         End Function
 
         ''' <summary>

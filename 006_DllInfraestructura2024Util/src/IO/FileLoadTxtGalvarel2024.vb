@@ -309,12 +309,12 @@ Namespace IO
         ''' <summary>Delega la lectura asíncrona en un thread del pool .Net y espera su resultado.</summary>
         Public Sub ExecuteTrabajo()
 
-            Dim returnMetodoAsincrono As Task(Of String) = Nothing
+            Dim returnMetodoAsincrono As Threading.Tasks.Task(Of String) = Nothing
 
             ' LoadFileAsync starts on a pool thread, so its Await has no synchronization context
             ' to return to. Because of that, blocking below does not deadlock when this is called
             ' from the WPF UI thread.
-            Dim accion As New Task(Sub() returnMetodoAsincrono = LoadFileAsync(Me.ValorEntradaNombreFicheroFI, Me.Codificacion))
+            Dim accion As New Threading.Tasks.Task(Sub() returnMetodoAsincrono = LoadFileAsync(Me.ValorEntradaNombreFicheroFI, Me.Codificacion))
             accion.Start()
             ' Waits only until the lambda has obtained the task, not for the read. Result below
             ' blocks for the read itself.

@@ -47,7 +47,7 @@ Namespace IO
         ''' </summary>
         ''' <param name="paramNombreFicheroFileInfo">Fichero tipo FileInfo que se lee</param>
         ''' <returns>La cadena de Texto Leida</returns>
-        Public Async Function LoadFileAsync(paramNombreFicheroFileInfo As FileInfo) As Task(Of String)
+        Public Async Function LoadFileAsync(paramNombreFicheroFileInfo As FileInfo) As Threading.Tasks.Task(Of String)
 
             ' In an Async Function this exception does not reach the caller at the call. It faults
             ' the returned task and surfaces when that task is awaited.
@@ -101,7 +101,7 @@ Namespace IO
         ''' <param name="paramNombreFicheroFileInfo">Fichero tipo FileInfo que se lee</param>
         ''' <param name="paramCodificacion">Codificación con la que se lee el fichero</param>
         ''' <returns>La cadena de Texto Leida</returns>
-        Public Async Function LoadFileAsync(paramNombreFicheroFileInfo As FileInfo, paramCodificacion As System.Text.Encoding) As Task(Of String)
+        Public Async Function LoadFileAsync(paramNombreFicheroFileInfo As FileInfo, paramCodificacion As System.Text.Encoding) As Threading.Tasks.Task(Of String)
 
             ' As in the one-argument overload, a failed check faults the returned task rather than
             ' throwing at the call.

@@ -259,21 +259,21 @@ Public Class FileSaveTxtGalvarel2024
     ''' <summary>
     ''' Ejecutor del grabado de datos en un texto
     ''' </summary>
-    Public Async Function ExecuteSaveFileAsync() As Task
+    Public Async Function ExecuteSaveFileAsync() As Threading.Tasks.Task
         Await ExecuteSaveFileAsync(ValorEntradaNombreFicheroFI, ValorEntradaTextoQueSeGraba, Codificacion)
     End Function
 
     ''' <summary>
     ''' Ejecutor del grabado de datos en un texto
     ''' </summary>
-    Public Async Function ExecuteSaveFileAsync(paramNombreFicheroFileInfo As System.IO.FileInfo, ByVal paramTextoQueSeGrabaEnDisco As String) As Task
+    Public Async Function ExecuteSaveFileAsync(paramNombreFicheroFileInfo As System.IO.FileInfo, ByVal paramTextoQueSeGrabaEnDisco As String) As Threading.Tasks.Task
         Await ExecuteSaveFileAsync(paramNombreFicheroFileInfo, paramTextoQueSeGrabaEnDisco, Codificacion)
     End Function
 
     ''' <summary>
     ''' Ejecutor del grabado de datos en un texto
     ''' </summary>
-    Public Async Function ExecuteSaveFileAsync(paramNombreFicheroFileInfo As System.IO.FileInfo, ByVal paramTextoQueSeGrabaEnDisco As String, ByVal paramCodificacion As System.Text.Encoding) As Task
+    Public Async Function ExecuteSaveFileAsync(paramNombreFicheroFileInfo As System.IO.FileInfo, ByVal paramTextoQueSeGrabaEnDisco As String, ByVal paramCodificacion As System.Text.Encoding) As Threading.Tasks.Task
         Try
             If paramNombreFicheroFileInfo Is Nothing Then Throw New ArgumentNullException("paramNombreFicheroFileInfo", "[Control parámetros] El valor del fichero donde se graban los datos tiene un valor NULL ")
             If String.IsNullOrWhiteSpace(paramTextoQueSeGrabaEnDisco) Then Throw New ArgumentNullException("paramTextoQueSeGrabaEnDisco", "[Control parámetros] El texto que se va a grabar en el disco tiene un valor NULL")
@@ -310,7 +310,7 @@ Public Class FileSaveTxtGalvarel2024
     ''' https://stackoverflow.com/questions/39061534/async-sub-vs-async-function-vs-task-vs-function
     ''' </remarks>
     Public Sub ExecuteTrabajo()
-        Dim task = New Task(Async Sub()
+        Dim task = New Threading.Tasks.Task(Async Sub()
                                 ' even '() =>' lambda executes all calls in async manner, now. 
                                 Await Me.ExecuteSaveFileAsync(ValorEntradaNombreFicheroFI, ValorEntradaTextoQueSeGraba, Codificacion)
                                 ' causing lambda to run all code in async manner

@@ -147,7 +147,7 @@ Namespace Ini
 
             localSB.Append("Prueba auto test de fichero INI en XML" & localSeparadorLinea)
 
-            Using localIniFichero As New IniFileXml(New IO.FileInfo("E:\pololo.IniXml"))
+            Using localIniFichero As New IniFileXml(New System.IO.FileInfo("E:\pololo.IniXml"))
 
                 ' EscribirINI is called directly, bypassing WriteValue's value encoding. Spaces in
                 ' section and key names exercise the name encoding.
@@ -1368,7 +1368,7 @@ Namespace Ini
             localNodoCreador.Attributes(TEXTO_SCHEME).Value = "dcterms.DCSV"
 
             Dim localSerieInfoAutor As String
-            Using localSW As New IO.StringWriter
+            Using localSW As New System.IO.StringWriter
                 localSW.WriteLine("")
 
                 ' The 12-space indent and the trailing 8 spaces line the creator text up with the

@@ -259,7 +259,7 @@ Public Class ImplementacionINotifyDataErrorInfoSencilla2017
   ''' </remarks>
   Public Shared Function FabricaTextoErrores(paramProductName As String, paramProductVersion As String, paramDescripcion As String,
                                              paramClaveDelError As ImplementacionINotifyDataErrorInfoSencilla2017.KeyMensajesErrorE,
-                                             paramFileInfo As IO.FileInfo, paramExcepcion As Exception) As ImplementacionINotifyDataErrorInfoSencilla2017
+                                             paramFileInfo As System.IO.FileInfo, paramExcepcion As Exception) As ImplementacionINotifyDataErrorInfoSencilla2017
     ' Nothing, empty and whitespace all throw before anything is written. paramFileInfo and
     ' paramExcepcion may be Nothing.
     If (String.IsNullOrWhiteSpace(paramProductName)) Then
@@ -429,7 +429,7 @@ Public Class ImplementacionINotifyDataErrorInfoSencilla2017
   ''' </code>
   ''' </remarks>
   Public Shared Function ComponerTextoLineaCortaError(paramClaveDelError As KeyMensajesErrorE, paramProductName As String, paramEsValido As Boolean,
-                                                      paramDescripcionCorta As String, paramFileInfo As IO.FileInfo, paramExcepcion As Exception) As String
+                                                      paramDescripcionCorta As String, paramFileInfo As System.IO.FileInfo, paramExcepcion As Exception) As String
     ' Only the product name is required. Every other argument may be Nothing or blank, and its
     ' column is then left out.
     If String.IsNullOrWhiteSpace(paramProductName) Then

@@ -36,7 +36,7 @@ Public Class ImplementacionValidationResult
   ''' <param name="paramIdentificacion">Identificación del proceso</param>
   ''' <param name="paramNombreDelError">nombre del error que se produce</param>
   ''' <param name="paramTextoConLaDescripcion">Texto descriptivo del error</param>
-  Public Sub New(paramIsValid As Boolean, paramNombreDelFicheroFI As IO.FileInfo,
+  Public Sub New(paramIsValid As Boolean, paramNombreDelFicheroFI As System.IO.FileInfo,
                   Optional paramIdentificacion As String = "", Optional paramNombreDelError As String = "",
                   Optional paramTextoConLaDescripcion As String = "")
     Dim resultado As String = Nothing

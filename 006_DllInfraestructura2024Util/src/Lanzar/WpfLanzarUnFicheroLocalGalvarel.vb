@@ -93,14 +93,14 @@ Namespace Lanzar
                             Reflection.MethodInfo. _
                                      GetCurrentMethod().Module.FullyQualifiedName
 
-                        Dim myPath As String = IO.Path.GetDirectoryName(rutaDeTrabajo)
+                        Dim myPath As String = System.IO.Path.GetDirectoryName(rutaDeTrabajo)
 
                         ' A trailing separator is always added, so the cached value ends in "\"
                         ' when it is not empty.
-                        If Not myPath.EndsWith(IO.Path.DirectorySeparatorChar) AndAlso
-                           Not myPath.EndsWith(IO.Path.AltDirectorySeparatorChar) Then
+                        If Not myPath.EndsWith(System.IO.Path.DirectorySeparatorChar) AndAlso
+                           Not myPath.EndsWith(System.IO.Path.AltDirectorySeparatorChar) Then
 
-                            myPath &= IO.Path.DirectorySeparatorChar
+                            myPath &= System.IO.Path.DirectorySeparatorChar
 
                         End If
 
@@ -135,8 +135,8 @@ Namespace Lanzar
                     '@\Dialogos\imagen.jpg
                     '@Arreglado si empieza por el Path.DirectorySeparatorChar lo eliminamos.
 
-                    If value.StartsWith(IO.Path.DirectorySeparatorChar) OrElse
-                        value.StartsWith(IO.Path.AltDirectorySeparatorChar) Then
+                    If value.StartsWith(System.IO.Path.DirectorySeparatorChar) OrElse
+                        value.StartsWith(System.IO.Path.AltDirectorySeparatorChar) Then
 
                         ' Path.Combine drops the first path when the second one is rooted.
                         ' Removing one leading separator keeps the file under the assembly folder,
@@ -187,7 +187,7 @@ Namespace Lanzar
             Try
 
                 Dim sourceUri = _
-                    New Uri(IO.Path.Combine(rutaDeTrabajo, rutaFicheroLocalOriginal),
+                    New Uri(System.IO.Path.Combine(rutaDeTrabajo, rutaFicheroLocalOriginal),
                                            UriKind.RelativeOrAbsolute
                             )
 

@@ -157,8 +157,8 @@ Namespace Log
                 campoObjEscritor.Close()
             End If
 
-            If IO.Directory.Exists(Me.NombreDeFicheroLogUsadoFI.Directory.FullName) = False Then
-                IO.Directory.CreateDirectory(Me.NombreDeFicheroLogUsadoFI.Directory.FullName)
+            If System.IO.Directory.Exists(Me.NombreDeFicheroLogUsadoFI.Directory.FullName) = False Then
+                System.IO.Directory.CreateDirectory(Me.NombreDeFicheroLogUsadoFI.Directory.FullName)
             End If
 
             ' Exists must be read before the StreamWriter is created, because creating the writer

@@ -14,12 +14,12 @@ Namespace Log
                         Environment.SpecialFolder.LocalApplicationData,
                         Environment.SpecialFolderOption.Create)
 
-                Dim folderPath = IO.Path.Combine(applicationData, "landavel32")
-                folderPath = IO.Path.Combine(folderPath, "ErroresEnInfraestructura")
+                Dim folderPath = System.IO.Path.Combine(applicationData, "landavel32")
+                folderPath = System.IO.Path.Combine(folderPath, "ErroresEnInfraestructura")
                 Dim FICH_GESTOR_LOG = "LandavelLog"
                 ' Resolves to
                 ' LocalApplicationData\landavel32\ErroresEnInfraestructura\ErroresEnInfraestructura.LandavelLog.
-                Dim filePath = IO.Path.Combine(folderPath, "ErroresEnInfraestructura" & "." & FICH_GESTOR_LOG)
+                Dim filePath = System.IO.Path.Combine(folderPath, "ErroresEnInfraestructura" & "." & FICH_GESTOR_LOG)
 
                 Dim Ficher As New FileInfo(filePath)
                 ' End Using disposes the logger before the clipboard and message box steps run.
@@ -31,7 +31,7 @@ Namespace Log
                 ' then the log entry is already written.
                 Clipboard.SetText(filePath, TextDataFormat.Text)
                 Dim STS_Texto = ""
-                Using SS As New IO.StringWriter
+                Using SS As New System.IO.StringWriter
                     SS.WriteLine()
                     SS.WriteLine("Ha ocurrido un error en una.")
                     SS.WriteLine("clase de infraestructura (2024).")

@@ -165,9 +165,9 @@ Public MustInherit Class LogParaInformesBase2025
             ' A format item with no matching argument, such as "{1}" with one argument, raises
             ' FormatException. No line is written and no counter changes.
             Dim TextoResultante As String = String.Format(
-                provider:=FormatoEspecificacionFecha,
-                format:=paramFormato,
-                args:=ParamArgs)
+                FormatoEspecificacionFecha,
+                paramFormato,
+                ParamArgs)
             LineaLogResultante = Me.AuxMontarLinea(
                 paramTexto:=TextoResultante,
                 paramEvenType:=MyEventLogEntryType.Error)
@@ -210,9 +210,9 @@ Public MustInherit Class LogParaInformesBase2025
         Try
             Dim FormatoEspecificacionFecha As IFormatProvider = Globalization.CultureInfo.CurrentCulture
             Dim TextoResultante As String = String.Format(
-                provider:=FormatoEspecificacionFecha,
-                format:=paramFormato,
-                args:=ParamArgs)
+                FormatoEspecificacionFecha,
+                paramFormato,
+                ParamArgs)
             LineaLogResultante = Me.AuxMontarLinea(
                 paramTexto:=TextoResultante,
                 paramEvenType:=MyEventLogEntryType.Warning)
@@ -255,9 +255,9 @@ Public MustInherit Class LogParaInformesBase2025
         Try
             Dim FormatoEspecificacionFecha As IFormatProvider = Globalization.CultureInfo.CurrentCulture
             Dim TextoResultante As String = String.Format(
-                provider:=FormatoEspecificacionFecha,
-                format:=paramFormato,
-                args:=ParamArgs)
+                FormatoEspecificacionFecha,
+                paramFormato,
+                ParamArgs)
             LineaLogResultante = Me.AuxMontarLinea(
                 paramTexto:=TextoResultante,
                 paramEvenType:=MyEventLogEntryType.FailureAudit)
@@ -300,9 +300,9 @@ Public MustInherit Class LogParaInformesBase2025
         Try
             Dim FormatoEspecificacionFecha As IFormatProvider = Globalization.CultureInfo.CurrentCulture
             Dim TextoResultante As String = String.Format(
-                provider:=FormatoEspecificacionFecha,
-                format:=paramFormato,
-                args:=ParamArgs)
+                FormatoEspecificacionFecha,
+                paramFormato,
+                ParamArgs)
             LineaLogResultante = Me.AuxMontarLinea(
                 paramTexto:=TextoResultante,
                 paramEvenType:=MyEventLogEntryType.Information)
@@ -345,9 +345,9 @@ Public MustInherit Class LogParaInformesBase2025
         Try
             Dim FormatoEspecificacionFecha As IFormatProvider = Globalization.CultureInfo.CurrentCulture
             Dim TextoResultante As String = String.Format(
-                provider:=FormatoEspecificacionFecha,
-                format:=paramFormato,
-                args:=ParamArgs)
+                FormatoEspecificacionFecha,
+                paramFormato,
+                ParamArgs)
             LineaLogResultante = Me.AuxMontarLinea(
                 paramTexto:=TextoResultante,
                 paramEvenType:=MyEventLogEntryType.SuccessAudit)
@@ -394,9 +394,9 @@ Public MustInherit Class LogParaInformesBase2025
         Try
             Dim FormatoEspecificacionFecha As IFormatProvider = Globalization.CultureInfo.CurrentCulture
             Dim TextoResultante As String = String.Format(
-                provider:=FormatoEspecificacionFecha,
-                format:=paramFormato,
-                args:=paramArgs)
+                FormatoEspecificacionFecha,
+                paramFormato,
+                paramArgs)
             LineaLogResultante = Me.AuxMontarLinea(
                 paramTexto:=TextoResultante,
                 paramEvenType:=paramEntryType)
@@ -419,8 +419,8 @@ Public MustInherit Class LogParaInformesBase2025
                     ' This exception is raised inside the Try, so the caller receives it wrapped
                     ' in LogParaInformesBaseException2025.
                     Throw New EnumeracionElseException2020(
-                        zalteNorEnum:=paramEntryType,
-                        miNombreEnumeraciones:=NameOf(MyEventLogEntryType))
+                        variableLocalEnumeracion:=paramEntryType,
+                        memberName:=NameOf(MyEventLogEntryType))
             End Select
             Me.ObjetoContenidoSynchronizedWriter.WriteLine(LineaLogResultante)
 
@@ -442,9 +442,9 @@ Public MustInherit Class LogParaInformesBase2025
         Try
             Dim FormatoEspecificacionFecha As IFormatProvider = Globalization.CultureInfo.CurrentCulture
             Dim TextoResultante As String = String.Format(
-                provider:=FormatoEspecificacionFecha,
-                format:=paramFormato,
-                args:=ParamArgs)
+                FormatoEspecificacionFecha,
+                paramFormato,
+                ParamArgs)
             LineaLogResultante = Me.AuxMontarLinea(
                 paramTexto:=TextoResultante,
                 paramEvenType:=MyEventLogEntryType.None)
@@ -525,12 +525,10 @@ Public MustInherit Class LogParaInformesBase2025
 
     'Generar un File Info con un nombre para el fichero log.
     Protected Function GenerarNombreFichero() As System.IO.FileInfo
-        ' Asks for a name that does not repeat an existing one, built from the subclass name with
-        ' the ".logLandavel" extension.
+        ' Builds the name from the subclass name with the ".logLandavel" extension.
         Using generadorNombreFichero = New Util.NomFic.NombreFicheroGeneradorGalvarel2021(
-                paramSoloNombreFichero:=Me.SoloNombreDeFicheroSinRutaSinExtension(),
-                paramExtensionNombreFichero:=".logLandavel",
-                paramPedirNombreUnicoSinRepetidos:=True
+                paramNuevoNombreFichero:=Me.SoloNombreDeFicheroSinRutaSinExtension(),
+                paramNuevaExtension:=".logLandavel"
             )
 
             generadorNombreFichero.ExecuteTrabajo()
@@ -622,7 +620,7 @@ Public MustInherit Class LogParaInformesBase2025
     ''' Same rules as WriteEntryError: blank text is ignored, the line is built under the lock, the
     ''' counter is bumped first, and then the line is written to the buffer.
     ''' </summary>
-    Public Async Function WriteErrorAsync(paramTexto As String) As Task _
+    Public Async Function WriteErrorAsync(paramTexto As String) As Threading.Tasks.Task _
         Implements ILogParaInformes2025.WriteErrorAsync
 
         If String.IsNullOrWhiteSpace(Value:=paramTexto) Then Return
@@ -645,7 +643,7 @@ Public MustInherit Class LogParaInformesBase2025
 
     Public Async Function WriteErrorAsync(
         paramFormato As String,
-        ParamArray ParamArgs As Object()) As Task _
+        ParamArray ParamArgs As Object()) As Threading.Tasks.Task _
         Implements ILogParaInformes2025.WriteErrorAsync
 
 
@@ -653,9 +651,9 @@ Public MustInherit Class LogParaInformesBase2025
         Try
             Dim FormatoEspecificacionFecha As IFormatProvider = Globalization.CultureInfo.CurrentCulture
             Dim TextoResultante As String = String.Format(
-                provider:=FormatoEspecificacionFecha,
-                format:=paramFormato,
-                args:=ParamArgs)
+                FormatoEspecificacionFecha,
+                paramFormato,
+                ParamArgs)
             LineaLogResultante = Me.AuxMontarLinea(
                 paramTexto:=TextoResultante,
                 paramEvenType:=MyEventLogEntryType.Error)
@@ -672,7 +670,7 @@ Public MustInherit Class LogParaInformesBase2025
     End Function
 
 
-    Public Async Function WriteEntryWarningAsync(paramTexto As String) As Task _
+    Public Async Function WriteEntryWarningAsync(paramTexto As String) As Threading.Tasks.Task _
         Implements ILogParaInformes2025.WriteEntryWarningAsync
 
 
@@ -694,16 +692,16 @@ Public MustInherit Class LogParaInformesBase2025
 
     Public Async Function WriteEntryWarningAsync(
         paramFormato As String,
-        ParamArray ParamArgs As Object()) As Task _
+        ParamArray ParamArgs As Object()) As Threading.Tasks.Task _
         Implements ILogParaInformes2025.WriteEntryWarningAsync
 
         Dim LineaLogResultante As String = String.Empty
         Try
             Dim FormatoEspecificacionFecha As IFormatProvider = Globalization.CultureInfo.CurrentCulture
             Dim TextoResultante As String = String.Format(
-                provider:=FormatoEspecificacionFecha,
-                format:=paramFormato,
-                args:=ParamArgs)
+                FormatoEspecificacionFecha,
+                paramFormato,
+                ParamArgs)
             LineaLogResultante = Me.AuxMontarLinea(
                 paramTexto:=TextoResultante,
                 paramEvenType:=MyEventLogEntryType.Warning)
@@ -719,7 +717,7 @@ Public MustInherit Class LogParaInformesBase2025
     End Function
 
 
-    Public Async Function WriteEntryFailureAuditAsync(paramTexto As String) As Task _
+    Public Async Function WriteEntryFailureAuditAsync(paramTexto As String) As Threading.Tasks.Task _
             Implements ILogParaInformes2025.WriteEntryFailureAuditAsync
 
 
@@ -741,16 +739,16 @@ Public MustInherit Class LogParaInformesBase2025
 
     Public Async Function WriteEntryFailureAuditAsync(
         paramFormato As String,
-        ParamArray ParamArgs As Object()) As Task _
+        ParamArray ParamArgs As Object()) As Threading.Tasks.Task _
         Implements ILogParaInformes2025.WriteEntryFailureAuditAsync
 
         Dim LineaLogResultante As String = String.Empty
         Try
             Dim FormatoEspecificacionFecha As IFormatProvider = Globalization.CultureInfo.CurrentCulture
             Dim TextoResultante As String = String.Format(
-                provider:=FormatoEspecificacionFecha,
-                format:=paramFormato,
-                args:=ParamArgs)
+                FormatoEspecificacionFecha,
+                paramFormato,
+                ParamArgs)
             LineaLogResultante = Me.AuxMontarLinea(
                 paramTexto:=TextoResultante,
                 paramEvenType:=MyEventLogEntryType.FailureAudit)
@@ -765,7 +763,7 @@ Public MustInherit Class LogParaInformesBase2025
         End Try
     End Function
 
-    Public Async Function WriteEntryInformationAsync(paramTexto As String) As Task _
+    Public Async Function WriteEntryInformationAsync(paramTexto As String) As Threading.Tasks.Task _
             Implements ILogParaInformes2025.WriteEntryInformationAsync
 
 
@@ -787,16 +785,16 @@ Public MustInherit Class LogParaInformesBase2025
 
     Public Async Function WriteEntryInformationAsync(
         paramFormato As String,
-        ParamArray ParamArgs As Object()) As Task _
+        ParamArray ParamArgs As Object()) As Threading.Tasks.Task _
         Implements ILogParaInformes2025.WriteEntryInformationAsync
 
         Dim LineaLogResultante As String = String.Empty
         Try
             Dim FormatoEspecificacionFecha As IFormatProvider = Globalization.CultureInfo.CurrentCulture
             Dim TextoResultante As String = String.Format(
-                provider:=FormatoEspecificacionFecha,
-                format:=paramFormato,
-                args:=ParamArgs)
+                FormatoEspecificacionFecha,
+                paramFormato,
+                ParamArgs)
             LineaLogResultante = Me.AuxMontarLinea(
                 paramTexto:=TextoResultante,
                 paramEvenType:=MyEventLogEntryType.Information)
@@ -812,7 +810,7 @@ Public MustInherit Class LogParaInformesBase2025
     End Function
 
 
-    Public Async Function WriteEntrySuccessAuditAsync(paramTexto As String) As Task _
+    Public Async Function WriteEntrySuccessAuditAsync(paramTexto As String) As Threading.Tasks.Task _
         Implements ILogParaInformes2025.WriteEntrySuccessAuditAsync
 
 
@@ -834,16 +832,16 @@ Public MustInherit Class LogParaInformesBase2025
 
     Public Async Function WriteEntrySuccessAuditAsync(
         paramFormato As String,
-        ParamArray ParamArgs As Object()) As Task _
+        ParamArray ParamArgs As Object()) As Threading.Tasks.Task _
        Implements ILogParaInformes2025.WriteEntrySuccessAuditAsync
 
         Dim LineaLogResultante As String = String.Empty
         Try
             Dim FormatoEspecificacionFecha As IFormatProvider = Globalization.CultureInfo.CurrentCulture
             Dim TextoResultante As String = String.Format(
-                provider:=FormatoEspecificacionFecha,
-                format:=paramFormato,
-                args:=ParamArgs)
+                FormatoEspecificacionFecha,
+                paramFormato,
+                ParamArgs)
             LineaLogResultante = Me.AuxMontarLinea(
                 paramTexto:=TextoResultante,
                 paramEvenType:=MyEventLogEntryType.SuccessAudit)
@@ -860,7 +858,7 @@ Public MustInherit Class LogParaInformesBase2025
     End Function
 
 
-    Public Async Function WriteEntryAsync(paramTexto As String) As Task _
+    Public Async Function WriteEntryAsync(paramTexto As String) As Threading.Tasks.Task _
         Implements ILogParaInformes2025.WriteEntryAsync
 
         If String.IsNullOrWhiteSpace(Value:=paramTexto) Then Return
@@ -884,16 +882,16 @@ Public MustInherit Class LogParaInformesBase2025
     ''' Async counterpart of the typed WriteEntry. An undefined entry type throws before anything is
     ''' written and arrives wrapped.
     ''' </summary>
-    Public Async Function WriteEntryAsync(paramEntryType As MyEventLogEntryType, paramFormato As String, ParamArray paramArgs() As Object) As Task _
+    Public Async Function WriteEntryAsync(paramEntryType As MyEventLogEntryType, paramFormato As String, ParamArray paramArgs() As Object) As Threading.Tasks.Task _
         Implements ILogParaInformes2025.WriteEntryAsync
 
         Dim LineaLogResultante As String = String.Empty
         Try
             Dim FormatoEspecificacionFecha As IFormatProvider = Globalization.CultureInfo.CurrentCulture
             Dim TextoResultante As String = String.Format(
-                provider:=FormatoEspecificacionFecha,
-                format:=paramFormato,
-                args:=paramArgs)
+                FormatoEspecificacionFecha,
+                paramFormato,
+                paramArgs)
             LineaLogResultante = Me.AuxMontarLinea(
                 paramTexto:=TextoResultante,
                 paramEvenType:=paramEntryType)
@@ -912,8 +910,8 @@ Public MustInherit Class LogParaInformesBase2025
                     Contadores.SumarUnoTotalEventoWarning()
                 Case Else
                     Throw New EnumeracionElseException2020(
-                        zalteNorEnum:=paramEntryType,
-                        miNombreEnumeraciones:=NameOf(MyEventLogEntryType))
+                        variableLocalEnumeracion:=paramEntryType,
+                        memberName:=NameOf(MyEventLogEntryType))
             End Select
             Await Me.ObjetoContenidoSynchronizedWriter.WriteLineAsync(LineaLogResultante)
         Catch ex As Exception
@@ -926,16 +924,16 @@ Public MustInherit Class LogParaInformesBase2025
     End Function
 
 
-    Public Async Function WriteEntryAsync(paramFormato As String, ParamArray ParamArgs() As Object) As Task _
+    Public Async Function WriteEntryAsync(paramFormato As String, ParamArray ParamArgs() As Object) As Threading.Tasks.Task _
        Implements ILogParaInformes2025.WriteEntryAsync
 
         Dim LineaLogResultante As String = String.Empty
         Try
             Dim FormatoEspecificacionFecha As IFormatProvider = Globalization.CultureInfo.CurrentCulture
             Dim TextoResultante As String = String.Format(
-                provider:=FormatoEspecificacionFecha,
-                format:=paramFormato,
-                args:=ParamArgs)
+                FormatoEspecificacionFecha,
+                paramFormato,
+                ParamArgs)
             LineaLogResultante = Me.AuxMontarLinea(
                 paramTexto:=TextoResultante,
                 paramEvenType:=MyEventLogEntryType.None)

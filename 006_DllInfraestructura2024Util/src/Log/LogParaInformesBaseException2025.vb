@@ -119,13 +119,13 @@ Namespace Log
   ''' <summary>
   ''' Información para la muestra por pantalla de los resultados
   ''' </summary>
-  Public Sub New(ByVal ObjetoInformeLogBase2025 As LogParaInformesBase2025, _
-                 ByVal paramFuncionDondeOcurreElError As String, _
-                 ByVal paramMessageDeError As String, _
-                 ByVal paramExcepcion As Exception)
+  Public Sub New(ByVal miLogParaInformesBase As LogParaInformesBase2025, _
+                 ByVal miMetodoError As String, _
+                 ByVal miLinea As String, _
+                 ByVal ex As Exception)
    ' MyBase.New must be the first statement, so the text is built by a Shared function;
-   ' paramExcepcion may be Nothing and becomes InnerException.
-   MyBase.New(ComponerMensajeERROR(ObjetoInformeLogBase2025, paramFuncionDondeOcurreElError, paramMessageDeError, paramExcepcion), paramExcepcion)
+   ' ex may be Nothing and becomes InnerException.
+   MyBase.New(ComponerMensajeERROR(miLogParaInformesBase, miMetodoError, miLinea, ex), ex)
   End Sub
 
   ''' <summary>

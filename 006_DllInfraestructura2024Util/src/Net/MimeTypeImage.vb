@@ -11,7 +11,7 @@ Namespace Net
     Implements INotifyDataErrorInfo
 #Region "Propiedades"
 
-    Public ReadOnly Property NombreFicheroFileInfo() As IO.FileInfo
+    Public ReadOnly Property NombreFicheroFileInfo() As System.IO.FileInfo
 
     Public ReadOnly Property IsImagen() As Boolean
 
@@ -49,7 +49,7 @@ Namespace Net
       If String.IsNullOrWhiteSpace(paramFileString) Then
         ' Blank names never reach the FileInfo overload, so this path builds its own
         ' ArgumentNullException message.
-        Using _writerMain As New IO.StringWriter
+        Using _writerMain As New System.IO.StringWriter
           _writerMain.WriteLine(separadorLargoCampo)
           _writerMain.WriteLine("Error [{0}]", Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name)
           _writerMain.WriteLine("Proceso que averigua si el fichero recibido es una imagen o no")
@@ -63,7 +63,7 @@ Namespace Net
           Try
             ' If FileInfo rejects the name, the reference becomes Nothing instead of propagating
             ' the exception.
-            _NombreFicheroFileInfo = New IO.FileInfo(paramFileString) ' Hace una comprobación de paramFileString
+            _NombreFicheroFileInfo = New System.IO.FileInfo(paramFileString) ' Hace una comprobación de paramFileString
           Catch ex As Exception
             _NombreFicheroFileInfo = Nothing
           End Try
@@ -76,7 +76,7 @@ Namespace Net
       Else
         ' The FileInfo overload resets all result fields, so a non-blank name reports only this
         ' call's outcome.
-        Dim fi As New IO.FileInfo(paramFileString)
+        Dim fi As New System.IO.FileInfo(paramFileString)
 
         Return CompruebaSiEsUnaImagen(fi)
 
@@ -91,7 +91,7 @@ Namespace Net
     ''' el fichero implicado</param>
     ''' <returns>True si la extensión corresponde a una imagen</returns>
     ''' <remarks></remarks>
-    Public Function CompruebaSiEsUnaImagen(ByVal paramFileInfo As IO.FileInfo) As Boolean
+    Public Function CompruebaSiEsUnaImagen(ByVal paramFileInfo As System.IO.FileInfo) As Boolean
       ' Fields are reset directly, without ErrorsChanged. Every path below ends in ErrorAdd with
       ' non-empty text, so each call raises ErrorsChanged.
       _ErrorClave = KeyMensajesErrorE.None
@@ -103,7 +103,7 @@ Namespace Net
       _EventLogEntryType = EventLogEntryType.Information
 
       If (paramFileInfo Is Nothing) Then
-        Using _writerMain As New IO.StringWriter
+        Using _writerMain As New System.IO.StringWriter
           _EventLogEntryType = EventLogEntryType.Error
           _writerMain.WriteLine(separadorLargoCampo)
           _writerMain.WriteLine(KeyMensajesErrorE.ArgumentNullException.ToString())
@@ -119,7 +119,7 @@ Namespace Net
 
       ' ¿Existe el fichero?
       If paramFileInfo.Exists = False Then
-        Using _writerMain As New IO.StringWriter
+        Using _writerMain As New System.IO.StringWriter
           _EventLogEntryType = EventLogEntryType.Warning
           _writerMain.WriteLine(separadorLargoCampo)
           _writerMain.WriteLine(KeyMensajesErrorE.FileNotFoundException.ToString())
@@ -135,8 +135,8 @@ Namespace Net
       End If
 
       ' Es un fichero de sistema y no es una imagen
-      If ((paramFileInfo.Attributes And IO.FileAttributes.System) = IO.FileAttributes.System) Then
-        Using _writerMain As New IO.StringWriter
+      If ((paramFileInfo.Attributes And System.IO.FileAttributes.System) = System.IO.FileAttributes.System) Then
+        Using _writerMain As New System.IO.StringWriter
           _EventLogEntryType = EventLogEntryType.Warning
           _writerMain.WriteLine(separadorLargoCampo)
           _writerMain.WriteLine(KeyMensajesErrorE.FormatException.ToString())
@@ -152,8 +152,8 @@ Namespace Net
       End If
 
       ' Es un fichero oculto y no se trata
-      If ((paramFileInfo.Attributes And IO.FileAttributes.Hidden) = IO.FileAttributes.Hidden) Then
-        Using _writerMain As New IO.StringWriter
+      If ((paramFileInfo.Attributes And System.IO.FileAttributes.Hidden) = System.IO.FileAttributes.Hidden) Then
+        Using _writerMain As New System.IO.StringWriter
           _EventLogEntryType = EventLogEntryType.Warning
           _writerMain.WriteLine(separadorLargoCampo)
           _writerMain.WriteLine(KeyMensajesErrorE.FormatException.ToString())
@@ -206,8 +206,8 @@ Namespace Net
 
         ' A read-only file is still checked normally. It only raises the level to Warning and
         ' writes a longer message. The key stays None, so HasErrors remains False.
-        If ((paramFileInfo.Attributes And IO.FileAttributes.ReadOnly) = IO.FileAttributes.ReadOnly) Then
-          Using _writerMain As New IO.StringWriter
+        If ((paramFileInfo.Attributes And System.IO.FileAttributes.ReadOnly) = System.IO.FileAttributes.ReadOnly) Then
+          Using _writerMain As New System.IO.StringWriter
             _EventLogEntryType = EventLogEntryType.Warning
             _writerMain.WriteLine(separadorLargoCampo)
             _writerMain.WriteLine(KeyMensajesErrorE.None.ToString())
@@ -228,7 +228,7 @@ Namespace Net
         End If
 
       Catch argNullEx As ArgumentNullException
-        Using _writerMain As New IO.StringWriter
+        Using _writerMain As New System.IO.StringWriter
           _EventLogEntryType = EventLogEntryType.Error
           _writerMain.WriteLine(separadorLargoCampo)
           _writerMain.WriteLine(KeyMensajesErrorE.ArgumentNullException.ToString())
@@ -244,7 +244,7 @@ Namespace Net
         End Using
 
       Catch argEx As ArgumentException
-        Using _writerMain As New IO.StringWriter
+        Using _writerMain As New System.IO.StringWriter
           _EventLogEntryType = EventLogEntryType.Warning
           _writerMain.WriteLine(separadorLargoCampo)
           _writerMain.WriteLine(KeyMensajesErrorE.ArgumentException.ToString())
@@ -259,7 +259,7 @@ Namespace Net
         End Using
 
       Catch formatEx As FormatException
-        Using _writerMain As New IO.StringWriter
+        Using _writerMain As New System.IO.StringWriter
           _EventLogEntryType = EventLogEntryType.Warning
           _writerMain.WriteLine(separadorLargoCampo)
           _writerMain.WriteLine(KeyMensajesErrorE.FormatException.ToString())
@@ -275,7 +275,7 @@ Namespace Net
 
       Catch ex As Exception
         ' Any other failure is logged at Error level, with the system message appended.
-        Using _writerMain As New IO.StringWriter
+        Using _writerMain As New System.IO.StringWriter
           _EventLogEntryType = EventLogEntryType.Error
           _writerMain.WriteLine(separadorLargoCampo)
           _writerMain.WriteLine(KeyMensajesErrorE.Exception.ToString())

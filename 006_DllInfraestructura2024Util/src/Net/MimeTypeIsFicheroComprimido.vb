@@ -14,7 +14,7 @@ Namespace Net
     ''' <param name="paramNombreFicheroFileInfo"></param>
     ''' <returns>Si o No</returns>
     Public Shared Function IsComprimido(
-                            ByVal paramNombreFicheroFileInfo As IO.FileInfo
+                            ByVal paramNombreFicheroFileInfo As System.IO.FileInfo
                             ) As Boolean
 
       ' A Nothing argument throws when Extension is read. That and any lookup failure are caught

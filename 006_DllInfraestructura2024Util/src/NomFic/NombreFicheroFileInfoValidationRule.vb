@@ -8,7 +8,7 @@ Namespace NomFic
 ''' every problem it finds into one multi-line message instead of throwing.
 ''' </summary>
 <Serializable>
-Public Class NombreFicheroFileInfoValidationRule : Inherits ValidationRule : Implements IDisposable
+Public Class NombreFicheroFileInfoValidationRule : Inherits System.Windows.Controls.ValidationRule : Implements IDisposable
 
 #Region "Constructor"
     Public Sub New()

@@ -5,7 +5,7 @@ Imports System.Windows.Controls
 Namespace NomFic
     ''' <summary>
     ''' UnFicheroFI
-    ''' Contiene el nombre completo de un fichero (ruta + nombre + extension) en un IO.FileInfo
+    ''' Contiene el nombre completo de un fichero (ruta + nombre + extension) en un System.IO.FileInfo
     ''' Si metes en SetNombreCompletoFicheroString lo siguiente       C:\algo\algo\miarchivo.xml
     '''     Despues llamas a UnFicheroFI.FullName --> devuelve c:\algo\algo\miarchivo.xml
     ''' </summary>
@@ -24,7 +24,7 @@ Namespace NomFic
         '=====
         '====================================
         '---- Nombre Completo del Fichero
-        '---- IO.FileInfo, viene a contener en 1 solo objeto
+        '---- System.IO.FileInfo, viene a contener en 1 solo objeto
         '----     2 tipos de informacion
         '----         a) La ruta completa
         '----         b) El nombre-extension del fichero
@@ -39,8 +39,8 @@ Namespace NomFic
             ' Raise the event
             RaiseEvent NombreFicheroChanged(Me, New EventArgs())
         End Sub
-        Private campoNombreFicheroFI As IO.FileInfo
-        Public Property NombreFicheroFI As IO.FileInfo
+        Private campoNombreFicheroFI As System.IO.FileInfo
+        Public Property NombreFicheroFI As System.IO.FileInfo
             ' esta propiedad te lleva a una alternativa de string que es [SetNombreCompletoFicheroString]
             Get
                 If campoNombreFicheroFI Is Nothing Then
@@ -48,7 +48,7 @@ Namespace NomFic
                 End If
                 Return campoNombreFicheroFI
             End Get
-            Set(value As IO.FileInfo)
+            Set(value As System.IO.FileInfo)
                 ' Nothing to Nothing and a case-only difference are not changes. Setting a file,
                 ' clearing it, or a different path raise NombreFicheroChanged exactly once.
                 Dim huboCambios As Boolean = False
@@ -140,7 +140,7 @@ Namespace NomFic
                         ' This branch writes the field directly instead of going through
                         ' NombreFicheroFI, so a non-empty string never raises
                         ' NombreFicheroChanged. Only the blank case above can raise it.
-                        campoNombreFicheroFI = New IO.FileInfo(value)
+                        campoNombreFicheroFI = New System.IO.FileInfo(value)
                     Catch ex As Exception
                         Dim customMsg As String
                         Using customMsgWriter As New StringWriter(Globalization.CultureInfo.CurrentCulture)
@@ -169,7 +169,7 @@ Namespace NomFic
         Protected Sub New()
             Reset()
         End Sub
-        Public Sub New(paramNombreFicheroFileInfo As IO.FileInfo)
+        Public Sub New(paramNombreFicheroFileInfo As System.IO.FileInfo)
             ' The protected constructor runs first so the validation result exists before the file
             ' is assigned.
             Me.New()
@@ -182,7 +182,7 @@ Namespace NomFic
             Return New UnFicheroFI()
         End Function
 
-        Public Shared Function Create(paramNombreFicheroFileInfo As IO.FileInfo) As UnFicheroFI
+        Public Shared Function Create(paramNombreFicheroFileInfo As System.IO.FileInfo) As UnFicheroFI
             Dim resultado = CreateNew()
             resultado.NombreFicheroFI = paramNombreFicheroFileInfo
             Return resultado

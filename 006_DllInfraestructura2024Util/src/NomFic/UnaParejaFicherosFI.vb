@@ -493,7 +493,7 @@ Namespace NomFic
   ''' </summary>
   <Serializable()>
   Friend Class UnaParejaFicherosFIValidationRule
-    Inherits ValidationRule
+    Inherits System.Windows.Controls.ValidationRule
     Implements IDisposable
     ''' <summary>
     ''' Campo de respaldo 
@@ -605,7 +605,7 @@ Namespace NomFic
           ' below is read, and nothing else uses the list meanwhile. An exception inside the task
           ' reaches the outer Catch wrapped in an AggregateException, and that Message is what the
           ' report shows.
-          Dim tarea_validar = New Task(Sub()
+          Dim tarea_validar = New Threading.Tasks.Task(Sub()
 
                                          '' ---------------------------------------------------------------------------
                                          Using miValidacionNomFicString As New UnFicheroFileInfoValidationRule

@@ -13,7 +13,7 @@ Namespace NomFic
             NombreFicheroFI = Nothing
         End Sub
 
-        Public Sub New(paramNombreFicheroFileInfo As IO.FileInfo)
+        Public Sub New(paramNombreFicheroFileInfo As System.IO.FileInfo)
             MyBase.New(paramNombreFicheroFileInfo)
         End Sub
 
@@ -25,7 +25,7 @@ Namespace NomFic
             Return New UtilFichero()
         End Function
 
-        Public Shared Shadows Function Create(paramNombreFicheroFileInfo As IO.FileInfo) As UtilFichero
+        Public Shared Shadows Function Create(paramNombreFicheroFileInfo As System.IO.FileInfo) As UtilFichero
             Dim resultado = CreateNew()
             resultado.NombreFicheroFI = paramNombreFicheroFileInfo
             Return resultado
@@ -75,7 +75,7 @@ Namespace NomFic
 
 #Region "metodos de igualdad  ___  equals"
         '------------------------------------------------------ metodo compartido de igualdad 1: recibiendo 2 objetos FileInfo
-        Public Overloads Shared Function Equals(item1 As IO.FileInfo, item2 As IO.FileInfo) As Boolean
+        Public Overloads Shared Function Equals(item1 As System.IO.FileInfo, item2 As System.IO.FileInfo) As Boolean
             Dim resultado As Boolean
             Try
                 ' Two Nothing values count as equal. Otherwise FullName is compared ignoring case
@@ -99,14 +99,14 @@ Namespace NomFic
             End Try
             Return resultado
         End Function
-        Public Overloads Shared Function Equals(item1 As IO.FileInfo, item2 As String) As Boolean
+        Public Overloads Shared Function Equals(item1 As System.IO.FileInfo, item2 As String) As Boolean
             Dim resultado As Boolean
             Try
                 ' The string is resolved like any FileInfo path, so a relative name is taken
                 ' against the current directory. A Nothing or malformed string makes the
                 ' constructor throw, and the result is then False, even when item1 is also
                 ' Nothing.
-                Dim aux As New IO.FileInfo(item2)
+                Dim aux As New System.IO.FileInfo(item2)
                 resultado = Equals(item1, aux)
             Catch ex As Exception
                 resultado = False

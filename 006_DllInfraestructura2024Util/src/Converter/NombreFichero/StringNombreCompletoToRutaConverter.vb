@@ -20,7 +20,7 @@ Namespace Converter.NombreFichero
                 Dim miDato As String = value
                 ' "C:\a\b.txt" gives "C:\a" with no trailing separator. A root such as "C:\" or a
                 ' null value gives Nothing, and conversion errors return UnsetValue.
-                Return IO.Path.GetDirectoryName(miDato)
+                Return System.IO.Path.GetDirectoryName(miDato)
             Catch ex As Exception
                 Return DependencyProperty.UnsetValue
 

@@ -15,7 +15,7 @@ Namespace Converter.NombreFichero
                 Dim miDato As String = value
                 ' "C:\a\b.txt" gives "b.txt", and a path ending in a separator gives an empty
                 ' string. Null gives Nothing, and conversion errors return UnsetValue.
-                Return IO.Path.GetFileName(miDato)
+                Return System.IO.Path.GetFileName(miDato)
             Catch ex As Exception
                 Return DependencyProperty.UnsetValue
 

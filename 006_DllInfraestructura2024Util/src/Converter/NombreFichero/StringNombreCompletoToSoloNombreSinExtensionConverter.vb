@@ -20,7 +20,7 @@ Namespace Converter.NombreFichero
                 ' Only the last extension is removed: "C:\a\b.tar.gz" gives "b.tar". Null gives
                 ' Nothing and errors return UnsetValue. The class is Friend, so only this assembly
                 ' can use it.
-                Return IO.Path.GetFileNameWithoutExtension(miDato)
+                Return System.IO.Path.GetFileNameWithoutExtension(miDato)
             Catch ex As Exception
                 Return DependencyProperty.UnsetValue
 

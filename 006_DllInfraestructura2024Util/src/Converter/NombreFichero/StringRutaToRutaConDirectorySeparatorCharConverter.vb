@@ -6,7 +6,7 @@ Imports Dll_Infraestructura2024.Util.Directorios
 Namespace Converter.NombreFichero
 
     ''' <summary>
-    ''' Comprueba si la ruta que le pasan, acaba en un IO.Path.Dir..Sep..Char (forzar \ o / ) y lo deja con 
+    ''' Comprueba si la ruta que le pasan, acaba en un System.IO.Path.Dir..Sep..Char (forzar \ o / ) y lo deja con 
     ''' </summary>
     ''' <remarks></remarks>
     <ValueConversion(GetType(String), GetType(String))>

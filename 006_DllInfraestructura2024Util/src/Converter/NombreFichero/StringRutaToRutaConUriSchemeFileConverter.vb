@@ -36,7 +36,7 @@ Namespace Converter.NombreFichero
             ' scheme keeps its separators as given.
             If sResultado.StartsWith(Uri.UriSchemeFile, StringComparison.CurrentCulture) = False Then
                 sResultado = Uri.UriSchemeFile & sResultado
-                sResultado = sResultado.Replace(IO.Path.DirectorySeparatorChar, IO.Path.AltDirectorySeparatorChar)
+                sResultado = sResultado.Replace(System.IO.Path.DirectorySeparatorChar, System.IO.Path.AltDirectorySeparatorChar)
             End If
 
             Return sResultado
@@ -67,7 +67,7 @@ Namespace Converter.NombreFichero
             'Jugamos con el tema de que puede llegar en el paraMetro de entrada con file: y con barra de / o \
             If sResultado.ToUpper(System.Globalization.CultureInfo.CurrentCulture).StartsWith(Uri.UriSchemeFile.ToUpper(System.Globalization.CultureInfo.CurrentCulture), StringComparison.CurrentCulture) Then
                 sResultado = sResultado.Substring(Uri.UriSchemeFile.Length)
-                sResultado = sResultado.Replace(IO.Path.AltDirectorySeparatorChar, IO.Path.DirectorySeparatorChar)
+                sResultado = sResultado.Replace(System.IO.Path.AltDirectorySeparatorChar, System.IO.Path.DirectorySeparatorChar)
             End If
 
             Return sResultado

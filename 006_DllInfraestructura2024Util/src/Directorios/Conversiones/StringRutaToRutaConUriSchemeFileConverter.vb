@@ -81,7 +81,7 @@ Class StringRutaToRutaConUriSchemeFileConverter
         If Not nombreCompletoUriFicheroString.StartsWith(Uri.UriSchemeFile, StringComparison.CurrentCulture) Then
             nombreCompletoUriFicheroString = Uri.UriSchemeFile & nombreCompletoUriFicheroString
             ' Backslashes become forward slashes only when the prefix was just added.
-            nombreCompletoUriFicheroString = nombreCompletoUriFicheroString.Replace(IO.Path.DirectorySeparatorChar, IO.Path.AltDirectorySeparatorChar)
+            nombreCompletoUriFicheroString = nombreCompletoUriFicheroString.Replace(System.IO.Path.DirectorySeparatorChar, System.IO.Path.AltDirectorySeparatorChar)
         End If
         Return nombreCompletoUriFicheroString
     End Function
@@ -126,7 +126,7 @@ Class StringRutaToRutaConUriSchemeFileConverter
             ' Forward slashes turn back into backslashes only when the prefix was stripped.
             ' "C:\Datos\a" survives a Convert/ConvertBack round trip, but a path typed with "/"
             ' comes back with "\".
-            nombreCompletoUriFicheroString = nombreCompletoUriFicheroString.Replace(IO.Path.AltDirectorySeparatorChar, IO.Path.DirectorySeparatorChar)
+            nombreCompletoUriFicheroString = nombreCompletoUriFicheroString.Replace(System.IO.Path.AltDirectorySeparatorChar, System.IO.Path.DirectorySeparatorChar)
         End If
         Return nombreCompletoUriFicheroString
     End Function

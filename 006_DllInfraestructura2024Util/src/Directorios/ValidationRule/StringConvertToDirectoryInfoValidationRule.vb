@@ -17,7 +17,7 @@ Public Class StringConvertToDirectoryInfoValidationRule
         End If
 
         If paramValue Is Nothing Then
-            Using sw As New IO.StringWriter(paramCultureInfo)
+            Using sw As New System.IO.StringWriter(paramCultureInfo)
                 sw.WriteLine("En teoría... el objeto [paramValue] debe contener un objeto [System.string]")
                 sw.WriteLine("y en realidad contiene un valor [Nothing] ")
                 sw.Flush()
@@ -30,7 +30,7 @@ Public Class StringConvertToDirectoryInfoValidationRule
             ' A failed cast to String is caught and reported instead of propagating.
             valueString = CType(paramValue, String)
         Catch ex As Exception
-            Using sw As New IO.StringWriter(paramCultureInfo)
+            Using sw As New System.IO.StringWriter(paramCultureInfo)
                 sw.WriteLine("Problemas de conversión")
                 sw.WriteLine("En teoría... el objeto [paramValue] debe contener (en realidad) un objeto [System.string]")
                 sw.WriteLine("Problema: {0}", ex.Message)
@@ -56,10 +56,10 @@ Public Class StringConvertToDirectoryInfoValidationRule
             End If
         End If
 
-        Dim itemDireInfo As IO.DirectoryInfo = Nothing
+        Dim itemDireInfo As System.IO.DirectoryInfo = Nothing
         If esValidoOk Then
             Try
-                itemDireInfo = New IO.DirectoryInfo(valueString)
+                itemDireInfo = New System.IO.DirectoryInfo(valueString)
                 ' Constructor and Refresh share one Try, so an exception from either is reported
                 ' as a failed conversion.
                 itemDireInfo.Refresh()
@@ -82,7 +82,7 @@ Public Class StringConvertToDirectoryInfoValidationRule
         Dim textoValidacion As String
         If Not esValidoOk Then
             If listaDeProblemasEncontrados.Count > 0 Then
-                Using sw As New IO.StringWriter(paramCultureInfo)
+                Using sw As New System.IO.StringWriter(paramCultureInfo)
                     For Each item In listaDeProblemasEncontrados
                         sw.WriteLine(item)
                     Next

@@ -131,7 +131,7 @@ Namespace Global.Dll_Infraestructura2024.LayerAccesoDatos
                     'Reproduzco el sonido
                     'el problema que tenia es que el sonido era muy alto
                     'el siguiente proceso lo hace
-                    Task.Run(Sub()
+                    Threading.Tasks.Task.Run(Sub()
 
                                  ' Task.Run is not awaited, so ExecuteTrabajo returns before the
                                  ' sound ends. An exception thrown inside the task never reaches

@@ -320,7 +320,7 @@ Namespace Global.Dll_Infraestructura2024.LayerAccesoDatos
                     'que ya me devuelve el estado
                     ':-)
 
-                    Task.Run(Sub()
+                    Threading.Tasks.Task.Run(Sub()
 
                                  'Hay que prepara el stream, cerrarlo y abrirlo
                                  'otra vez, con eso evito el problema

@@ -18,7 +18,7 @@ Public Class UtilMediaPlayer
 	Private WithEvents CampoMediaPlayer As MediaPlayer
 	Private campoSemaforoEstaReproduciendoSonido As Boolean
 	Private campoSemaforoPausa As Boolean
-	Public Property NombreCompletoFicheroFI As IO.FileInfo
+	Public Property NombreCompletoFicheroFI As System.IO.FileInfo
 
 #Region "Constructores"
 
@@ -44,7 +44,7 @@ Public Class UtilMediaPlayer
 
 	End Function
 
-	Public Shared Function Create(ByVal paramNombreFicheroFI As IO.FileInfo) As UtilMediaPlayer
+	Public Shared Function Create(ByVal paramNombreFicheroFI As System.IO.FileInfo) As UtilMediaPlayer
 
 		Dim laInstancia As UtilMediaPlayer
 		laInstancia = New UtilMediaPlayer() With {
@@ -55,7 +55,7 @@ Public Class UtilMediaPlayer
 
 	End Function
 
-	Public Sub New(paramNombreFicheroFI As IO.FileInfo)
+	Public Sub New(paramNombreFicheroFI As System.IO.FileInfo)
 
 		Me.New()
 

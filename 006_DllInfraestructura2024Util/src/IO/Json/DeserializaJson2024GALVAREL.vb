@@ -282,7 +282,7 @@ Namespace IO.Json
             ' Runs on a task and blocks until it finishes. The result is left in
             ' ValorSalidaObjetoQueSeDeserializa, and failures arrive wrapped in an
             ' AggregateException.
-            Dim execute As New Task(Sub()
+            Dim execute As New Threading.Tasks.Task(Sub()
                                         DeserializaJson(ValorEntradaNombreFicheroFI,
                                        ValorEntradaTypeObjetoQueSeDeserializa)
                                     End Sub)

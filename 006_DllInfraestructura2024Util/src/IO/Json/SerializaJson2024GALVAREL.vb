@@ -258,7 +258,7 @@ Namespace IO.Json
             ' ends. The lambda reads the properties when the task runs. Task.Wait rethrows a
             ' failure as AggregateException, with the SerializaJson2024Exception as its inner
             ' exception.
-            Dim comand As Task = New Task(Sub() SerializaJson(ValorEntradaNombreFicheroFI, ValorEntradaObjetoQueSeSerializa))
+            Dim comand As Threading.Tasks.Task = New Threading.Tasks.Task(Sub() SerializaJson(ValorEntradaNombreFicheroFI, ValorEntradaObjetoQueSeSerializa))
             comand.Start()
             comand.Wait()
         End Sub

@@ -127,7 +127,7 @@ Namespace IO.Json
 
             ' The work runs on a task while Wait blocks the caller. An exception from SaveFileJson
             ' reaches the caller wrapped in an AggregateException.
-            Dim execute As New Task(Sub()
+            Dim execute As New Threading.Tasks.Task(Sub()
                                         SaveFileJson(ValorEntradaObjetoQueSeSerializa)
                                     End Sub)
             execute.Start()

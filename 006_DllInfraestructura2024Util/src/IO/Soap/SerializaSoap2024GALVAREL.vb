@@ -200,7 +200,7 @@ Namespace IO.Soap
         Public Sub ExecuteTrabajo()
             ' Blocks the calling thread until SaveFileSoap ends. A failure arrives as
             ' AggregateException wrapping the SerializaJson2024Exception.
-            Dim comand As Task = New Task(Sub() Me.SaveFileSoap(NombreFicheroFI, ValorEntradaObjetoQueSeSerializa))
+            Dim comand As Threading.Tasks.Task = New Threading.Tasks.Task(Sub() Me.SaveFileSoap(NombreFicheroFI, ValorEntradaObjetoQueSeSerializa))
             comand.Start()
             comand.Wait()
         End Sub

@@ -176,7 +176,7 @@ Public Class FileCopyGalvarel2021
     ''' <summary>
     ''' Validation failures in ProcesoCopy propagate as ArgumentException; copy failures do not.
     ''' </summary>
-    Public Sub ExecuteTrabajo() Implements ICommandSencilla.Execute
+    Public Sub ExecuteTrabajo() Implements ICommandSencilla.ExecuteTrabajo
         Me.ProcesoCopy()
     End Sub
 

@@ -32,7 +32,7 @@ Namespace IO.Varios
 
             NuevoNombreDeFichero = NombreDeFichero2020.CreateNew
 
-            ResultadoValidacion = ValidationResult.ValidResult
+            SetResultadoValidacion = ValidationResult.ValidResult
 
         End Sub
 
@@ -135,7 +135,7 @@ Namespace IO.Varios
         Private Sub ProcesoCambioNombre()
             'Fijamos la validación a inicial por si se ha ejecutado con anterioridad
 
-            ResultadoValidacion = New ValidationResult(True, Nothing)
+            SetResultadoValidacion = New ValidationResult(True, Nothing)
             Dim auxMensaje As String
 
             Dim auxAccion As String = "Rename"
@@ -205,7 +205,7 @@ Namespace IO.Varios
                     Microsoft.VisualBasic.FileIO.FileSystem.RenameFile(NombreFicheroOriginal.FullName, NuevoNombreDeFichero.Name)
 
                     auxMensaje = ImplementacionValidationResult.ComponerMensajeParaErrorContent(True, auxAccion, NombreFicheroOriginal.NombreFicheroFileInfo.FullName, "", String.Format(" OK. Nombre cambiado por [{0}] ", NuevoNombreDeFichero.Name))
-                    ResultadoValidacion = New ValidationResult(True, auxMensaje)
+                    SetResultadoValidacion = New ValidationResult(True, auxMensaje)
 
                 Catch ex As ArgumentNullException
                     Throw New FileRenameException(NombreFicheroOriginal, NuevoNombreDeFichero, Nothing, ex)
@@ -221,7 +221,7 @@ Namespace IO.Varios
                 Catch ex As System.IO.IOException
 
                     Dim auxMensajeIOException As String = ImplementacionValidationResult.ComponerMensajeParaErrorContent(False, auxAccion, NombreFicheroOriginal.NombreFicheroFileInfo.FullName, "IOException", String.Format("{0} - {1}", "Este error se debe a bloqueos por ficheros ocupados. Volver a intentarlo", ex.Message))
-                    ResultadoValidacion = New ValidationResult(True, auxMensajeIOException)
+                    SetResultadoValidacion = New ValidationResult(True, auxMensajeIOException)
 
                     auxExistenProblemasFicheTemporal = False
 
@@ -246,7 +246,7 @@ Namespace IO.Varios
                                 auxExistenProblemasFicheTemporal = True
 
                                 auxMensaje = ImplementacionValidationResult.ComponerMensajeParaErrorContent(True, auxAccion, objetoAUX2.NombreFicheroOriginal.NombreFicheroFileInfo.FullName, "", String.Format(" OK. Nombre COPIADO por [{0}] ", objetoAUX2.NombreFicheroDestino.Name))
-                                ResultadoValidacion = New ValidationResult(True, auxMensaje)
+                                SetResultadoValidacion = New ValidationResult(True, auxMensaje)
                                 ' te quedas con los dos
                             Else
                                 ' A failed copy reports the copy command's names, with the last

@@ -661,7 +661,7 @@ Partial Public Class MimeTypeColeccion
 
             ' The message is built with the current culture, so the UTC timestamp written below
             ' uses that culture's date format.
-            Using sw As New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
+            Using sw As New System.IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
                 sw.WriteLine("")
                 ' Identificación del módulo de trabajo
                 sw.Write("ERROR EN:")
@@ -723,7 +723,7 @@ Partial Public Class MimeTypeColeccion
             Dim sb As String
             Dim ar As ArgumentException
 
-            Using sw As New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
+            Using sw As New System.IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
                 sw.WriteLine("")
                 ' Identificación del módulo de trabajo
                 sw.Write("ERROR EN:")
@@ -800,7 +800,7 @@ Partial Public Class MimeTypeColeccion
             Dim sb As String
             Dim ar As ArgumentException
 
-            Using sw As New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
+            Using sw As New System.IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
                 sw.WriteLine("")
                 ' Identificación del módulo de trabajo
                 sw.Write("ERROR EN:")
@@ -884,7 +884,7 @@ Partial Public Class MimeTypeColeccion
             Dim sb As String
             Dim ar As ArgumentException
 
-            Using sw As New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
+            Using sw As New System.IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
                 sw.WriteLine("")
                 ' Identificación del módulo de trabajo
                 sw.Write("ERROR EN:")

@@ -31,6 +31,40 @@ Namespace Net.Mime
             Add(objPartialMime)
         End Sub
 
+        ''' <summary>
+        ''' The entries whose MIME string is the given one (ignoring case and outer blanks).
+        ''' </summary>
+        Friend Function BuscarLasExtensionesDeUnValorMime(ByVal paramCadenaMimeType As String) As List(Of MimeTypeVO)
+            If String.IsNullOrWhiteSpace(paramCadenaMimeType) Then
+                Dim mensaje As String = "La cadena mime buscada tiene un valor NULL, Empty, o WhiteSpace"
+                Throw New MimeTypeException(mensaje, New ArgumentException(mensaje, NameOf(paramCadenaMimeType)), MimeTypeException.TipoProblemaE.CadenaMimeBuscadaNull)
+            End If
+
+            Dim valor As String = paramCadenaMimeType.Trim().ToUpper
+            Return Me.Where(Function(elemento) String.Equals(elemento.CadenaMime.ToUpper, valor)).ToList()
+        End Function
+
+        ''' <summary>
+        ''' A pseudo MIME string made of the extension and the word file: [.abc] gives [abc/file].
+        ''' </summary>
+        Friend Function BuscarTipoMimeInventado(ByVal paramExtension As String) As List(Of MimeTypeVO)
+            Dim extension As String = ControlExtension(paramExtension)
+            Return New List(Of MimeTypeVO) From {New MimeTypeVO(extension, String.Concat(extension.TrimStart(PUNTO), "/file"))}
+        End Function
+
+        Public ReadOnly Property IsDisposed As Boolean
+            Get
+                Return Me.campoDisposedValue
+            End Get
+        End Property
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            If Not Me.campoDisposedValue Then
+                Me.campoDisposedValue = True
+                Me.Clear()
+            End If
+        End Sub
+
     End Class
 
 End Namespace

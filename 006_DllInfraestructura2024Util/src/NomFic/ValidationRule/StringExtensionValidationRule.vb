@@ -334,7 +334,7 @@ Namespace NomFic.ValidationRule
                     ' Generamos un listado global de caracteres prohibidos por el sistema operativo
                     ' Son extraídos de la .net framework
                     ' http://msdn.microsoft.com/es-es/library/system.io.path.getinvalidpathchars.aspx
-                    For Each c As Char In IO.Path.GetInvalidFileNameChars
+                    For Each c As Char In System.IO.Path.GetInvalidFileNameChars
                         ' Aceptamos caracteres que no sean un cero
                         If c <> CChar(vbNullChar) Then
                             ' NUL is left out of the listed characters so the message text holds
