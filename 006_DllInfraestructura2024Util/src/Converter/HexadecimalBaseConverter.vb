@@ -103,7 +103,7 @@ Namespace Converter
             Else
                 For Each unCaracterConcreto In paramCadenaConUnNumeroHexadecimal
 
-                    If unCaracterConcreto.CompareTo("0"c) < 0 Or unCaracterConcreto.CompareTo("F"c) > 1 Then
+                    If unCaracterConcreto.CompareTo("0"c) < 0 Or unCaracterConcreto.CompareTo("F"c) > 0 Then
                         esUnHex = False
                         Exit For
                     End If

@@ -4,8 +4,8 @@ Option Strict On
 Namespace Log
 ''' <summary>
 ''' Values equal System.Diagnostics.EventLogEntryType (Error 1, Warning 2, Information 4,
-''' SuccessAudit 8, FailureAudit 16), so CType between the two keeps the meaning. None = 0 has no
-''' counterpart there. The enum is not marked Flags.
+''' SuccessAudit 8, FailureAudit 16), so CType between the two keeps the meaning. None = 0 and
+''' Other have no counterpart there. The enum is not marked Flags.
 ''' </summary>
 Public Enum MyEventLogEntryType
     None = 0
@@ -34,6 +34,11 @@ Public Enum MyEventLogEntryType
     ''' A security audit failure event. For example, a failed attempt to open a file would be a failure audit event about security.
     ''' </summary>
     FailureAudit = &H10
+
+    ''' <summary>
+    ''' An entry of another kind, for example the start and the exit of a program.
+    ''' </summary>
+    Other = &H20
 
 End Enum
 End Namespace
