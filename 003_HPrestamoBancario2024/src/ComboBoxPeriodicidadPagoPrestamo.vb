@@ -18,6 +18,18 @@ Public Class ComboBoxPeriodicidadPagoPrestamo
         IsEditable = False
     End Sub
 
+    ''' <summary>
+    ''' Propiedad de dependencia, para que la vista pueda enlazar ZValorToCampoEnumerado (Binding)
+    ''' </summary>
+    Public Shared ReadOnly ZValorToCampoEnumeradoProperty As DependencyProperty =
+        DependencyProperty.Register(NameOf(ZValorToCampoEnumerado), GetType(PeriodicidadPagoPrestamoEnum), GetType(ComboBoxPeriodicidadPagoPrestamo),
+                                    New PropertyMetadata(AddressOf ZValorToCampoEnumeradoCambiado))
+
+    ''' <summary>El valor que llega por el enlace se muestra seleccionado en el combo</summary>
+    Private Shared Sub ZValorToCampoEnumeradoCambiado(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        CType(d, ComboBoxPeriodicidadPagoPrestamo).SelectedItem = e.NewValue.ToString
+    End Sub
+
     Public Property ZValorToCampoEnumerado As PeriodicidadPagoPrestamoEnum
         Get
             Dim cadena As String = Me.SelectedItem
@@ -34,7 +46,7 @@ Public Class ComboBoxPeriodicidadPagoPrestamo
             End If
         End Get
         Set(value As PeriodicidadPagoPrestamoEnum)
-
+            SetValue(ZValorToCampoEnumeradoProperty, value)
             Dim item As String = value.ToString
             SelectedItem = item
         End Set

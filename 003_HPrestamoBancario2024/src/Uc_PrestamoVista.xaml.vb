@@ -60,7 +60,7 @@ Public Class Uc_PrestamoVista
 
 #Region "Evento del ComboBox"
 
-    Private Sub MyComboBoxFormaDeHacerLosPagos_SelectionChanged(sender As Object, e As Controls.SelectionChangedEventArgs)
+    Private Sub MyComboBoxFormaDeHacerLosPagos_SelectionChanged(sender As Object, e As Controls.SelectionChangedEventArgs) Handles MyComboBoxFormaDeHacerLosPagos.SelectionChanged
 
         If campoObjEnlazado Is Nothing Then
             EnlazarDatosPrestamoVO()
@@ -182,6 +182,12 @@ Public Class Uc_PrestamoVista
 
 
 #Region "Boton RESET"
+
+    'RCCommand "BotonReset": siempre disponible; el trabajo lo hace ButtonReset_Click
+    Private Sub RCBotonResetCmd_CanExecute(sender As Object, e As Input.CanExecuteRoutedEventArgs)
+        e.CanExecute = True
+        e.Handled = True
+    End Sub
 
     Private Sub ButtonReset_Click(sender As Object, e As RoutedEventArgs)
         Me.AccionReset()
@@ -334,8 +340,8 @@ Public Class Uc_PrestamoVista
     ''' </summary>
     Public Sub AccionDatosEjemplo()
 
-        ' Does nothing until the VO has been found.
-        If campoObjEnlazado IsNot Nothing Then
+        ' Looks the VO up if it has not been found yet (from the constructor); does nothing without it.
+        If Me.GetObjetoDatosPrestamoVOEnlazado IsNot Nothing Then
 
             Me.campoObjEnlazado.Reset()
 
