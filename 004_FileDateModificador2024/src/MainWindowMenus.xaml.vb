@@ -137,7 +137,7 @@ Partial Public Class MainWindowMenus
 
             ' The failure is logged before being rethrown, so the log entry exists even if the
             ' wrapped exception is caught higher up.
-            Using log As ILogAplicacion = New LogAplicacion2020(System.Reflection.MethodBase.GetCurrentMethod().Module.Name)
+            Using log As ILogSencillo2020 = New LogAplicacion2020(System.Reflection.MethodBase.GetCurrentMethod().Module.Name)
                 log.WriteEntryError(s, $"{NameOf(MainWindowMenus)}.xaml.vb")
 
             End Using
@@ -458,7 +458,7 @@ Partial Public Class MainWindowMenus
 
     Private Sub MenuMusicaKamakawiwo_Click(sender As Object, e As RoutedEventArgs)
         Try
-            System.Diagnostics.Process.Start("https://www.youtube.com/watch?v=V1bFr2SWP1I")
+            System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo("https://www.youtube.com/watch?v=V1bFr2SWP1I") With {.UseShellExecute = True})
         Catch ex As Exception
             ' Error 
 
@@ -468,7 +468,7 @@ Partial Public Class MainWindowMenus
 
     Private Sub MenuMusicaEricClapton_Click(sender As Object, e As RoutedEventArgs)
         Try
-            System.Diagnostics.Process.Start("https://www.youtube.com/watch?v=zWI4-uLCosU")
+            System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo("https://www.youtube.com/watch?v=zWI4-uLCosU") With {.UseShellExecute = True})
         Catch ex As Exception
             ' Error 
         End Try
@@ -476,7 +476,7 @@ Partial Public Class MainWindowMenus
 
     Private Sub MenuMusicaCatStevensFatherAndSon_Click(sender As Object, e As RoutedEventArgs)
         Try
-            System.Diagnostics.Process.Start("https://www.youtube.com/watch?v=4vHyzGslkWM")
+            System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo("https://www.youtube.com/watch?v=4vHyzGslkWM") With {.UseShellExecute = True})
         Catch ex As Exception
             ' Error 
         End Try
@@ -484,7 +484,7 @@ Partial Public Class MainWindowMenus
 
     Private Sub MenuMusicaAdele_Click(sender As Object, e As RoutedEventArgs)
         Try
-            System.Diagnostics.Process.Start("https://www.youtube.com/watch?v=fh3gQsNXMQU")
+            System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo("https://www.youtube.com/watch?v=fh3gQsNXMQU") With {.UseShellExecute = True})
         Catch ex As Exception
             ' Error 
         End Try

@@ -14,12 +14,11 @@ Partial Public Class Uc_FileDateModified
         Me.InitializeComponent()
 
         ' Agregue cualquier inicialización después de la llamada a InitializeComponent().
-        Me.DataContext = New MainViewModel
-
-        ' This is the MainViewModel declared in the XAML resources, not the DataContext
-        ' instance created above. Reset and ResultadoValidacion act on this one. FindResource
+        ' The MainViewModel declared in the XAML resources is also the DataContext, so the
+        ' bindings, Reset and ResultadoValidacion all act on one instance. FindResource
         ' throws if the key is missing.
         Me._accesoALaVista = CType(Me.FindResource("MainViewModelKey"), MainViewModel)
+        Me.DataContext = Me._accesoALaVista
 
     End Sub
 
@@ -84,6 +83,18 @@ Partial Public Class Uc_FileDateModified
         ' Marking the command handled stops ApplicationCommands.Close from routing further up
         ' to any other Close binding.
         e.Handled = True
+    End Sub
+
+    Private Sub ButtonClear_Click(sender As Object, e As RoutedEventArgs)
+        Me._accesoALaVista.Reset()
+    End Sub
+
+    Private Sub ButtonAhora_Click(sender As Object, e As RoutedEventArgs)
+        Me._accesoALaVista.Ahora()
+    End Sub
+
+    Private Sub ButtonActualizar_Click(sender As Object, e As RoutedEventArgs)
+        Me._accesoALaVista.Actualizar()
     End Sub
 
     Private Sub BotonCancelarCommandBinding_CanExecute(ByVal sender As Object, ByVal e As CanExecuteRoutedEventArgs)
