@@ -310,9 +310,9 @@ Public Class FileSaveTxtGalvarel2024
     ''' https://stackoverflow.com/questions/39061534/async-sub-vs-async-function-vs-task-vs-function
     ''' </remarks>
     Public Sub ExecuteTrabajo()
-        Dim task = New Threading.Tasks.Task(Async Sub()
+        Dim task = New Threading.Tasks.Task(Sub()
                                 ' even '() =>' lambda executes all calls in async manner, now. 
-                                Await Me.ExecuteSaveFileAsync(ValorEntradaNombreFicheroFI, ValorEntradaTextoQueSeGraba, Codificacion)
+                                Me.ExecuteSaveFileAsync(ValorEntradaNombreFicheroFI, ValorEntradaTextoQueSeGraba, Codificacion).GetAwaiter().GetResult()
                                 ' causing lambda to run all code in async manner
                                 ' since this lambda is given to Task => we have task which runs all this async stuff
                             End Sub)

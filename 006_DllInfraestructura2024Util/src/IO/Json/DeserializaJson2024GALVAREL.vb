@@ -126,9 +126,9 @@ Namespace IO.Json
         ''' una forma directa de crear el contructo 
         ''' </summary>
         ''' <returns></returns>
-        Public Shared Function CreateNew() As SerializaJson2024GALVAREL
+        Public Shared Function CreateNew() As DeserializaJson2024GALVAREL
 
-            Return New SerializaJson2024GALVAREL
+            Return New DeserializaJson2024GALVAREL
 
         End Function
 
