@@ -293,7 +293,7 @@ EventManager.RegisterRoutedEvent("ZBotonCancelarPulsado",
             Return
         End If
 
-        If objComprobadorCopiaDirectorios.SalidaInformeLogErroresEnCopiaFicheros Is Nothing Then
+        If objComprobadorCopiaDirectorios.SalidaInformeProcesoComprobacion Is Nothing Then
             Media.SystemSounds.Asterisk.Play()
             Return
         End If

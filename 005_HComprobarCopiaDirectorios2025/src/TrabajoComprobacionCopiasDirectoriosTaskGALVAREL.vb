@@ -232,7 +232,7 @@ Public Class TrabajoComprobacionCopiasDirectoriosTaskGALVAREL
             Dim miBuscadorDirectoriosOrigen As New BuscarDirectoriosGalvarelTask(paramOpcionesDeBusqueda,
                                                                      Me.EntradaDirectorioOrigen,
                                                                      Me.InformeProgreso, Me.TokenCancelacion)
-            miBuscadorDirectoriosOrigen.Execute()
+            miBuscadorDirectoriosOrigen.ExecuteTrabajo()
             Dim cuantosDirectoriosOrigen = miBuscadorDirectoriosOrigen.ColeccionDirectoriosObservableDI.Count
             '-----------
             '   Leemos los ficheros 
@@ -251,7 +251,7 @@ Public Class TrabajoComprobacionCopiasDirectoriosTaskGALVAREL
             Dim miBuscadorDirectoriosDestino As New BuscarDirectoriosGalvarelTask(paramOpcionesDeBusqueda,
                                                       Me.EntradaDirectorioDestino,
                                                       Me.InformeProgreso, Me.TokenCancelacion)
-            miBuscadorDirectoriosDestino.Execute()
+            miBuscadorDirectoriosDestino.ExecuteTrabajo()
             Dim cuantosDirectoriosDestino = miBuscadorDirectoriosDestino.ColeccionDirectoriosObservableDI.Count
             ' -------------------
             '   Leemos los ficheros 

@@ -1,0 +1,34 @@
+Imports Xunit
+Imports H_ComprobarCopiaDirectorios2025
+
+''' <summary>
+''' Part 005. The comparison itself runs through 007's search tasks, which rest on WPF's
+''' ValidationResult and cannot load on Linux; only the two reports of ClasesParaLogs.vb are tested.
+''' </summary>
+Public Class Part005Tests
+
+    <Fact>
+    Public Sub LosDosInformes_LlevanSuEncabezadoYSusEntradas()
+        Using informeTodo = InformeLogCopiaDirectorios.CreateNew(),
+              informeErrores = InformeLogErroresEnCopiaDirectorios.CreateNew()
+
+            informeTodo.WriteEntrySuccessAudit("Copiado OK - Fichero [a.txt]")
+            informeTodo.WriteEntryFailureAudit("Fichero [b.txt] no copiado")
+            informeErrores.WriteEntryFailureAudit("Fichero [b.txt] no copiado")
+
+            Dim textoTodo As String = informeTodo.ToString()
+            Dim textoErrores As String = informeErrores.ToString()
+
+            Assert.Contains("Este informe muestra TODOS los eventos", textoTodo)
+            Assert.Contains("Copiado OK - Fichero [a.txt]", textoTodo)
+            Assert.Contains("Fichero [b.txt] no copiado", textoTodo)
+            ' The header comes before the entries.
+            Assert.True(textoTodo.IndexOf("TODOS los eventos") < textoTodo.IndexOf("Copiado OK"))
+
+            Assert.Contains("Se muestran ÚNICAMENTE los errores", textoErrores)
+            Assert.Contains("Fichero [b.txt] no copiado", textoErrores)
+            Assert.DoesNotContain("Copiado OK", textoErrores)
+        End Using
+    End Sub
+
+End Class
