@@ -428,7 +428,7 @@ Public Class UC_OpenFolder2024
     End Sub
 
     Private Sub AccionMenuArchivoOpen()
-        Dim form As New UC_OpenFolder2024Dialog
+        Dim form As New WindowOpenFolderDialog
 
         ' The dialog starts from the current text. An empty box leaves the dialog at its own
         ' starting path.
@@ -538,6 +538,82 @@ Public Class UC_OpenFolder2024
     End Sub
 
 #End Region 'Fichero - String
+
+#Region "Propiedades que pone el XAML de quien usa el control"
+
+    Private campoPathPredefinido As String = String.Empty
+
+    ''' <summary>
+    ''' Directorio con el que empieza el control: se escribe en ZText.
+    ''' </summary>
+    Public Property PathPredefinido As String
+        Get
+            Return campoPathPredefinido
+        End Get
+        Set(value As String)
+            campoPathPredefinido = value
+            Me.ZText = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Si el TextBox del directorio empieza en sólo lectura.
+    ''' </summary>
+    Public Property InicializarSoloLectura As Boolean
+        Get
+            Return Me.TextBoxDirectorio.IsReadOnly
+        End Get
+        Set(value As Boolean)
+            Me.TextBoxDirectorio.IsReadOnly = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Título que se muestra encima del directorio; sin título no se muestra.
+    ''' </summary>
+    Public Property ZTitulo As String
+        Get
+            Return Me.TextBlockTitulo.Text
+        End Get
+        Set(value As String)
+            Me.TextBlockTitulo.Text = value
+            Me.TextBlockTitulo.Visibility = If(String.IsNullOrEmpty(value), Visibility.Collapsed, Visibility.Visible)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Color de fondo del control (DependencyProperty para poder usar DynamicResource).
+    ''' </summary>
+    Public Property ZColorFondo As Brush
+        Get
+            Return CType(GetValue(ZColorFondoProperty), Brush)
+        End Get
+        Set(value As Brush)
+            SetValue(ZColorFondoProperty, value)
+        End Set
+    End Property
+
+    Public Shared ReadOnly ZColorFondoProperty As DependencyProperty =
+        DependencyProperty.Register("ZColorFondo", GetType(Brush), GetType(UC_OpenFolder2024),
+        New PropertyMetadata(Nothing, Sub(target, e) DirectCast(target, UC_OpenFolder2024).Background = CType(e.NewValue, Brush)))
+
+    ''' <summary>
+    ''' Color del texto del control, el del título (DependencyProperty para poder usar DynamicResource).
+    ''' </summary>
+    Public Property ZColorForeGround As Brush
+        Get
+            Return CType(GetValue(ZColorForeGroundProperty), Brush)
+        End Get
+        Set(value As Brush)
+            SetValue(ZColorForeGroundProperty, value)
+        End Set
+    End Property
+
+    Public Shared ReadOnly ZColorForeGroundProperty As DependencyProperty =
+        DependencyProperty.Register("ZColorForeGround", GetType(Brush), GetType(UC_OpenFolder2024),
+        New PropertyMetadata(Nothing, Sub(target, e) DirectCast(target, UC_OpenFolder2024).Foreground = CType(e.NewValue, Brush)))
+
+#End Region
 
 #End Region
 

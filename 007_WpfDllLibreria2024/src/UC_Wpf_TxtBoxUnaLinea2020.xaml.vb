@@ -222,6 +222,35 @@ Partial Public Class Uc_Wpf_TxtBoxUnaLinea2020 : Inherits System.Windows.Control
         End If
     End Sub
 
+    ''' <summary>
+    ''' Título que se muestra encima de la caja de texto; sin título no se muestra.
+    ''' </summary>
+    Public Property ZTitulo As String
+        Get
+            Return Me.TextBlockTitulo.Text
+        End Get
+        Set(value As String)
+            Me.TextBlockTitulo.Text = value
+            Me.TextBlockTitulo.Visibility = If(String.IsNullOrEmpty(value), Visibility.Collapsed, Visibility.Visible)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Color de fondo de la caja de texto, el de ZBackground (DependencyProperty para poder usar DynamicResource).
+    ''' </summary>
+    Public Property ZColorFondo As Brush
+        Get
+            Return CType(GetValue(ZColorFondoProperty), Brush)
+        End Get
+        Set(value As Brush)
+            SetValue(ZColorFondoProperty, value)
+        End Set
+    End Property
+
+    Public Shared ReadOnly ZColorFondoProperty As DependencyProperty =
+        DependencyProperty.Register("ZColorFondo", GetType(Brush), GetType(Uc_Wpf_TxtBoxUnaLinea2020),
+        New PropertyMetadata(Nothing, Sub(target, e) DirectCast(target, Uc_Wpf_TxtBoxUnaLinea2020).ZBackground = CType(e.NewValue, Brush)))
+
     Private Sub MenuEdicionDeleteCmd_Executed(sender As Object, e As ExecutedRoutedEventArgs)
         ' The Delete command, bound to the X button, is carried out by the inner box.
         Me.ControlLocalTextBox.ZMenuEdicion07EliminarExecute()

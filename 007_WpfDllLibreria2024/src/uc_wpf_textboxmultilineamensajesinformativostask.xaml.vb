@@ -165,6 +165,60 @@ Public Class Uc_Wpf_TextBoxMultilineaMensajesInformativosTask
         End Set
     End Property
 
+    ''' <summary>
+    ''' Título que se muestra encima de los mensajes; sin título no se muestra.
+    ''' </summary>
+    Public Property ZTitulo As String
+        Get
+            Return Me.TextBlockTitulo.Text
+        End Get
+        Set(value As String)
+            Me.TextBlockTitulo.Text = value
+            Me.TextBlockTitulo.Visibility = If(String.IsNullOrEmpty(value), Visibility.Collapsed, Visibility.Visible)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Color de fondo, el de ZBackground.
+    ''' </summary>
+    Public Property ZColorFondo As Media.Brush
+        Get
+            Return Me.ZBackground
+        End Get
+        Set(value As Media.Brush)
+            Me.ZBackground = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Color del texto de los mensajes.
+    ''' </summary>
+    Public Property ZColorForeGround As Media.Brush
+        Get
+            Return ControlTextBoxMultilinea.ZForeground
+        End Get
+        Set(value As Media.Brush)
+            ControlTextBoxMultilinea.ZForeground = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Con True se muestra en la esquina inferior derecha de los mensajes un asa para cambiar el tamaño del control con el ratón.
+    ''' </summary>
+    Public Property RedimensionableConRaton As Boolean
+        Get
+            Return Me.ThumbRedimensionar.Visibility = Visibility.Visible
+        End Get
+        Set(value As Boolean)
+            Me.ThumbRedimensionar.Visibility = If(value, Visibility.Visible, Visibility.Collapsed)
+        End Set
+    End Property
+
+    Private Sub ThumbRedimensionar_DragDelta(sender As Object, e As System.Windows.Controls.Primitives.DragDeltaEventArgs)
+        Me.Width = Math.Max(Me.MinWidth, Me.ActualWidth + e.HorizontalChange)
+        Me.Height = Math.Max(Me.MinHeight, Me.ActualHeight + e.VerticalChange)
+    End Sub
+
     Public Sub ZTextoInformesAppendLine(paramTextoQueSeAñade As String)
         ControlTextBoxMultilinea.ZWriteLine(paramTextoQueSeAñade)
     End Sub
