@@ -29,7 +29,7 @@ Public Class LecturaRecursivaFicherosTaskGALVAREL
         'Defino los valores por defecto
         Me.DirectorioInicialDeBusquedaDI = Nothing
         Me.PermitirBusquedasRecursivasEnSubdirectorios = True 'Por defecto busca recursivamente
-        Me.campoObservableCollectionFicherosEncontradosFI = New ObservableCollection(Of IO.FileInfo)
+        Me.campoObservableCollectionFicherosEncontradosFI = New ObservableCollection(Of System.IO.FileInfo)
 
         'Control del Task
         MyBase.Progress = Nothing
@@ -55,7 +55,7 @@ Public Class LecturaRecursivaFicherosTaskGALVAREL
     ''' Progress and token keep their defaults here, so this instance reports no progress and cannot
     ''' be cancelled.
     ''' </summary>
-    Public Shared Function Create(paramDirectorioInicialDeBusquedaDI As IO.DirectoryInfo, paramPermitirBusquedasRecursivasEnSubdirectorios As Boolean) As LecturaRecursivaFicherosTaskGALVAREL
+    Public Shared Function Create(paramDirectorioInicialDeBusquedaDI As System.IO.DirectoryInfo, paramPermitirBusquedasRecursivasEnSubdirectorios As Boolean) As LecturaRecursivaFicherosTaskGALVAREL
         Dim NewFicheros As New LecturaRecursivaFicherosTaskGALVAREL With {
             .DirectorioInicialDeBusquedaDI = paramDirectorioInicialDeBusquedaDI,
             .PermitirBusquedasRecursivasEnSubdirectorios = paramPermitirBusquedasRecursivasEnSubdirectorios
@@ -66,14 +66,14 @@ Public Class LecturaRecursivaFicherosTaskGALVAREL
     ''' <summary>
     ''' Sin barra de progreso, y sin cancelación
     ''' </summary>
-    Public Sub New(paramDirectorioInicialDeBusquedaDI As IO.DirectoryInfo,
+    Public Sub New(paramDirectorioInicialDeBusquedaDI As System.IO.DirectoryInfo,
                    paramPermitirBusquedasRecursivasEnSubdirectorios As Boolean)
         ' Passing Nothing for the token gives the default token, which never cancels.
         Me.New(paramDirectorioInicialDeBusquedaDI, paramPermitirBusquedasRecursivasEnSubdirectorios, Nothing, Nothing)
 
     End Sub
 
-    Public Sub New(paramDirectorioInicialDeBusquedaDI As IO.DirectoryInfo,
+    Public Sub New(paramDirectorioInicialDeBusquedaDI As System.IO.DirectoryInfo,
                    paramPermitirBusquedasRecursivasEnSubdirectorios As Boolean,
                    paramProgress As IProgress(Of PorcentajeRealizadoEventArgs),
                    paramTokenCancelacion As CancellationToken)
@@ -90,17 +90,17 @@ Public Class LecturaRecursivaFicherosTaskGALVAREL
 
 #End Region
 
-    Public Property DirectorioInicialDeBusquedaDI As IO.DirectoryInfo
+    Public Property DirectorioInicialDeBusquedaDI As System.IO.DirectoryInfo
     Public Property PermitirBusquedasRecursivasEnSubdirectorios As Boolean
-    Protected campoObservableCollectionFicherosEncontradosFI As ObservableCollection(Of IO.FileInfo)
+    Protected campoObservableCollectionFicherosEncontradosFI As ObservableCollection(Of System.IO.FileInfo)
 
     ''' <summary>
     ''' This returns the live instance, not a copy, so callers see later runs fill it. After Dispose
     ''' it returns Nothing.
     ''' </summary>
-    Public ReadOnly Property ColeccionFicherosObservableFI As ObservableCollection(Of IO.FileInfo)
+    Public ReadOnly Property ColeccionFicherosObservableFI As ObservableCollection(Of System.IO.FileInfo)
         Get
-            Dim laListaObserverCollection As ObservableCollection(Of IO.FileInfo)
+            Dim laListaObserverCollection As ObservableCollection(Of System.IO.FileInfo)
             laListaObserverCollection = campoObservableCollectionFicherosEncontradosFI
             Return laListaObserverCollection
         End Get
@@ -110,13 +110,13 @@ Public Class LecturaRecursivaFicherosTaskGALVAREL
     ''' Devuelve una Lista Normal con las Ficheros Encontrados
     ''' Hay que tener en cuenta que el proceso de creación de la lista puede ser costoso
     ''' </summary>
-    Public ReadOnly Property ListaFicherosOfFileInfo As List(Of IO.FileInfo)
+    Public ReadOnly Property ListaFicherosOfFileInfo As List(Of System.IO.FileInfo)
         Get
             ' A new list is built on every read. It is a snapshot, and changing it does not touch
             ' the observable collection.
-            Dim laListaFicheros As List(Of IO.FileInfo)
-            laListaFicheros = New List(Of IO.FileInfo)
-            For Each elemento As IO.FileInfo In campoObservableCollectionFicherosEncontradosFI
+            Dim laListaFicheros As List(Of System.IO.FileInfo)
+            laListaFicheros = New List(Of System.IO.FileInfo)
+            For Each elemento As System.IO.FileInfo In campoObservableCollectionFicherosEncontradosFI
                 laListaFicheros.Add(elemento)
             Next
 
@@ -134,7 +134,7 @@ Public Class LecturaRecursivaFicherosTaskGALVAREL
         ' rethrown. If the inner search throws, Clear has not run yet, so the collection still
         ' holds the previous run's files.
         Try
-            Using objBuscaFiles As New BuscarFicherosGalvarelTask(Me.DirectorioInicialDeBusquedaDI)
+            Using objBuscaFiles As New BuscarFicherosGalvarelTask(OpcionesDeBusquedaVO.CreateNew, Me.DirectorioInicialDeBusquedaDI)
 
                 objBuscaFiles.OpcionesDeBusqueda.PermitirBusquedasRecursivasEnSubdirectorios = Me.PermitirBusquedasRecursivasEnSubdirectorios
 
@@ -148,7 +148,7 @@ Public Class LecturaRecursivaFicherosTaskGALVAREL
                 ' Dispose sets this field to Nothing, so a run after Dispose recreates the
                 ' collection instead of failing on Clear.
                 If Me.campoObservableCollectionFicherosEncontradosFI Is Nothing Then
-                    Me.campoObservableCollectionFicherosEncontradosFI = New ObservableCollection(Of IO.FileInfo)
+                    Me.campoObservableCollectionFicherosEncontradosFI = New ObservableCollection(Of System.IO.FileInfo)
                 End If
                 ' The existing instance is cleared and refilled rather than replaced, so anything
                 ' bound to ColeccionFicherosObservableFI keeps seeing the same collection. Each
@@ -157,12 +157,12 @@ Public Class LecturaRecursivaFicherosTaskGALVAREL
 
                 ' The copy must stay inside the Using block, because the inner search is disposed
                 ' when the block ends.
-                For Each laSubCarpeta As IO.FileInfo In objBuscaFiles.ColeccionFicherosObservableFI
+                For Each laSubCarpeta As System.IO.FileInfo In objBuscaFiles.ColeccionFicherosObservableFI
                     Me.campoObservableCollectionFicherosEncontradosFI.Add(laSubCarpeta)
                 Next
 
                 Dim msgTodoCorrecto As String
-                Using sr As New IO.StringWriter
+                Using sr As New System.IO.StringWriter
                     sr.WriteLine()
                     sr.WriteLine("Clase [{0}] ", "Lectura Recursiva Ficheros Task GALVAREL")
 
@@ -282,7 +282,7 @@ Public Class LecturaRecursivaFicherosTaskGALVAREL
     ''' When validation fails, the message is logged, shown in a text window and then thrown as
     ''' ArgumentException. The search never starts.
     ''' </summary>
-    Public Sub ExecuteTrabajo() Implements ICommandSencilla.Execute
+    Public Sub ExecuteTrabajo() Implements ICommandSencilla.ExecuteTrabajo
         If Not CanExecute() Then
             AuxDisparararErrorExecute()
         Else

@@ -353,6 +353,25 @@ Public Class MyTextBox
         End Set
     End Property
 
+    ''' <summary>
+    ''' El ToolTip del control.
+    ''' </summary>
+    Public Property ZToolTip As Object
+        Get
+            Return Me.ToolTip
+        End Get
+        Set(value As Object)
+            Me.ToolTip = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Opciones que ponen los XAML de Uc_Wpf_TxtBoxMultiLinea2018/2019; el control sólo las guarda.
+    ''' </summary>
+    Public Property ZIsTraceable As Boolean
+    Public Property ZVerbose As Boolean
+    Public Property ZStringFileBackup As String
+
 #End Region 'Implementacion - DependencyProperty
 
 #Region "Implementacion Interface - IMyTextBox"
@@ -512,7 +531,7 @@ Public Class MyTextBox
         Me.MenuArchivo01Nuevo.InputGestureText = "Ctrl+U"
         Me.MenuArchivo01Nuevo.Visibility = Visibility.Visible
         Me.MenuArchivo01Nuevo.Icon = IconosMenuArchivo.IconoArchivoNuevo
-        Me.MenuArchivo01Nuevo.Command = ApplicationCommands.New
+        Me.MenuArchivo01Nuevo.Command = ApplicationCommands.[New]
         Me.MenuArchivo.Items.Add(Me.MenuArchivo01Nuevo)
 
         Me.MenuArchivo02Open.Name = "MenuArchivoOpen"
@@ -1006,7 +1025,7 @@ Public Class MyTextBox
 #Region "Interface - IMyTextBox"
 
 #Region "MenuEdicionBuscar"
-    Private WithEvents ObjVentanaBuscar As Dll_Infraestructura2024.WindowMenuEdicionBuscarDialog
+    Private WithEvents ObjVentanaBuscar As Dll_Infraestructura2024.Util.WindowMenuEdicionBuscarDialog
 
     Private Sub ObjVentanaBuscar_ZButtonBuscarSiguientePulsado(sender As Object, e As EventArgs) Handles ObjVentanaBuscar.ZButtonBuscarSiguientePulsado
         Me.ZMenuEdicion10BuscarSiguienteExecute()
@@ -1035,7 +1054,7 @@ Public Class MyTextBox
         ' The dialog is created once and reused while open. Cancel closes it and clears the field,
         ' so the next Find creates and seeds a new one.
         If Me.ObjVentanaBuscar Is Nothing Then
-            Me.ObjVentanaBuscar = New WindowMenuEdicionBuscarDialog
+            Me.ObjVentanaBuscar = New Dll_Infraestructura2024.Util.WindowMenuEdicionBuscarDialog
 
             ' The first dialog is seeded with the current selection, which is also remembered.
             ' Later dialogs are preloaded with the last word searched.
@@ -1088,7 +1107,7 @@ Public Class MyTextBox
     Private campoPosicionInicioPalabra As Integer
     Private campoCoincidirMayusculasYMinusculas As Boolean? = Nothing
     Private campoComparacionTipo As StringComparison
-    Private campoDireccionDeBusqueda As WindowMenuEdicionBuscarDialog.DireccionDeBusquedaEnum
+    Private campoDireccionDeBusqueda As Dll_Infraestructura2024.Util.WindowMenuEdicionBuscarDialog.DireccionDeBusquedaEnum
 
     Public Sub ZMenuEdicion10BuscarSiguienteExecute()
         If Me.ObjVentanaBuscar Is Nothing Then
@@ -1116,10 +1135,10 @@ Public Class MyTextBox
         Me.campoDireccionDeBusqueda = Me.ObjVentanaBuscar.ZDireccionDeBusqueda
 
         ' The dialog's direction wins over the menu entry that was used. This method hands off to
-        ' the backward search only for HaciaAtras, and the backward search hands off only for
-        ' HaciaDelante, so the two never call each other in a loop.
+        ' the backward search only for Arriba, and the backward search hands off only for
+        ' Abajo, so the two never call each other in a loop.
         Select Case Me.campoDireccionDeBusqueda
-            Case WindowMenuEdicionBuscarDialog.DireccionDeBusquedaEnum.HaciaAtras
+            Case Dll_Infraestructura2024.Util.WindowMenuEdicionBuscarDialog.DireccionDeBusquedaEnum.Arriba
                 Me.ZMenuEdicion11BuscarAnteriorExecute()
                 Return
 
@@ -1169,10 +1188,10 @@ Public Class MyTextBox
         End Select
 
         Me.campoDireccionDeBusqueda = Me.ObjVentanaBuscar.ZDireccionDeBusqueda
-        ' Any direction other than HaciaDelante, including a value not named here, searches
+        ' Any direction other than Abajo, including a value not named here, searches
         ' backwards.
         Select Case Me.campoDireccionDeBusqueda
-            Case WindowMenuEdicionBuscarDialog.DireccionDeBusquedaEnum.HaciaDelante
+            Case Dll_Infraestructura2024.Util.WindowMenuEdicionBuscarDialog.DireccionDeBusquedaEnum.Abajo
                 Me.ZMenuEdicion10BuscarSiguienteExecute()
                 Return
 

@@ -435,7 +435,7 @@ Public Class Uc_Wpf_TxtBoxMultiLinea2020
     End Sub
 
     Private Sub EdicionFontDialogCommandBinding_Executed(sender As Object, e As ExecutedRoutedEventArgs)
-        Dim zDialogFuentes As New WindowFuentesDialog
+        Dim zDialogFuentes As New Dll_Infraestructura2024.Util.WindowFuentesDialog
         zDialogFuentes.ZFontFamily = Me.ControlLocalTextBox.FontFamily
         zDialogFuentes.ZFontSize = Me.ControlLocalTextBox.FontSize
         zDialogFuentes.ZFontStyle = Me.ControlLocalTextBox.FontStyle

@@ -650,7 +650,7 @@ Public Class Uc_Wpf_TxtBoxMultiLinea2021
     ''' when ShowDialog returns True; cancelling leaves the box and the file untouched.
     ''' </summary>
     Private Sub MenuVerModificarFuenteCmd_Executed(sender As Object, e As ExecutedRoutedEventArgs)
-        Dim ObjWindowFuentesDialog = New Dll_Infraestructura2024.WindowFuentesDialog
+        Dim ObjWindowFuentesDialog = New Dll_Infraestructura2024.Util.WindowFuentesDialog
         ObjWindowFuentesDialog.ZFontFamily = ControlLocalTextBox.FontFamily
         ObjWindowFuentesDialog.ZFontSize = ControlLocalTextBox.FontSize
         ObjWindowFuentesDialog.ZFontStyle = ControlLocalTextBox.FontStyle

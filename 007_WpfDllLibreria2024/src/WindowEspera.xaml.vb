@@ -111,7 +111,7 @@ Public Class WindowEspera : Inherits Window : Implements IDisposable
 
         ' Task.Run keeps the sleeping loop off the UI thread. The Await resumes on the UI thread,
         ' so Close is called from there.
-        Await Task.Run(Function() DoProcessing(informeProgreso, tokenCancellation))
+        Await System.Threading.Tasks.Task.Run(Function() DoProcessing(informeProgreso, tokenCancellation))
 
         Me.Close()
 

@@ -350,7 +350,7 @@ Public Class WindowMuestraMensaje
         Using myObject As New ReproducirSonidoHelp
             ' The help sound plays before the message box, which then blocks until the user closes
             ' it.
-            myObject.Execute()
+            myObject.ExecuteTrabajo()
         End Using
 
         'ponemos un mensaje con el texto

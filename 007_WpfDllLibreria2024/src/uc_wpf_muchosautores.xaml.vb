@@ -125,7 +125,7 @@ Public Class Uc_Wpf_MuchosAutores
                 pRetorno = MuchosAutoresVO.CreateNew
                 Dim indice As Integer = 0
                 For indice = 0 To Me.UcListBoxDatos.ZCount - 1
-                    pRetorno.Add(CType(Me.UcListBoxDatos.Item(indice), UnAutorVO))
+                    pRetorno.Add(CType(Me.UcListBoxDatos.ZItem(indice), UnAutorVO))
                 Next
 
             End If

@@ -204,7 +204,7 @@ Class WindowMostarEnNavegador
 
         'Añadiremos sonido con texto explicativo
         Using DatosBD As New ReproducirSonidoHelp()
-            Call DatosBD.Execute()
+            Call DatosBD.ExecuteTrabajo()
         End Using
 
         'Mensaje sencillo de ayuda para el usuario

@@ -715,7 +715,7 @@ Namespace Util.Ficheros.Busquedas
         ''' Devuelve una cadena indicando el estado en el que se encuentra esta instancia
         ''' </summary>
         ''' <remarks>Creado 20-octubre-2022</remarks>
-        Public Function ToInforme() As String Implements ICommandSencilla.ToInforme
+        Public Function ToInforme() As String
 
             Dim cadena As String
             Using sw As New StringWriter(CultureInfo.CurrentCulture)
