@@ -232,7 +232,7 @@ EventManager.RegisterRoutedEvent("ZBotonCancelarPulsado",
 
     Private Sub MenuEdicionCortar()
 
-        Media.SystemSounds.Beep.Play()
+        System.Media.SystemSounds.Beep.Play()
         ' Copiar also beeps, so cutting beeps twice before clearing.
         MenuEdicionCopiar()
         ZClear()
@@ -240,22 +240,22 @@ EventManager.RegisterRoutedEvent("ZBotonCancelarPulsado",
     End Sub
     Public Sub MenuEdicionCopiar()
 
-        Media.SystemSounds.Beep.Play()
+        System.Media.SystemSounds.Beep.Play()
 
     End Sub
     Private Sub MenuEdicionCopyAll()
 
-        Media.SystemSounds.Beep.Play()
+        System.Media.SystemSounds.Beep.Play()
 
     End Sub
     Private Sub MenuEdicionSelectAll()
 
-        Media.SystemSounds.Beep.Play()
+        System.Media.SystemSounds.Beep.Play()
 
     End Sub
     Public Sub MenuEdicionPaste()
 
-        Media.SystemSounds.Beep.Play()
+        System.Media.SystemSounds.Beep.Play()
 
     End Sub
 
@@ -281,7 +281,7 @@ EventManager.RegisterRoutedEvent("ZBotonCancelarPulsado",
 
     Public Sub AccionMenuArchivoNuevo()
 
-        Media.SystemSounds.Beep.Play()
+        System.Media.SystemSounds.Beep.Play()
         ZClear()
 
     End Sub
@@ -289,17 +289,17 @@ EventManager.RegisterRoutedEvent("ZBotonCancelarPulsado",
     Public Sub AccionMenuArchivoImprimirInforme()
 
         If objComprobadorCopiaDirectorios Is Nothing Then
-            Media.SystemSounds.Asterisk.Play()
+            System.Media.SystemSounds.Asterisk.Play()
             Return
         End If
 
         If objComprobadorCopiaDirectorios.SalidaInformeProcesoComprobacion Is Nothing Then
-            Media.SystemSounds.Asterisk.Play()
+            System.Media.SystemSounds.Asterisk.Play()
             Return
         End If
         Dim info As String = objComprobadorCopiaDirectorios.SalidaInformeProcesoComprobacion.ToString
         If String.IsNullOrWhiteSpace(info) Then
-            Media.SystemSounds.Asterisk.Play()
+            System.Media.SystemSounds.Asterisk.Play()
             Return
         End If
 
@@ -316,18 +316,18 @@ EventManager.RegisterRoutedEvent("ZBotonCancelarPulsado",
     Public Sub AccionMenuArchivoImprimirInformeErrores()
 
         If objComprobadorCopiaDirectorios Is Nothing Then
-            Media.SystemSounds.Asterisk.Play()
+            System.Media.SystemSounds.Asterisk.Play()
             Return
         End If
 
         If objComprobadorCopiaDirectorios.SalidaInformeLogErroresEnCopiaFicheros Is Nothing Then
-            Media.SystemSounds.Asterisk.Play()
+            System.Media.SystemSounds.Asterisk.Play()
             Return
         End If
 
         Dim info As String = objComprobadorCopiaDirectorios.SalidaInformeLogErroresEnCopiaFicheros.ToString
         If String.IsNullOrWhiteSpace(info) Then
-            Media.SystemSounds.Asterisk.Play()
+            System.Media.SystemSounds.Asterisk.Play()
             Return
         End If
 
@@ -346,7 +346,7 @@ EventManager.RegisterRoutedEvent("ZBotonCancelarPulsado",
 
     Public Sub ZAccionButtonEjecutar()
 
-        Media.SystemSounds.Beep.Play()
+        System.Media.SystemSounds.Beep.Play()
         ControlInformacionProceso.ZClear()
         ' This is an Async Sub, so it returns at its first Await. The event below is raised while
         ' the comparison is still running, not after it ends.

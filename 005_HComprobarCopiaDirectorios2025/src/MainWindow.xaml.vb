@@ -1,6 +1,6 @@
 Class MainWindow
 
-    Private Sub ControlCopiasDirectorios_ZBotonTerminarPulsado(sender As Object, e As RoutedEventArgs)
+    Private Sub ControlCopias_ZBotonTerminarPulsado(sender As Object, e As RoutedEventArgs) Handles ControlCopias.ZBotonTerminarPulsado
         Me.Close()
     End Sub
 
