@@ -204,7 +204,7 @@ Public Class BuscarColisionesDeNombresDirectoriosGalvarelTask
 
             Me.TaskStatus = Tasks.TaskStatus.Faulted
             Me.IsBusy = False
-            ResultadoValidacion = New ValidationResult(False, ex.Message)
+            SetResultadoValidacion = New ValidationResult(False, ex.Message)
 
         Finally
 
@@ -222,7 +222,7 @@ Public Class BuscarColisionesDeNombresDirectoriosGalvarelTask
             ContadorGlobal.Dispose()
 
 
-            ResultadoValidacion = ValidacionGlobal
+            SetResultadoValidacion = ValidacionGlobal
 
 
         End Try
@@ -267,7 +267,7 @@ Public Class BuscarColisionesDeNombresDirectoriosGalvarelTask
     Public Sub ExecuteTrabajo() Implements ICommandSencilla.ExecuteTrabajo
 
         If CanExecute() = False Then
-            ResultadoValidacion = New Controls.ValidationResult(False, "la coleccion tiene un error, o es NULL, o esta vacia (Empty)")
+            SetResultadoValidacion = New Controls.ValidationResult(False, "la coleccion tiene un error, o es NULL, o esta vacia (Empty)")
 
             AuxDisparararErrorExecute()
             Return

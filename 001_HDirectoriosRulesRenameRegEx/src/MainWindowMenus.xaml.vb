@@ -141,10 +141,10 @@ Partial Public Class MainWindowMenus
 
                 'MUY IMPORTANTE   ... Esto es muy confuso fijarse
                 '     Aqui se lee el estado de la ventana respecto de Maximized/Maximized/Normal
-                Me.WindowState = objIni.GetInt32(nombreSeccionIni, CADENA_WIN_WINDOW_STATE)
+                Me.WindowState = objIni.GetInt32(nombreSeccionIni, CADENA_WIN_WINDOW_STATE, WindowState.Normal)
 
                 ' Estado de la ventana verdadero visible  o no 
-                Me.Visibility = objIni.GetInt32(nombreSeccionIni, CADENA_WIN_WINDOW_VISIBILITY)
+                Me.Visibility = objIni.GetInt32(nombreSeccionIni, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible)
             End Using
 
         Catch ex As Exception

@@ -562,12 +562,12 @@ Public Class Uc_BuscarReemplazarNombresDirectorios
                 ColeccionDirectoriosOriginales = ColeccionDirectoriosOriginalesCO.CreateNew()
             End If
 
-            ' The path must exist; EnumerateDirectories throws on a missing directory.
+            ' A path that does not exist (for example one still being typed) loads nothing.
             Dim dirOriginal As DirectoryInfo = New DirectoryInfo(ControlOpenFolder.ZText)
 
             ' With no subfolders the previous contents stay in place, because Clear runs only in
             ' this branch.
-            If dirOriginal.EnumerateDirectories.Any Then
+            If dirOriginal.Exists AndAlso dirOriginal.EnumerateDirectories.Any Then
                 ColeccionDirectoriosOriginales.Clear()
                 For Each d As DirectoryInfo In dirOriginal.EnumerateDirectories
                     ColeccionDirectoriosOriginales.Add(d)

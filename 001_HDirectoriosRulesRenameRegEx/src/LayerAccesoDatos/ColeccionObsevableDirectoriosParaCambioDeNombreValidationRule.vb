@@ -440,7 +440,7 @@ Namespace LayerAccesoDatos
                                     Dim itemDos As UnItemColeccionDirectorios = MiColeccion(indiceDos)
 
                                     '' EN CASO que encontremos una incidencia, marcaremos ambos como que no se pueden tratar
-                                    If Object.Equals(itemUno.DirectorioViejoDI, itemDos.DirectorioViejoDI) Then
+                                    If Dll_Infraestructura2024.Util.Directorios.UtilDirectorios.Equals(itemUno.DirectorioViejoDI, itemDos.DirectorioViejoDI) Then
                                         Contadores.SumarUnoTotalRechazados()
                                         bool_OK = False
                                         itemUno.SemaforoPuedoCambiarElNombre = False
@@ -490,7 +490,7 @@ Namespace LayerAccesoDatos
                                 Dim itemDos As UnItemColeccionDirectorios = MiColeccion(indiceDos)
 
                                 '' EN CASO que encontremos una incidencia, marcaremos ambos como que no se pueden tratar
-                                If Object.Equals(itemUno.DirectorioViejoDI, itemDos.DirectorioViejoDI) Then
+                                If Dll_Infraestructura2024.Util.Directorios.UtilDirectorios.Equals(itemUno.DirectorioViejoDI, itemDos.DirectorioViejoDI) Then
                                     Contadores.SumarUnoTotalRechazados()
                                     bool_OK = False
                                     itemUno.SemaforoPuedoCambiarElNombre = False
@@ -552,7 +552,7 @@ Namespace LayerAccesoDatos
                                     Dim itemDos As UnItemColeccionDirectorios = MiColeccion(indiceDos)
 
                                     '' EN CASO que encontremos una incidencia, marcaremos ambos como que no se pueden tratar
-                                    If Object.Equals(itemUno.DirectorioNuevoDI, itemDos.DirectorioNuevoDI) Then
+                                    If Dll_Infraestructura2024.Util.Directorios.UtilDirectorios.Equals(itemUno.DirectorioNuevoDI, itemDos.DirectorioNuevoDI) Then
                                         Contadores.SumarUnoTotalRechazados()
                                         laColeccionDeProblemas.Add(String.Format("[D{0:00}] PROBLEMA: En la lista de directorios (nuevos) hay nombres duplicados", Contadores.GetValorTotalRechazados))
                                         laColeccionDeProblemas.Add(String.Format("[D{0:00}] [{1}]  DUPLICADO  [{2}]", Contadores.GetValorTotalRechazados, itemUno.DirectorioNuevoDI.FullName, itemDos.DirectorioNuevoDI.FullName))
@@ -597,7 +597,7 @@ Namespace LayerAccesoDatos
                                      Dim itemDos As UnItemColeccionDirectorios = MiColeccion(indiceDos)
 
                                      '' EN CASO que encontremos una incidencia, marcaremos ambos como que no se pueden tratar
-                                     If Object.Equals(itemUno.DirectorioNuevoDI, itemDos.DirectorioNuevoDI) Then
+                                     If Dll_Infraestructura2024.Util.Directorios.UtilDirectorios.Equals(itemUno.DirectorioNuevoDI, itemDos.DirectorioNuevoDI) Then
                                          Contadores.SumarUnoTotalRechazados()
                                          laColeccionDeProblemas.Add(String.Format("[D{0:00}] PROBLEMA: En la lista de directorios (nuevos) hay nombres duplicados", Contadores.GetValorTotalRechazados))
                                          laColeccionDeProblemas.Add(String.Format("[D{0:00}] [{1}]  DUPLICADO  [{2}]", Contadores.GetValorTotalRechazados, itemUno.DirectorioNuevoDI.FullName, itemDos.DirectorioNuevoDI.FullName))
@@ -661,7 +661,7 @@ Namespace LayerAccesoDatos
                                 Dim itemDos As UnItemColeccionDirectorios = MiColeccion(indiceDos)
 
                                 '' EN CASO que encontremos una incidencia, marcaremos ambos como que no se pueden tratar
-                                If Object.Equals(itemUno.DirectorioViejoDI, itemDos.DirectorioNuevoDI) Then
+                                If Dll_Infraestructura2024.Util.Directorios.UtilDirectorios.Equals(itemUno.DirectorioViejoDI, itemDos.DirectorioNuevoDI) Then
                                     Contadores.SumarUnoTotalRechazados()
                                     bool_OK = False
                                     itemUno.SemaforoPuedoCambiarElNombre = False
@@ -702,7 +702,7 @@ Namespace LayerAccesoDatos
                                  Dim itemDos As UnItemColeccionDirectorios = MiColeccion(indiceDos)
 
                                  '' EN CASO que encontremos una incidencia, marcaremos ambos como que no se pueden tratar
-                                 If Object.Equals(itemUno.DirectorioViejoDI, itemDos.DirectorioNuevoDI) Then
+                                 If Dll_Infraestructura2024.Util.Directorios.UtilDirectorios.Equals(itemUno.DirectorioViejoDI, itemDos.DirectorioNuevoDI) Then
                                      Contadores.SumarUnoTotalRechazados()
                                      bool_OK = False
                                      itemUno.SemaforoPuedoCambiarElNombre = False

@@ -388,7 +388,7 @@ Namespace LayerAccesoDatos
                                                                                Dim StringListDirectoriosFotos As New List(Of String)
 
                                                                                'Vamos a ver si el directorio original es un directorio existente.
-                                                                               Using objCSharpValidation As New Dll_Infraestructura2024.Util.Directorios.UnDirectoryInfoValidacionRule
+                                                                               Using objCSharpValidation As Dll_Infraestructura2024.Util.Directorios.UnDirectoryInfoValidacionRule = Dll_Infraestructura2024.Util.Directorios.UnDirectoryInfoValidacionRule.CreateNew()
                                                                                    ' These checks run inside a Task that is started and
                                                                                    ' then waited on, so they finish before Validate
                                                                                    ' goes on, and the calling thread stays blocked
@@ -406,7 +406,7 @@ Namespace LayerAccesoDatos
                                                                                    End If
                                                                                End Using
                                                                                'Vamos a ver si el directorio copia existe o no.
-                                                                               Using objCSharpValidation As New Dll_Infraestructura2024.Util.Directorios.UnDirectoryInfoValidacionRule
+                                                                               Using objCSharpValidation As Dll_Infraestructura2024.Util.Directorios.UnDirectoryInfoValidacionRule = Dll_Infraestructura2024.Util.Directorios.UnDirectoryInfoValidacionRule.CreateNew()
                                                                                    Me.ResultadoValidacion = objCSharpValidation.ValidateUnDirectoryInfo(memObjTrabajo.DirectorioNuevoDI, "Ruta Copia")
 
                                                                                    If Not Me.ResultadoValidacion.IsValid Then

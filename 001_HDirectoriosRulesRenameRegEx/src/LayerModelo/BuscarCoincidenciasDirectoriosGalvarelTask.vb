@@ -118,14 +118,14 @@ Namespace LayerModelo
             ' An empty or blank replacement is refused here and in the validation, so a pattern
             ' cannot be replaced by nothing to remove text.
             If String.IsNullOrWhiteSpace(ValorEntradaPatronRegExCadenaBuscada) Then
-                ResultadoValidacion =
+                SetResultadoValidacion =
                       New ValidationResult(False,
                                            "PROBLEMA: El valor de la cadena REGEX [Buscar] no se ha pasado a la clase")
                 Return
             End If
 
             If String.IsNullOrWhiteSpace(ValorEntradaPatronRegExReemplazarPor) Then
-                ResultadoValidacion =
+                SetResultadoValidacion =
                       New ValidationResult(False,
                                            "PROBLEMA: El valor de la cadena REGEX [Reemplazar Por] no se ha pasado a la clase")
                 Return
@@ -172,7 +172,7 @@ Namespace LayerModelo
         Friend Function Validate() As ValidationResult
             ' Stores the result in the base class as well as returning it, so ExecuteTrabajo can
             ' read the error text later.
-            ResultadoValidacion = FuncionValidadora()
+            SetResultadoValidacion = FuncionValidadora()
             Return ResultadoValidacion
         End Function
 
@@ -410,14 +410,14 @@ Namespace LayerModelo
             ' Same checks as BuscarCoincidencias. These return with ResultadoValidacion set, but
             ' TaskStatus and IsBusy are left unchanged.
             If String.IsNullOrWhiteSpace(ValorEntradaPatronRegExCadenaBuscada) Then
-                ResultadoValidacion =
+                SetResultadoValidacion =
                       New ValidationResult(False,
                                            "PROBLEMA: El valor de la cadena REGEX [Buscar] no se ha pasado a la clase")
                 Return
             End If
 
             If String.IsNullOrWhiteSpace(ValorEntradaPatronRegExReemplazarPor) Then
-                ResultadoValidacion =
+                SetResultadoValidacion =
                       New ValidationResult(False,
                                            "PROBLEMA: El valor de la cadena REGEX [Reemplazar Por] no se ha pasado a la clase")
                 Return
@@ -570,7 +570,7 @@ Namespace LayerModelo
                             ' of manually throwing the exception if IsCancellationRequested returns true.
                             TaskStatus = TaskStatus.Canceled
                             IsBusy = False
-                            ResultadoValidacion =
+                            SetResultadoValidacion =
                                   New ValidationResult(False,
                                                        "Tarea cancelada por el usuario")
                             ' Return inside the Try still runs Finally, so the log gets the
@@ -651,7 +651,7 @@ Namespace LayerModelo
                 ' stored as Faulted plus the message in ResultadoValidacion.
                 TaskStatus = TaskStatus.Faulted
                 IsBusy = False
-                ResultadoValidacion =
+                SetResultadoValidacion =
                       New ValidationResult(False,
                                            ex.Message)
             Finally

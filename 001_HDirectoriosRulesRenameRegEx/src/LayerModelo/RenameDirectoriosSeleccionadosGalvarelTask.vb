@@ -95,7 +95,7 @@ Namespace LayerModelo
                 logAplicacion.WriteEntryError(mensaje)
             End Using
 
-            Util.Lanzar.WpfLanzarNotepad.MostarTextoToNotePad(mensaje)
+            Lanzar.WpfLanzarNotepad.MostarTextoToNotePad(mensaje)
 
             Throw New ArgumentException(mensaje)
         End Sub
@@ -131,9 +131,9 @@ Namespace LayerModelo
 
             ' The report goes in the folder above the first item's old folder; the other items are
             ' not checked to share that parent.
-            Dim resultRutaSeparada = Util.Directorios.UtilDirectorios.RutaExtraerLaUltimaCarpeta(Me.ValorEntradaColeccionDirectoriosParaReemplazarNombre.Item(0).DirectorioViejoDI.FullName)
+            Dim resultRutaSeparada = Directorios.UtilDirectorios.RutaExtraerLaUltimaCarpeta(Me.ValorEntradaColeccionDirectoriosParaReemplazarNombre.Item(0).DirectorioViejoDI.FullName)
             Dim rutaSalida As String = resultRutaSeparada.RutaAntesDeLaUltimaCarpeta
-            rutaSalida = Util.Directorios.UtilDirectorios.RutaAñadirAlFinalElCaracterDirectorySeparatorChar(rutaSalida)
+            rutaSalida = Directorios.UtilDirectorios.RutaAñadirAlFinalElCaracterDirectorySeparatorChar(rutaSalida)
             Dim rutaNombreFicheroInforme = "InformeProceso_RenameDirectorios"
             Dim extensionfichero = "LandavelLog"
             ' With rutaSalida "C:\Fotos\", the report is
@@ -316,7 +316,7 @@ Namespace LayerModelo
                 Me.Log.Close()
                 ' The counters are disposed only after ToInforme has been written to the log.
                 MyDiccionarioContadores.Dispose()
-                Me.ResultadoValidacion = resultadoProceso
+                Me.SetResultadoValidacion = resultadoProceso
             End Try
 
             Return resultadoProceso

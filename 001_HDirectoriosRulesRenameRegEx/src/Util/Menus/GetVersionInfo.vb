@@ -100,10 +100,10 @@ Namespace Util.Menus
 
             ' A FechaCompilacionAttribute on the entry assembly overrides the file date and
             ' switches the prefix to "Compilada:".
-            If Attribute.IsDefined(EnsambladoActual, GetType(H_DirectoriosRulesRenameRegEx.Util.Menus.FechaCompilacionAttribute)) Then
-                Dim childAtt As Attribute = Attribute.GetCustomAttribute(EnsambladoActual, GetType(H_DirectoriosRulesRenameRegEx.Util.Menus.FechaCompilacionAttribute))
-                If childAtt IsNot Nothing And TypeOf childAtt Is H_DirectoriosRulesRenameRegEx.Util.Menus.FechaCompilacionAttribute Then
-                    Dim myChild = CType(childAtt, H_DirectoriosRulesRenameRegEx.Util.Menus.FechaCompilacionAttribute)
+            If Attribute.IsDefined(EnsambladoActual, GetType(H_DirectoriosRulesRenameRegEx.FechaCompilacionAttribute)) Then
+                Dim childAtt As Attribute = Attribute.GetCustomAttribute(EnsambladoActual, GetType(H_DirectoriosRulesRenameRegEx.FechaCompilacionAttribute))
+                If childAtt IsNot Nothing And TypeOf childAtt Is H_DirectoriosRulesRenameRegEx.FechaCompilacionAttribute Then
+                    Dim myChild = CType(childAtt, H_DirectoriosRulesRenameRegEx.FechaCompilacionAttribute)
                     DateLastCompile = myChild.FechaDeCompilacion
                     Me._FechaCompilacion = $"Compilada: {DateLastCompile.Year:0000}/{DateLastCompile.Month:00}/{DateLastCompile.Day:00} T {DateLastCompile.Hour:00}:{DateLastCompile.Minute:00} "
                 End If
