@@ -38,7 +38,7 @@ Public Class FotosComprobarEstandarNombresGalvarel
     ''' file or the file does not exist. A read error comes back as a short text ending in /Eof
     ''' instead of an exception.
     ''' </summary>
-    Public Function ValorSalidaTextoLogSencillo() As String Implements ICommandSencilla.ValorSalidaTextoLogSencillo
+    Public Function ValorSalidaTextoLogSencillo() As String
         Dim rstFuncion As String = String.Empty
 
         Try
@@ -621,8 +621,8 @@ Public Class FotosComprobarEstandarNombresGalvarel
     ''' Stores the result in ResultadoValidacion as well as returning it. HacerElTrabajo and
     ''' AuxDisparararErrorExecute read that stored value.
     ''' </summary>
-    Public Function Validate() As ValidationResult Implements ICommandSencilla.Validate
-        Me.ResultadoValidacion = Me.AuxFuncionValidadora
+    Public Function Validate() As ValidationResult
+        Me.SetResultadoValidacion = Me.AuxFuncionValidadora
 
         Return Me.ResultadoValidacion
     End Function
@@ -692,10 +692,10 @@ Public Class FotosComprobarEstandarNombresGalvarel
 #Region "ICommandSencilla"
 
 
-    Public Shadows Event CanExecuteChanged As EventHandler
+    Public Shadows Event CanExecuteChanged As EventHandler Implements ICommandSencilla.CanExecuteChanged
     Private campoCanExecuteAnterior As Boolean = True
 
-    Public Function CanExecute() As Boolean
+    Public Function CanExecute() As Boolean Implements ICommandSencilla.CanExecute
         'Indica si puede ser ejecutado el comando.
         Dim rstFuncion As Boolean
 

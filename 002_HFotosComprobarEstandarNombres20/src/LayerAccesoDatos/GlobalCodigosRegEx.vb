@@ -2,7 +2,9 @@ Imports System.ComponentModel
 Imports System.Windows
 
 Namespace LayerAccesoDatos
-Public NotInheritable Class GlobalCodigosRegEx
+Partial Public NotInheritable Class GlobalCodigosRegEx
+    Inherits Object
+    Implements IDisposable
 
 #Region "Patrones RegEx"
 
@@ -37,6 +39,59 @@ Public NotInheritable Class GlobalCodigosRegEx
 
     Public Sub New()
     End Sub
+
+#Region "Region Dispossable"
+
+    ''' <summary>
+    ''' Para saber si ya ha sido ejecutado el Dispose
+    ''' </summary>
+    Private m_IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed() As Boolean
+        Get
+            IsDisposed = Me.m_IsDisposed
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Indica si este recurso ha sido liberado
+    ''' </summary>
+    ''' <returns>En caso de haber sido liberado devuelve TRUE</returns>
+    Shadows ReadOnly Property Disposed As Boolean
+        Get
+            Return m_IsDisposed
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Libera la memoria de los recursos usados en la clase
+    ''' </summary>
+    Public Shadows Sub Dispose() Implements IDisposable.Dispose
+        ' Marks the instance as disposed. A second call does nothing, because Dispose(Boolean)
+        ' checks m_IsDisposed first.
+        Me.Dispose(True)
+        GC.SuppressFinalize(Me)
+    End Sub
+
+    ''' <summary>
+    ''' Libera la memoria de los recursos usados en la clase
+    ''' </summary>
+    ''' <param name="paramQuienMeLLama">
+    ''' Usar siempre TRUE, significa que el desarrador desde 
+    ''' el codigo de su aplicación
+    ''' </param>
+    Shadows Sub Dispose(paramQuienMeLLama As Boolean)
+
+        ' Keeps Dispose idempotent: the flag is set once and never cleared.
+        If Not Me.m_IsDisposed Then
+
+            If paramQuienMeLLama Then
+                'Libero todos mis objetos
+            End If
+            Me.m_IsDisposed = True
+        End If
+
+    End Sub
+#End Region
 
 End Class
 End Namespace
