@@ -126,9 +126,9 @@ Namespace IO.Json
         ''' una forma directa de crear el contructo 
         ''' </summary>
         ''' <returns></returns>
-        Public Shared Function CreateNew() As SerializaJson2024GALVAREL
+        Public Shared Function CreateNew() As DeserializaJson2024GALVAREL
 
-            Return New SerializaJson2024GALVAREL
+            Return New DeserializaJson2024GALVAREL
 
         End Function
 
@@ -282,7 +282,7 @@ Namespace IO.Json
             ' Runs on a task and blocks until it finishes. The result is left in
             ' ValorSalidaObjetoQueSeDeserializa, and failures arrive wrapped in an
             ' AggregateException.
-            Dim execute As New Task(Sub()
+            Dim execute As New Threading.Tasks.Task(Sub()
                                         DeserializaJson(ValorEntradaNombreFicheroFI,
                                        ValorEntradaTypeObjetoQueSeDeserializa)
                                     End Sub)
