@@ -223,7 +223,7 @@ Namespace LayerAccesoDatos
         ''' <para>Una Rutina de validación (Se puede llamar sin estar con una tarea asíncrona ejecutada)</para>
         ''' </summary>
         ''' <param name="paramValue"></param>
-        Public Sub Validate(paramValue As ColeccionDirectoriosParaReemplazarNombreCO)
+        Public Overloads Sub Validate(paramValue As ColeccionDirectoriosParaReemplazarNombreCO)
 
             ' Same checks as the override, but it takes the typed collection and returns nothing.
             ' Read the outcome from ResultadoValidacion or IsValid. No progress is reported and no
