@@ -9,6 +9,10 @@ Public NotInheritable Class Comandos
     Private Sub New()
     End Sub
 
+#Region "Menu Edicion"
+    Public Shared ReadOnly CopyFormattedAllText As New RoutedUICommand("Copiar _todo", NameOf(CopyFormattedAllText), GetType(Comandos))
+#End Region
+
 #Region "Menu Ventana"
     Public Shared ReadOnly VentanaSiempreVisible As New RoutedUICommand("Siempre _visible", NameOf(VentanaSiempreVisible), GetType(Comandos))
 #End Region
