@@ -199,6 +199,7 @@ Namespace Util.Ficheros.Busquedas
                         Return _ResultadoValidacion
                     End If
                 Catch ex As Exception
+                    isValid = False
                     tipoError = TipoProblemaValidacionE.Exception
                     msgMsjError = ComponerMensajeParaErrorContent(False, System.Reflection.MethodBase.GetCurrentMethod.Name, tipoError, String.Format("ERROR - La ruta de acceso especificada no es válida [{0}] - [{1}]", strRutaFichero, ex.Message))
                     _ResultadoValidacion = New ResultadoValidacionPersonalizada(isValid, tipoError, msgMsjError)
