@@ -214,7 +214,7 @@ Partial Public Class Uc_Wpf_SaveFileDialog2024
     ''' </summary>
     ''' <param name="sender">Autor del evento</param>
     ''' <param name="e">Argumentos del evento</param>
-    Private Sub ControlLocalTextBox_TextChanged(sender As Object, e As TextChangedEventArgs)
+    Private Sub ControlLocalTextBox_TextChanged(sender As Object, e As TextChangedEventArgs) Handles ControlLocalTextBox.TextChanged
         ' Marking the event handled keeps the raw TextChanged from bubbling beyond this control
         ' once ZValueChanged has been raised.
         OnValueChanged()

@@ -30,7 +30,7 @@ Public Class Uc_Wpf_UnColor
     ''' Rebuilds the preview and the ARGB text from the four channel hex texts. Marking the event
     ''' handled stops the child's event here, and this control raises its own ZValueChanged instead.
     ''' </summary>
-    Private Sub ComponenteBaseColor_ZValueChanged(sender As Object, e As RoutedEventArgs)
+    Private Sub ComponenteBaseColor_ZValueChanged(sender As Object, e As RoutedEventArgs) Handles ComponenteTrasparente.ZValueChanged, ComponenteRojo.ZValueChanged, ComponenteVerde.ZValueChanged, ComponenteAzul.ZValueChanged
         If ComponenteTrasparente Is Nothing Then Return
         If ComponenteRojo Is Nothing Then Return
         If ComponenteVerde Is Nothing Then Return

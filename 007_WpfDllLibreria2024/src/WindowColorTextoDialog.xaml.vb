@@ -257,12 +257,12 @@ Partial Public Class WindowColorTextoDialog
         ControlEligeColorTexto.ZValorHexadecimalRGB = valorTexto.ToString
     End Sub
 
-    Private Sub ControlEligeColorFondo_ZValueChanged(sender As Object, e As RoutedEventArgs)
+    Private Sub ControlEligeColorFondo_ZValueChanged(sender As Object, e As RoutedEventArgs) Handles ControlEligeColorFondo.ZValueChanged
         ' Keeps the preview box in step with the background picker.
         TextBoxMuestraResultado.Background = ControlEligeColorFondo.ZColorBrocha
     End Sub
 
-    Private Sub ControlEligeColorTexto_ZValueChanged(sender As Object, e As RoutedEventArgs)
+    Private Sub ControlEligeColorTexto_ZValueChanged(sender As Object, e As RoutedEventArgs) Handles ControlEligeColorTexto.ZValueChanged
         ' Keeps the preview box in step with the text colour picker.
         TextBoxMuestraResultado.Foreground = ControlEligeColorTexto.ZColorBrocha
     End Sub

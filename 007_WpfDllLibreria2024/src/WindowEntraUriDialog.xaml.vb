@@ -320,7 +320,7 @@ Partial Public Class WindowEntraUriDialog
         End Set
     End Property
 
-    Private Sub ComboBoxAbsolutaRelativa_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
+    Private Sub ComboBoxAbsolutaRelativa_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles ComboBoxAbsolutaRelativa.SelectionChanged
         Me.ProcesoComboSeleccionChanged()
         ' Marked handled so the routed SelectionChanged does not bubble further up.
         e.Handled = True

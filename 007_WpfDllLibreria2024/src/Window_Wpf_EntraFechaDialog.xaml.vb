@@ -299,7 +299,7 @@ Friend Class Window_Wpf_EntraFechaDialog
         e.Handled = True
     End Sub
 
-    Private Sub ControlTimePicker2020_ZTextChanged(sender As Object, e As EventArgs)
+    Private Sub ControlTimePicker2020_ZTextChanged(sender As Object, e As EventArgs) Handles ControlTimePicker2020.ZTextChanged
         Call EscribeTextoHora()
     End Sub
 

@@ -28,11 +28,11 @@ Partial Public Class Uc_Wpf_ColeccionUris2024
         End Set
     End Property
 
-    Private Sub UcListBoxDatos_ZEventoBotonAyudaPulsado(sender As Object, e As EventArgs)
+    Private Sub UcListBoxDatos_ZEventoBotonAyudaPulsado(sender As Object, e As EventArgs) Handles UcListBoxDatos.ZEventoBotonAyudaPulsado
 
     End Sub
 
-    Private Sub UcListBoxDatos_ZEventoDarDeAlta(sender As Object, e As EventArgs)
+    Private Sub UcListBoxDatos_ZEventoDarDeAlta(sender As Object, e As EventArgs) Handles UcListBoxDatos.ZEventoDarDeAlta
         Dim dialogoEntraUri As New WindowEntraUriDialog
         dialogoEntraUri.WindowStartupLocation = System.Windows.WindowStartupLocation.CenterOwner
         ' New entries are always generated as relative addresses, and the control's output address
@@ -49,7 +49,7 @@ Partial Public Class Uc_Wpf_ColeccionUris2024
         End If
     End Sub
 
-    Private Sub UcListBoxDatos_ZEventoModificar(sender As Object, e As Uc_Wpf_listboxEventArgs)
+    Private Sub UcListBoxDatos_ZEventoModificar(sender As Object, e As Uc_Wpf_listboxEventArgs) Handles UcListBoxDatos.ZEventoModificar
         Dim objetoSeleccionadoEnListBox As UnaUriVO = e.ZObjeto
         Dim dialogoEntraUri As New WindowEntraUriDialog
         dialogoEntraUri.ZFromUnaUriVO(objetoSeleccionadoEnListBox)

@@ -47,11 +47,11 @@ Public Class Uc_Wpf_MuchosAutores
 
 #Region "MANEJO DE EVENTOS"
 
-    Private Sub UcListBoxDatos_ZEventoBotonAyudaPulsado(sender As Object, e As EventArgs)
+    Private Sub UcListBoxDatos_ZEventoBotonAyudaPulsado(sender As Object, e As EventArgs) Handles UcListBoxDatos.ZEventoBotonAyudaPulsado
 
     End Sub
 
-    Private Sub UcListBoxDatos_ZEventoDarDeAlta(sender As Object, e As EventArgs)
+    Private Sub UcListBoxDatos_ZEventoDarDeAlta(sender As Object, e As EventArgs) Handles UcListBoxDatos.ZEventoDarDeAlta
 
         Dim pFrm As New Uc_Wpf_Autor_WinEntradaDatosDialog() With {
             .ShowInTaskbar = True,
@@ -86,7 +86,7 @@ Public Class Uc_Wpf_MuchosAutores
 
     End Sub
 
-    Private Sub UcListBoxDatos_ZEventoModificar(sender As Object, e As Uc_Wpf_listboxEventArgs)
+    Private Sub UcListBoxDatos_ZEventoModificar(sender As Object, e As Uc_Wpf_listboxEventArgs) Handles UcListBoxDatos.ZEventoModificar
         ' ZObjeto must be an UnAutorVO, or the cast throws. The type is set before ZFromVO so
         ' the dialog shows the matching fields.
         Dim pObVO = CType(e.ZObjeto, UnAutorVO)
