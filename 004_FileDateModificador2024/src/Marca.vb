@@ -9,6 +9,10 @@ Public NotInheritable Class Marca
     Private Sub New()
     End Sub
 
+#Region "Edición"
+    Public Shared ReadOnly ComandoEdicionCopiarTodo As New RoutedUICommand("Copiar todo", NameOf(ComandoEdicionCopiarTodo), GetType(Marca))
+#End Region
+
 #Region "Ver"
     Public Shared ReadOnly ComandoVentanaSiempreVisible As New RoutedUICommand("Ventana siempre por delante", NameOf(ComandoVentanaSiempreVisible), GetType(Marca))
 #End Region
