@@ -776,7 +776,7 @@ Partial Public Class MainWindowMenus
         Try
             ' Desde VB.Net, el siguiente proceso mirara si existe un "Registration" asociado con el youtube.
             ' 
-            Process.Start("https://www.youtube.com/watch?v=V1bFr2SWP1I")
+            Process.Start(New ProcessStartInfo("https://www.youtube.com/watch?v=V1bFr2SWP1I") With {.UseShellExecute = True})
 
         Catch ex As Exception
             ' No pasa nada
@@ -794,7 +794,7 @@ Partial Public Class MainWindowMenus
         Try
             ' Desde VB.Net, el siguiente proceso mirara si existe un "Registration" asociado con el youtube.
             ' 
-            Process.Start("https://www.youtube.com/watch?v=zWI4-uLCosU")
+            Process.Start(New ProcessStartInfo("https://www.youtube.com/watch?v=zWI4-uLCosU") With {.UseShellExecute = True})
 
         Catch ex As Exception
             ' No pasa nada
@@ -809,7 +809,7 @@ Partial Public Class MainWindowMenus
         Try
             ' Desde VB.Net, el siguiente proceso mirara si existe un "Registration" asociado con el youtube.
             ' 
-            Process.Start("https://www.youtube.com/watch?v=4vHyzGslkWM")
+            Process.Start(New ProcessStartInfo("https://www.youtube.com/watch?v=4vHyzGslkWM") With {.UseShellExecute = True})
 
         Catch ex As Exception
             ' No pasa nada
@@ -822,7 +822,7 @@ Partial Public Class MainWindowMenus
         Try
             ' Desde VB.Net, el siguiente proceso mirara si existe un "Registration" asociado con el youtube.
             ' 
-            Process.Start("https://www.youtube.com/watch?v=fh3gQsNXMQU")
+            Process.Start(New ProcessStartInfo("https://www.youtube.com/watch?v=fh3gQsNXMQU") With {.UseShellExecute = True})
 
         Catch ex As Exception
             ' No pasa nada
