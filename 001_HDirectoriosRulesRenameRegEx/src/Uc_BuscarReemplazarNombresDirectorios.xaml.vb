@@ -318,7 +318,7 @@ Public Class Uc_BuscarReemplazarNombresDirectorios
     End Sub
     ''' <summary>
     ''' Both lists get the same collection. The left list binds DirectorioViejoDI.Name and the right
-    ''' list binds DirectorioNuevoString, so row N on each side is the same item. The guard tests
+    ''' list binds DirectorioNuevoDI.Name, so row N on each side is the same item. The guard tests
     ''' the field, not the parameter.
     ''' </summary>
     Private Sub AccionMostrardirectorioseleccionadosToListView(paramColeccionDirectoriosParaReemplazarNombre As ColeccionDirectoriosParaReemplazarNombreCO)
@@ -544,6 +544,9 @@ Public Class Uc_BuscarReemplazarNombresDirectorios
         ControlTextBoxInformesDelProceso.ZText = "[Directorio Inicial] - Borrado por el usuario"
     End Sub
     Private Sub ControlDirectorioDeBusqueda_ZValueChanged(sender As Object, e As RoutedEventArgs)
+        ' PathPredefinido writes the text while InitializeComponent is still building the screen,
+        ' before the report box and the lists exist; that first value is loaded with Refresh (F5).
+        If ControlTextBoxInformesDelProceso Is Nothing Then Return
         AccionCargaDirectorios()
     End Sub
     ''' <summary>
