@@ -477,7 +477,7 @@ Partial Public Class MainWindowMenus : Inherits Window
 
     Private Sub MenuMusicaKamakawiwo_Click(sender As Object, e As np_System.Windows.RoutedEventArgs)
         Try
-            Process.Start("https://www.youtube.com/watch?v=V1bFr2SWP1I")
+            Process.Start(New ProcessStartInfo("https://www.youtube.com/watch?v=V1bFr2SWP1I") With {.UseShellExecute = True})
         Catch ex As Exception
         End Try
     End Sub
@@ -485,21 +485,21 @@ Partial Public Class MainWindowMenus : Inherits Window
 
     Private Sub MenuMusicaEricClapton_Click(sender As Object, e As np_System.Windows.RoutedEventArgs)
         Try
-            Process.Start("https://www.youtube.com/watch?v=zWI4-uLCosU")
+            Process.Start(New ProcessStartInfo("https://www.youtube.com/watch?v=zWI4-uLCosU") With {.UseShellExecute = True})
         Catch ex As Exception
         End Try
     End Sub
 
     Private Sub MenuMusicaCatStevensFatherAndSon_Click(sender As Object, e As np_System.Windows.RoutedEventArgs)
         Try
-            Process.Start("https://www.youtube.com/watch?v=4vHyzGslkWM")
+            Process.Start(New ProcessStartInfo("https://www.youtube.com/watch?v=4vHyzGslkWM") With {.UseShellExecute = True})
         Catch ex As Exception
         End Try
     End Sub
 
     Private Sub MenuMusicaAdele_Click(sender As Object, e As np_System.Windows.RoutedEventArgs)
         Try
-            Process.Start("https://www.youtube.com/watch?v=fh3gQsNXMQU")
+            Process.Start(New ProcessStartInfo("https://www.youtube.com/watch?v=fh3gQsNXMQU") With {.UseShellExecute = True})
         Catch ex As Exception
         End Try
     End Sub
