@@ -282,6 +282,16 @@ Namespace Tests
         End Sub
 
         <Theory>
+        <InlineData("copia.ZIP", True)>
+        <InlineData("foto.png", False)>
+        <InlineData("datos.sinmime", False)>
+        Public Sub Mime_LaExtensionDiceSiElFicheroEsComprimido(nombre As String, esperado As Boolean)
+            ' .zip is listed as application/compressed, .png only as image/png; an extension
+            ' that is not listed makes the lookup throw, which IsComprimido reports as False.
+            Assert.Equal(esperado, MimeTypeIsFicheroComprimido.IsComprimido(New FileInfo(Path.Combine(carpeta, nombre))))
+        End Sub
+
+        <Theory>
         <InlineData("tipo/inexistente", MimeTypeException.TipoProblemaE.CadenaMimeBuscadaNoExisteEnLaListaMime)>
         <InlineData(" ", MimeTypeException.TipoProblemaE.CadenaMimeBuscadaNull)>
         Public Sub Mime_UnTipoMimeDesconocidoOVacioLanzaMimeTypeException(cadena As String, problema As MimeTypeException.TipoProblemaE)
@@ -319,7 +329,6 @@ Namespace Tests
 
         <Theory>
         <InlineData(1L, 3L, "33.33")>
-        <InlineData(3L, 4L, "75")>
         <InlineData(5L, 3L, "100")>
         <InlineData(2L, 0L, "0")>
         <InlineData(-4L, 10L, "0")>

@@ -28,7 +28,7 @@ Namespace Net
 
           ' Realizar la búsqueda de todos los tipos MymeTipe que son iguales a la extensión
           iana_MymeTypeTest.BuscarTiposMime(paramNombreFicheroFileInfo.Extension)
-          misFicherosMimeTypeListV0 = iana_MymeTypeTest.ListaMimeTypesEncontrados
+          misFicherosMimeTypeListV0 = New List(Of MimeTypeVO)(iana_MymeTypeTest.ListaMimeTypesEncontrados)
 
         End Using
 
@@ -36,10 +36,10 @@ Namespace Net
         If misFicherosMimeTypeListV0.Count > 0 Then
 
           For Each mymeVO0 As Net.Mime.MimeTypeVO In misFicherosMimeTypeListV0
-            ' ToUpper makes the match case-insensitive. Any entry whose main type is "compressed"
-            ' makes the result True.
-            Dim tipoPrincipal = mymeVO0.TipoMimePrincipal.ToUpper
-            If String.Equals(tipoPrincipal, "COMPRESSED") Then
+            ' ToUpper makes the match case-insensitive. Any entry whose subtype is "compressed"
+            ' (application/compressed) makes the result True.
+            Dim subtipo = mymeVO0.CadenaMime.Substring(mymeVO0.CadenaMime.IndexOf("/"c) + 1).ToUpper
+            If String.Equals(subtipo, "COMPRESSED") Then
               resultado = True
               Exit For
             End If
