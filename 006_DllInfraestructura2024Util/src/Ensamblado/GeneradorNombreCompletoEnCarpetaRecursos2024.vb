@@ -12,16 +12,12 @@ Namespace Ensamblado
 
         Private Const CARPETA_RECURSOS As String = "HH_ImagenesResources"
 
-        Public ReadOnly Property ValorEntradaSoloNombreFicheroString As String
-
-        Public ReadOnly Property ValorEntradaNombreCarpetaRecursosString As String
+        Private ReadOnly campoSoloNombreFichero As String
 
         Public ReadOnly Property ValorSalidaNombreCompletoFicheroString As String = String.Empty
 
-        Public Sub New(ByVal paramSoloNombreFichero As String,
-                       Optional ByVal paramNombreCarpetaRecursos As String = CARPETA_RECURSOS)
-            Me._ValorEntradaSoloNombreFicheroString = paramSoloNombreFichero
-            Me._ValorEntradaNombreCarpetaRecursosString = paramNombreCarpetaRecursos
+        Public Sub New(ByVal paramSoloNombreFichero As String)
+            Me.campoSoloNombreFichero = paramSoloNombreFichero
         End Sub
 
         Public Sub ExecuteTrabajo()
@@ -30,7 +26,7 @@ Namespace Ensamblado
                 rutaRaiz = generadorRuta.FabricaRutas(GeneradorRutaTipoDeRutaE.EnCarpetaEjecutable)
             End Using
             Me._ValorSalidaNombreCompletoFicheroString =
-                Path.Combine(rutaRaiz, Me.ValorEntradaNombreCarpetaRecursosString, Me.ValorEntradaSoloNombreFicheroString)
+                Path.Combine(rutaRaiz, CARPETA_RECURSOS, Me.campoSoloNombreFichero)
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose

@@ -6,21 +6,21 @@ Namespace Enumerable
     Public Class RutaToCarpetasEnumerable
         Implements IEnumerable(Of String)
 
-        Public ReadOnly Property RutaCompleta As String
+        Private ReadOnly campoRutaCompleta As String
 
         Public Sub New(ByVal paramRutaCompleta As String)
-            Me._RutaCompleta = paramRutaCompleta
+            Me.campoRutaCompleta = paramRutaCompleta
         End Sub
 
         ''' <summary>
         ''' The root of the path, for example "C:\".
         ''' </summary>
         Public Function GetPathRoot() As String
-            Return System.IO.Path.GetPathRoot(Me.RutaCompleta)
+            Return System.IO.Path.GetPathRoot(Me.campoRutaCompleta)
         End Function
 
         Public Function GetEnumerator() As IEnumerator(Of String) Implements IEnumerable(Of String).GetEnumerator
-            Dim carpetas As String() = Me.RutaCompleta.Substring(Me.GetPathRoot().Length).Split(
+            Dim carpetas As String() = Me.campoRutaCompleta.Substring(Me.GetPathRoot().Length).Split(
                 {System.IO.Path.DirectorySeparatorChar, System.IO.Path.AltDirectorySeparatorChar},
                 StringSplitOptions.RemoveEmptyEntries)
             Return CType(carpetas, IEnumerable(Of String)).GetEnumerator()
