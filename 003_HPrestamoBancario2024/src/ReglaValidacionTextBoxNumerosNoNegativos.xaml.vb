@@ -14,6 +14,8 @@ Public Class ReglaValidacionTextBoxNumerosNoNegativos
         Try
             ' A Nothing value throws here and is reported by the catch as a format error.
             Dim stringEntrante As String = value.ToString()
+            ' Non-numeric or out-of-range text throws here and is reported by the catch, with
+            ' the exception's own message appended.
             stringEntrante = Util.Converter.StringToStringFormateadoEspañolConverter.ConvertBackToStringInvariante(stringEntrante)
 
             If String.IsNullOrWhiteSpace(stringEntrante) Then
@@ -21,9 +23,8 @@ Public Class ReglaValidacionTextBoxNumerosNoNegativos
                                                            "No se permiten entradas vacías")
             Else
                 Dim elNumero As Decimal
-                ' Non-numeric or out-of-range text throws here and is reported by the catch, with
-                ' the exception's own message appended.
-                elNumero = Decimal.Parse(stringEntrante, cultureInfo)
+                ' The text is now in invariant form ("10,000.00"), so it is read as invariant.
+                elNumero = Decimal.Parse(stringEntrante, CultureInfo.InvariantCulture)
                 If elNumero < 0 Then
                     resultadoValidacion = New ValidationResult(False,
                                                                "No se permiten números negativos")
