@@ -93,6 +93,23 @@ Namespace Tests
             Assert.False(String.IsNullOrWhiteSpace(vm.ZInforme))
         End Sub
 
+        <Fact>
+        Public Sub Actualizar_FechaQueNoEsFecha_NoCambiaNadaYLoInforma()
+            Dim fichero As String = CrearFichero("c.txt")
+            Dim vm As New MainViewModel With {
+                .ZNombreElemento = fichero,
+                .ZFechaHora = FechaNueva,
+                .ZTextoFechaHora = "31/02/2024",
+                .ZCambiarFechaUltimaModificacion = True,
+                .ZCambiarFechaUltimoAcceso = True}
+
+            Assert.False(vm.Actualizar())
+
+            Assert.Equal(FechaOriginal, File.GetLastWriteTime(fichero))
+            Assert.Equal(FechaOriginal, File.GetLastAccessTime(fichero))
+            Assert.Contains("31/02/2024", vm.ZInforme)
+        End Sub
+
         <Theory>
         <InlineData(False)>
         <InlineData(True)>

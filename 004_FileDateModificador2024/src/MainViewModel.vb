@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports System.IO
 Imports System.Windows.Controls
 Imports Dll_Infraestructura2024.Util.Interfaces
@@ -14,6 +15,7 @@ Public Class MainViewModel
     Private campoZNombreElemento As String = String.Empty
     Private campoZEsDirectorio As Boolean = False
     Private campoZFechaHora As Date = Date.Now
+    Private campoZTextoFechaHora As String = campoZFechaHora.ToString(CultureInfo.CurrentCulture)
     Private campoZCambiarFechaCreacion As Boolean = False
     Private campoZCambiarFechaUltimaModificacion As Boolean = False
     Private campoZCambiarFechaUltimoAcceso As Boolean = False
@@ -68,6 +70,21 @@ Public Class MainViewModel
         End Get
         Set(value As Date)
             campoZFechaHora = value
+            campoZTextoFechaHora = value.ToString(CultureInfo.CurrentCulture)
+            OnPropertyChanged()
+            OnPropertyChanged(NameOf(ZTextoFechaHora))
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Texto de la caja de la fecha y hora, tal como se escribe; Actualizar lo lee con la cultura actual.
+    ''' </summary>
+    Public Property ZTextoFechaHora As String
+        Get
+            Return campoZTextoFechaHora
+        End Get
+        Set(value As String)
+            campoZTextoFechaHora = value
             OnPropertyChanged()
         End Set
     End Property
@@ -173,6 +190,13 @@ Public Class MainViewModel
             PonerInforme(False, "No se ha marcado ninguna fecha para cambiar.")
             Return False
         End If
+
+        Dim fechaHora As Date
+        If Not Date.TryParse(campoZTextoFechaHora, CultureInfo.CurrentCulture, DateTimeStyles.None, fechaHora) Then
+            PonerInforme(False, $"La fecha y hora [{campoZTextoFechaHora}] no es una fecha válida.")
+            Return False
+        End If
+        ZFechaHora = fechaHora
 
         Try
             Dim cuantosFicheros As Integer = 0

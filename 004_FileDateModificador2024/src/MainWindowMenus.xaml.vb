@@ -98,6 +98,7 @@ Partial Public Class MainWindowMenus
                 Me.Width = abc.GetDouble(sección, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
                 Me.Height = abc.GetDouble(sección, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
                 Me.Topmost = abc.GetBoolean(sección, CADENA_WIN_TOP_MOST, False)
+                MenuVentanaSiempreVisible.IsChecked = Me.Topmost
                 ' WindowState is stored as its integer value (Normal 0, Minimized 1, Maximized 2)
                 ' and is cast straight back to the enum.
                 Me.WindowState = CType(abc.GetInt32(sección, CADENA_WIN_WINDOW_STATE, CType(System.Windows.WindowState.Normal, Int32)), System.Windows.WindowState)
