@@ -384,8 +384,8 @@ EventManager.RegisterRoutedEvent("ZBotonCancelarPulsado",
         tokenCancellation = sourceCancellationToken.Token
 
         objComprobadorCopiaDirectorios = New TrabajoComprobacionCopiasDirectoriosTaskGALVAREL(
-            ControlDirectorioOriginal.ZToDirectoryInfo(),
-            ControlDirectorioCopiado.ZToDirectoryInfo(),
+            New DirectoryInfo(Path.GetFullPath(ControlDirectorioOriginal.ZText).TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar),
+            New DirectoryInfo(Path.GetFullPath(ControlDirectorioCopiado.ZText).TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar),
             progress,
             tokenCancellation)
 
