@@ -1,3 +1,5 @@
+Imports System.IO
+Imports System.Reflection
 Imports System.Text.RegularExpressions
 Imports H_FotosComprobarEstandarNombres2024.LayerAccesoDatos
 Imports Xunit
@@ -8,7 +10,8 @@ Namespace Tests
     ''' 002 H_FotosComprobarEstandarNombres2024: the naming rules that FotosComprobarEstandarNombresGalvarel
     ''' applies, Regex.IsMatch(name, pattern) with the two GlobalCodigosRegEx patterns: folders
     ''' yyyy_mm_dd_Texto, files yyyy_mm_dd_nnn_Texto. The walk and its report run inside a class built
-    ''' on WPF's ValidationResult, which cannot load on Linux, so they have no test here.
+    ''' on WPF's ValidationResult, which cannot load on Linux, so they have no test here. Ayuda >
+    ''' Acerca de shows GetVersionInfo's date: the creation time of the entry assembly's file.
     ''' </summary>
     Public Class Part002Tests
 
@@ -31,6 +34,14 @@ Namespace Tests
         <InlineData("IMG_20240526_120000.jpg", False)>
         Public Sub NombreDeFichero_CumpleElEstandar(nombre As String, esperado As Boolean)
             Assert.Equal(esperado, Regex.IsMatch(nombre, GlobalCodigosRegEx.PatronRegExBuscarNomficMasNumeroSubrayados))
+        End Sub
+
+        <Fact>
+        Public Sub AcercaDe_MuestraLaFechaDelFicheroDelEnsamblado()
+            Dim fecha As Date = File.GetCreationTimeUtc(Assembly.GetEntryAssembly.Location)
+            Using info As New H_FotosComprobarEstandarNombres2024.Util.Menus.GetVersionInfo("Acerca de")
+                Assert.EndsWith(String.Format(Globalization.CultureInfo.InvariantCulture, "Instalada: {0:yyyy/MM/dd} T {0:HH:mm} ", fecha), info.GetVersionFechaCompilacion)
+            End Using
         End Sub
 
     End Class

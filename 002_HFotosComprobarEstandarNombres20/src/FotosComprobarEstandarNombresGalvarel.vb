@@ -251,6 +251,7 @@ Public Class FotosComprobarEstandarNombresGalvarel
         ' without checks.
         If Me.ValorEntradaSeEscribeElLog Then
             Me.ILog = New LogSencillo2020(Me.ValorSalida_NombreFicheroLOG_FI)
+            Me.ValorSalida_NombreFicheroLOG_FI = CType(Me.ILog, LogSencillo2020).NombreDeFicheroLogUsadoFI
         Else
             Me.ILog = New LogSencillo2020Null
         End If
@@ -546,7 +547,7 @@ Public Class FotosComprobarEstandarNombresGalvarel
                                                     If FI.Extension.Contains(TextoEXT, StringComparison.CurrentCultureIgnoreCase) Then
 
                                                         Me.IContadoresTotales.SumarUnoTotalAceptados()
-                                                        Me.IContadoresFicheros.SumarUnoTotalAceptados()
+                                                        Me.IContadoresFicherosTPL.SumarUnoTotalAceptados()
 
                                                     Else
 

@@ -117,6 +117,7 @@ Partial Public Class MainWindowMenus : Inherits Window
                 Me.Height = record.GetDouble(claveIniWindow, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
 
                 Me.Topmost = record.GetBoolean(claveIniWindow, CADENA_WIN_TOP_MOST, False)
+                MenuVentanaSiempreVisible.IsChecked = Me.Topmost
                 ' The stored integer maps straight onto WindowState: 0 Normal, 1 Minimized, 2
                 ' Maximized. A window closed while minimized therefore opens minimized next
                 ' time, because the save step writes whatever state is current.

@@ -56,7 +56,7 @@ Partial Public Class Uc_FotosComprobarEstandarNombres
             ' still be printed.
             If String.IsNullOrWhiteSpace(value:=ControlOpenFolder.ZText) Then
 
-                ControlTextBoxInformesDelProceso.ZText = "Falta el directorio que se quiere explorar"
+                ControlTextBoxInformesDelProceso.ZTextoInformesAppendLine("Falta el directorio que se quiere explorar")
                 Exit Sub
 
             End If

@@ -26,7 +26,7 @@ Public Class GetVersionInfo
         ' Name and date come from the entry assembly, but the version comes from the assembly
         ' containing this class; these differ when this class lives in a library.
         Dim ensambladoActual As Reflection.Assembly = Reflection.Assembly.GetEntryAssembly
-        Dim infoEnsamblado As FileInfo = New FileInfo(ensambladoActual.FullName)
+        Dim infoEnsamblado As FileInfo = New FileInfo(ensambladoActual.Location)
 
         _NombreEnsamblado = System.IO.Path.GetFileNameWithoutExtension(infoEnsamblado.Name)
 
