@@ -11,7 +11,8 @@ Namespace Tests
     ''' load on Linux. What runs here is the part of jobs 2-4 that needs no WPF: the date mode's patterns
     ''' (002's GlobalCodigosRegEx), the new name built as BuscarCoincidenciasDirectoriosGalvarelTask builds
     ''' it (last folder replaced, put back under its parent with UtilDirectorios), and the path comparison
-    ''' UtilDirectorios.Equals with which the check of job 4 finds two folders given the same new name.
+    ''' UtilDirectorios.Equals with which the check of job 4 finds two folders given the same new name;
+    ''' and the Acerca de window's install date (GetVersionInfo, which needs no WPF).
     ''' </summary>
     Public Class Part001Tests
 
@@ -32,6 +33,18 @@ Namespace Tests
             Assert.Equal(Path.Combine(padre, "2017_05_03_Paseo") & Path.DirectorySeparatorChar, nuevos(1).FullName)
             Assert.False(Object.Equals(nuevos(0), nuevos(1)))
             Assert.True(UtilDirectorios.Equals(nuevos(0), nuevos(1)))
+        End Sub
+
+        <Fact>
+        Public Sub AcercaDe_InstaladaEsLaFechaDelFicheroDelEnsamblado()
+            ' WindowAyudaAcercaDe shows GetVersionFechaCompilacion; the date comes from the entry
+            ' assembly's file (here the test host), not from the time the window opens.
+            Dim fichero As String = Reflection.Assembly.GetEntryAssembly().Location
+            Dim fecha As Date = File.GetCreationTimeUtc(fichero)
+            Using info As New H_DirectoriosRulesRenameRegEx.Util.Menus.GetVersionInfo("Acerca de")
+                Assert.Equal(Path.GetFileNameWithoutExtension(fichero), info.NombreEnsamblado)
+                Assert.Equal($"Instalada: {fecha.Year:0000}/{fecha.Month:00}/{fecha.Day:00} T {fecha.Hour:00}:{fecha.Minute:00} ", info.FechaCompilacion)
+            End Using
         End Sub
 
     End Class

@@ -418,6 +418,9 @@ Partial Public Class MainWindowMenus
                 ByVal sender As Object,
                 ByVal e As System.Windows.Input.ExecutedRoutedEventArgs)
 
+        ' As in 002 and 004: the report box's text is shown in Notepad; an empty box shows nothing.
+        Dim textoInforme As String = Me.ControlPrincipal.ControlTextBoxInformesDelProceso.ZTextoInformes
+        If Not String.IsNullOrWhiteSpace(textoInforme) Then Lanzar.WpfLanzarNotepad.MostarTextoToNotePad(textoInforme)
         e.Handled = True
 
     End Sub

@@ -168,6 +168,8 @@ Public Class Uc_BuscarReemplazarNombresDirectorios
         InitializeComponent()
 
         ' Agregue cualquier inicialización después de la llamada a InitializeComponent().
+        ' Lists the folder that PathPredefinido wrote while InitializeComponent was running.
+        AccionCargaDirectorios()
 
     End Sub
 
@@ -545,7 +547,7 @@ Public Class Uc_BuscarReemplazarNombresDirectorios
     End Sub
     Private Sub ControlDirectorioDeBusqueda_ZValueChanged(sender As Object, e As RoutedEventArgs)
         ' PathPredefinido writes the text while InitializeComponent is still building the screen,
-        ' before the report box and the lists exist; that first value is loaded with Refresh (F5).
+        ' before the report box and the lists exist; that first value is loaded by the constructor.
         If ControlTextBoxInformesDelProceso Is Nothing Then Return
         AccionCargaDirectorios()
     End Sub
@@ -565,11 +567,9 @@ Public Class Uc_BuscarReemplazarNombresDirectorios
                 ColeccionDirectoriosOriginales = ColeccionDirectoriosOriginalesCO.CreateNew()
             End If
 
-            ' A path that does not exist (for example one still being typed) loads nothing.
+            ' A path that does not exist (for example one still being typed) loads nothing and empties the lists.
             Dim dirOriginal As DirectoryInfo = New DirectoryInfo(ControlOpenFolder.ZText)
 
-            ' With no subfolders the previous contents stay in place, because Clear runs only in
-            ' this branch.
             If dirOriginal.Exists AndAlso dirOriginal.EnumerateDirectories.Any Then
                 ColeccionDirectoriosOriginales.Clear()
                 For Each d As DirectoryInfo In dirOriginal.EnumerateDirectories
@@ -580,7 +580,10 @@ Public Class Uc_BuscarReemplazarNombresDirectorios
                 ' Reloading also resets the working set, so any earlier search result is lost.
                 AccionMostrarDirectoriosOriginalesListView()
             Else
+                ColeccionDirectoriosOriginales.Clear()
+                AccionMostrarDirectoriosOriginalesListView()
                 respuesta = New ValidationResult(False, "El direcorio no tiene ningun subdirectorio")
+                ControlTextBoxInformesDelProceso.ZText = respuesta.ErrorContent.ToString
             End If
             Return respuesta
         End If
@@ -937,9 +940,6 @@ Public Class Uc_BuscarReemplazarNombresDirectorios
             valorCanExecuteBotonTerminar = False
 
             resultadoFuncionValidadoraDatosControl = Await AccionSoloRenameDirectorios()
-            ' Every path in AccionSoloRenameDirectorios builds a result with a message, so
-            ' ErrorContent is set here.
-            Me.ControlTextBoxInformesDelProceso.ZText = resultadoFuncionValidadoraDatosControl.ErrorContent.ToString
             valorCanExecuteBotonCancelar = False
 
             Me.ButtonRecargarDirectorios.IsEnabled = True
@@ -961,6 +961,9 @@ Public Class Uc_BuscarReemplazarNombresDirectorios
             TextBoxReemplazarPor.ZText = direstaIgnorar
 
             Me.AccionCargaDirectorios()
+            ' Written last, so the reload and the restored texts do not overwrite it. Every path in
+            ' AccionSoloRenameDirectorios builds a result with a message, so ErrorContent is set here.
+            Me.ControlTextBoxInformesDelProceso.ZText = resultadoFuncionValidadoraDatosControl.ErrorContent.ToString
 
         Else
             Me.ControlTextBoxInformesDelProceso.ZText = resultadoFuncionValidadoraDatosControl.ErrorContent.ToString

@@ -187,6 +187,15 @@ Namespace LayerModelo
 
                 Dim hayAlgunNoCambiado = False
                 For Each itemDirectorioZZZ As LayerAccesoDatos.UnItemColeccionDirectorios In Me.ValorEntradaColeccionDirectoriosParaReemplazarNombre
+                    ' Cancelar stops the run before the next folder. The result is published before
+                    ' the status the caller polls; Return inside the Try still runs Finally.
+                    If TokenCancelacion.IsCancellationRequested Then
+                        resultadoProceso = New ValidationResult(False, "Tarea cancelada por el usuario")
+                        Me.SetResultadoValidacion = resultadoProceso
+                        Me.TaskStatus = System.Threading.Tasks.TaskStatus.Canceled
+                        Me.IsBusy = False
+                        Return resultadoProceso
+                    End If
                     MyDiccionarioContadores.SumarUnoTotalTratados()
 
                     ' Only items whose semaphore allows the change are renamed. The rest are
@@ -297,6 +306,9 @@ Namespace LayerModelo
                     Progress.Report(ProcentajeEvent)
                 End If
 
+                ' Published before the status, since the caller reads it as soon as it sees
+                ' RanToCompletion.
+                Me.SetResultadoValidacion = resultadoProceso
                 Me.TaskStatus = System.Threading.Tasks.TaskStatus.RanToCompletion
                 Me.IsBusy = False
 

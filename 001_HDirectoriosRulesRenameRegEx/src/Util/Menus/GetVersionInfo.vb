@@ -72,7 +72,7 @@ Namespace Util.Menus
             ' library.
             EnsambladoActual = System.Reflection.Assembly.GetEntryAssembly
             Dim FileAssemblyInfo As System.IO.FileInfo
-            FileAssemblyInfo = New FileInfo(EnsambladoActual.FullName)
+            FileAssemblyInfo = New FileInfo(EnsambladoActual.Location)
             Me._NombreEnsamblado = Path.GetFileNameWithoutExtension(FileAssemblyInfo.Name)
             Dim Version = System.Reflection.Assembly.GetExecutingAssembly().GetName().Version
 
