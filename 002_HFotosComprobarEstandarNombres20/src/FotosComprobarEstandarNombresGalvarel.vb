@@ -271,9 +271,10 @@ Public Class FotosComprobarEstandarNombresGalvarel
 
         Me.ILog.WriteEntry("- ")
 
-        ' Validate runs again here with the log already open, so validation problems are written
-        ' to the report file.
-        If Me.Validate.IsValid = False Then
+        ' The result of the Validate above is tested here, with the log already open, so validation
+        ' problems are written to the report file. Validating again would count that report as the
+        ' folder's file.
+        If Me.ResultadoValidacion.IsValid = False Then
             Me.TaskStatus = Tasks.TaskStatus.Faulted
             Me.IsBusy = False
 
@@ -286,6 +287,8 @@ Public Class FotosComprobarEstandarNombresGalvarel
                 End If
 
             End If
+
+            Me.ILog.Close()
 
         Else
             ' Progress starts at 0 of 100. The 100 is only a starting denominator that grows while
@@ -444,6 +447,9 @@ Public Class FotosComprobarEstandarNombresGalvarel
                                                                            Me.IContadoresTotales.GetValorTotalRechazados, paramDirectorioDI.FullName)
             Me.ILog.WriteEntryWarning(Me.textoMensajeParaProcentajeEventIdentificador)
 
+        Else
+            Me.IContadoresTotales.SumarUnoTotalAceptados()
+            Me.IContadoresDirectorios.SumarUnoTotalAceptados()
         End If
 
         'Informo de la evolucion del trabajo
@@ -535,11 +541,11 @@ Public Class FotosComprobarEstandarNombresGalvarel
             'Proceso en parrallel
             Me.textoMensajeParaProcentajeEventIdentificador = String.Empty
 
-            ' The body runs on thread pool threads. IContadoresTotales and the other instance
-            ' fields are reached from several threads at once.
+            ' The body runs on thread pool threads. The message and the name test are the body's
+            ' own variables; the counters and the log are shared and safe from several threads.
             Dim hilosTPL As ParallelLoopResult = Parallel.ForEach(ds, Sub(FI)
 
-                                                    textoMensajeParaProcentajeEventIdentificador = String.Empty
+                                                    Dim textoMensajeTPL As String = String.Empty
 
                                                     Me.IContadoresTotales.SumarUnoTotalTratados()
                                                     Me.IContadoresFicherosTPL.SumarUnoTotalTratados()
@@ -551,16 +557,16 @@ Public Class FotosComprobarEstandarNombresGalvarel
 
                                                     Else
 
-                                                        Me.campoIsMatch = Regex.IsMatch(FI.Name, Me.ValorEntradaPatronRegExFileInfo)
+                                                        Dim isMatchTPL As Boolean = Regex.IsMatch(FI.Name, Me.ValorEntradaPatronRegExFileInfo)
 
-                                                        If Not Me.campoIsMatch Then
+                                                        If Not isMatchTPL Then
 
                                                             Me.IContadoresTotales.SumarUnoTotalRechazados()
                                                             Me.IContadoresFicherosTPL.SumarUnoTotalRechazados()
 
-                                                            textoMensajeParaProcentajeEventIdentificador = String.Format("[TPL] | [{0,6:N0}] | Fichero....| Valid = False | [{1}]",
+                                                            textoMensajeTPL = String.Format("[TPL] | [{0,6:N0}] | Fichero....| Valid = False | [{1}]",
                                                                                              Me.IContadoresTotales.GetValorTotalRechazados, FI.FullName)
-                                                            Me.ILog.WriteEntryWarning(textoMensajeParaProcentajeEventIdentificador)
+                                                            Me.ILog.WriteEntryWarning(textoMensajeTPL)
 
                                                         Else
                                                             Me.IContadoresTotales.SumarUnoTotalAceptados()
@@ -587,7 +593,7 @@ Public Class FotosComprobarEstandarNombresGalvarel
                                                             Me.Progress.Report(ProcentajeEvent)
                                                         End If
 
-                                                        Me.textoMensajeParaProcentajeEventIdentificador = String.Empty
+                                                        textoMensajeTPL = String.Empty
 
                                                     End If
                                                 End Sub)
