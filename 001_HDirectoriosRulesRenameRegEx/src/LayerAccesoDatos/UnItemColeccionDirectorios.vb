@@ -370,7 +370,7 @@ Namespace LayerAccesoDatos
                             oSWriter.WriteLine("Problemas de conversión")
                             oSWriter.WriteLine("ERROR - Regla de negocio, El objeto a validar Debe ser sel tipo [UnItemColeccionDirectorios]")
                             oSWriter.WriteLine("En teoría... el objeto [paramValue] debe contener (en realidad) un objeto [UnItemColeccionDirectorios]")
-                            oSWriter.WriteLine("Pero contiene un objeto del tipo : {0}", memObjTrabajo.GetType)
+                            oSWriter.WriteLine("Pero contiene un objeto del tipo : {0}", paramValue.GetType)
                             oSWriter.WriteLine("Problema: {0}", exConverter.Message)
 
                             oSWriter.Flush()
