@@ -42,6 +42,11 @@ Namespace LayerModelo
         ''' </summary>
         Private Log As Dll_Infraestructura2024.Util.Log.ILogSencillo2020
 
+        ''' <summary>
+        ''' True while a BuscarCoincidenciasTask run is in progress.
+        ''' </summary>
+        Private campoEjecutandose As Boolean
+
         ''' <summary> - 
         ''' Poner esta variable a True DentroEscribira si se escribe el log, 
         ''' Poner esta variable a False No ESCRIBIRA el log, 
@@ -150,13 +155,16 @@ Namespace LayerModelo
 
             For Each directorio As System.IO.DirectoryInfo In ValorEntradaColeccionDirectoriosOriginales
 
-                ' This variant has no logging, progress or cancellation. It tests the pattern and
-                ' then applies it to the full path.
-                If Regex.IsMatch(input:=directorio.FullName,
+                ' This variant has no logging, progress or cancellation. It tests the pattern on
+                ' the last folder name and then applies it to that segment only.
+                If Regex.IsMatch(input:=directorio.Name,
                                     pattern:=ValorEntradaPatronRegExCadenaBuscada) Then
-                    Dim nombreNuevoDirectorio As String = Regex.Replace(input:=directorio.FullName,
+                    Dim divisionRuta As UtilDirectorios.ResultadoRutaSeparadaUltimaCarpetaStruct =
+                        UtilDirectorios.RutaExtraerLaUltimaCarpeta(directorio.FullName)
+                    Dim nombreNuevoDirectorio As String = UtilDirectorios.RutaCombine(divisionRuta.RutaAntesDeLaUltimaCarpeta,
+                                                                 Regex.Replace(input:=divisionRuta.UltimaCarpeta,
                                                                  pattern:=ValorEntradaPatronRegExCadenaBuscada,
-                                                                 replacement:=ValorEntradaPatronRegExReemplazarPor)
+                                                                 replacement:=ValorEntradaPatronRegExReemplazarPor))
 
                     ' Unlike the task version, SemaforoPuedoCambiarElNombre is not set here.
                     elemento = New UnItemColeccionDirectorios(directorio, New System.IO.DirectoryInfo(nombreNuevoDirectorio))
@@ -407,6 +415,10 @@ Namespace LayerModelo
         ''' </summary>
         Public Async Sub BuscarCoincidenciasTask()
 
+            If campoEjecutandose Then
+                Return
+            End If
+
             ' Same checks as BuscarCoincidencias. These return with ResultadoValidacion set, but
             ' TaskStatus and IsBusy are left unchanged.
             If String.IsNullOrWhiteSpace(ValorEntradaPatronRegExCadenaBuscada) Then
@@ -432,6 +444,7 @@ Namespace LayerModelo
                 IsBusy = False
                 Return
             End If
+            campoEjecutandose = True
 
 
             'CONFIGURAR LA RUTA Y NOMBRE del fichero LOG (para escibir el log)
@@ -585,8 +598,7 @@ Namespace LayerModelo
 
                     divisionRutaSeparadoUltimaCarpetaStruct = UtilDirectorios.RutaExtraerLaUltimaCarpeta(directorio.FullName)
                     ' This run matches only the last folder name (directorio.Name).
-                    ' BuscarCoincidencias matches and replaces on FullName, so there a pattern can
-                    ' also hit the parent segments of the path.
+                    ' BuscarCoincidencias does the same.
                     If Regex.IsMatch(
                                      input:=directorio.Name,
                                      pattern:=ValorEntradaPatronRegExCadenaBuscada) Then
@@ -662,6 +674,7 @@ Namespace LayerModelo
                 '- Tengo que resetear la variable de estado "ocupado"
                 IsBusy = False
 
+                campoEjecutandose = False
                 ' Runs on success, cancellation and error alike, so the counter report is the last
                 ' entry of every log.
                 Log.WriteEntry(DiccionarioContadorInterno.ToInforme)
