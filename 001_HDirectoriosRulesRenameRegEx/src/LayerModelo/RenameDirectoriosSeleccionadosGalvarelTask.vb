@@ -296,7 +296,6 @@ Namespace LayerModelo
                     Me.Log.WriteEntryInfo(msgFinal)
                 End If
 
-                resultadoProceso = New ValidationResult(True, msgFinal)
                 campoPorcentajeTareaRealizada += 1
                 If Progress IsNot Nothing Then
                     ProcentajeEvent.Valor100Por100 = campoPorcentajeValor100x100Trabajo
