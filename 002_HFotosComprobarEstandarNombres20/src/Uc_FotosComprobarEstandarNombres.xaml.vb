@@ -25,6 +25,7 @@ Partial Public Class Uc_FotosComprobarEstandarNombres
     Private ReadOnly sourceCancellationToken As New CancellationTokenSource()
     Private ReadOnly tokenCancellation As CancellationToken = sourceCancellationToken.Token
     Private objComprobarFotos As FotosComprobarEstandarNombresGalvarel
+    Private comprobacionEnCurso As Boolean
 
     ''' <summary>
     ''' Registered once per type. It bubbles, so a parent container can handle it and switch to
@@ -44,6 +45,8 @@ Partial Public Class Uc_FotosComprobarEstandarNombres
     ''' report is written only after that work ends.
     ''' </summary>
     Private Async Sub AccionBusquedaRulesDirectoriosFicheros()
+
+        If comprobacionEnCurso Then Exit Sub
 
         'Limpiar
         ControlTextBoxInformesDelProceso.ZClear()
@@ -74,11 +77,17 @@ Partial Public Class Uc_FotosComprobarEstandarNombres
 
             ' If the token is already cancelled, the work never starts and the Await throws. Once
             ' the work has started, only the checker can observe the token.
-            Await Task.Run(Sub()
+            comprobacionEnCurso = True
+            Try
+                Await Task.Run(Sub()
 
-                               objComprobarFotos.ExecuteTrabajo()
+                                   objComprobarFotos.ExecuteTrabajo()
 
-                           End Sub, tokenCancellation)
+                               End Sub, tokenCancellation)
+            Finally
+                comprobacionEnCurso = False
+                CommandManager.InvalidateRequerySuggested()
+            End Try
 
             'Generar informe
             Dim sb As New IO.StringWriter
@@ -117,7 +126,7 @@ Partial Public Class Uc_FotosComprobarEstandarNombres
 
     Private Sub BotonAceptarCommandBinding_CanExecute(sender As Object, e As CanExecuteRoutedEventArgs)
 
-        e.CanExecute = True
+        e.CanExecute = Not comprobacionEnCurso
 
     End Sub
 
