@@ -47,6 +47,7 @@ Public Class WindowAyudaEsperaUnMomento
     ''' </summary>
     Private Sub MainWindow_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         GuardarDatosVentanaEnIni()
+        _ZIsClosed = True
     End Sub
 
     Private Sub InicializacionCamposFormulario()
