@@ -316,7 +316,9 @@ Public Class WindowAyudaSiHaySoporteTecnico
 
         ' WindowStyle None leaves no title bar, so dragging a free area is the way to move the
         ' window. Clicks handled by the close button do not reach here.
-        Me.DragMove()
+        If e.ChangedButton = MouseButton.Left Then
+            Me.DragMove()
+        End If
     End Sub
 
     ''' <summary>
