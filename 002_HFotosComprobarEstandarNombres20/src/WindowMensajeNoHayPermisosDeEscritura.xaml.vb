@@ -64,6 +64,7 @@ Public Class WindowMensajeNoHayPermisosDeEscritura
     Private Sub Hyperlink_RequestNavigate(sender As Object, e As RequestNavigateEventArgs)
 
         Dim psi As New ProcessStartInfo(e.Uri.AbsoluteUri)
+        psi.UseShellExecute = True
         Process.Start(psi)
 
     End Sub
