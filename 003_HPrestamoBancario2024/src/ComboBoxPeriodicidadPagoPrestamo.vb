@@ -78,7 +78,7 @@ Public Class ComboBoxPeriodicidadPagoPrestamo
                     ' Unknown text clears the selection (index -1). The enum getter then returns
                     ' Mensual.
                     If encontrado Then  'existe el item en la colección interna del control. Se pude por tanto cambiar
-                        SelectedValue = value   'Puede dar error si por algún motivo no estuviera en la colección
+                        SelectedIndex = i   'Índice del elemento encontrado en la colección
                     Else
                         'En este caso se Selecciona el valor de la posición del combo -1
                         SelectedIndex = -1
