@@ -132,6 +132,42 @@ Public Class Part003Tests
         Assert.Equal(0D, vo.TAE)
     End Sub
 
+    ' Rule: a term that is not a whole number of periods (25 months paid quarterly gives 8
+    ' instalments) still repays the whole capital: the instalment is worked out over those 8.
+    <Fact>
+    Public Sub ExecuteTrabajo_PlazoNoMultiploDelPeriodo_AmortizaTodoElCapital()
+        Dim vo As New DatosPrestamoVO()
+        vo.PrecioDeLaVivienda = 10000D
+        vo.CapitalPrestado = 10000D
+        vo.InteresAnual = 6D
+        vo.DuracionPrestamoMeses = 25
+        vo.FormaPagoPrestamo = PeriodicidadPagoPrestamoEnum.Trimestral
+
+        vo.ExecuteTrabajo()
+
+        Assert.Equal(8, vo.NumeroTotalDeCuotas)
+        Assert.Equal(Anualidad(10000, 0.06 / 4, 8), CDbl(vo.ImporteDeCadaCuota), 0.000001)
+        Assert.Equal(10000.0, CDbl(vo.TotalCapitalAmortizado), 0.01)
+    End Sub
+
+    ' Rule: without interest and with a term under half a period (5 months paid yearly) there
+    ' is no instalment, so the calculation ends with no rows and no cuota instead of an error.
+    <Fact>
+    Public Sub ExecuteTrabajo_SinInteresesNiCuotas_NoFalla()
+        Dim vo As New DatosPrestamoVO()
+        vo.PrecioDeLaVivienda = 12000D
+        vo.CapitalPrestado = 12000D
+        vo.InteresAnual = 0D
+        vo.DuracionPrestamoMeses = 5
+        vo.FormaPagoPrestamo = PeriodicidadPagoPrestamoEnum.Anual
+
+        vo.ExecuteTrabajo()
+
+        Assert.Equal(0, vo.NumeroTotalDeCuotas)
+        Assert.Equal(0D, vo.ImporteDeCadaCuota)
+        Assert.Equal(0D, vo.TotalCosteTotalPrestamo)
+    End Sub
+
     ' Rule: a value out of range is rejected and the previous value stays.
     <Fact>
     Public Sub Propiedades_ValorFueraDeRango_SeRechaza()

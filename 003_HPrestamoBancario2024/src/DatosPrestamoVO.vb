@@ -115,9 +115,11 @@ Public Class DatosPrestamoVO
         ' The GastosDelPrestamo setter updates CapitalPrestado only when the amount changes. This
         ' assignment also covers the case where the estimate equals the current gastos.
         Me.CapitalPrestado = PrecioDeLaVivienda + GastosDelPrestamo
-        ' Written to the field, so no change notification is raised for
+        ' Written to the field between change notifications for
         ' GastosDelPrestamoDescripcionString.
+        Call Me.OnPropertyChanging(NameOf(GastosDelPrestamoDescripcionString))
         Me.campoGastosDelPrestamoDescripcionString = ObjStuctDesgloseGastos.TextoConElDesgloseDeGastos
+        Call Me.OnPropertyChanged(NameOf(GastosDelPrestamoDescripcionString))
 
     End Sub
 
@@ -495,11 +497,10 @@ Public Class DatosPrestamoVO
             'Tomamos los datos del objeto comun del interfaz de la vista-modelo(Datos del prestamo)
             '
             '---------------------------------
-            NumeroTotalDeAños = CDec(Me.DuracionPrestamoMeses * Me.NumeroPagosHechosEnUnAño / 12)
-            ' NumeroTotalDeAños holds the number of payments, months × payments per year / 12: 360
-            ' months paid monthly gives 360, paid quarterly gives 120. The / yields a Double, so
-            ' 25 months quarterly gives 8.33, a fractional exponent, while NumeroTotalDeCuotas
-            ' rounds the row count to 8.
+            NumeroTotalDeAños = Me.NumeroTotalDeCuotas
+            ' NumeroTotalDeAños holds the number of payments, the same rounded row count as the
+            ' table: 360 months paid monthly gives 360, paid quarterly gives 120, and 25 months
+            ' quarterly gives 8.
             If (NumeroTotalDeAños = Decimal.Zero) Then
                 Me.campoImporteDeCadaCuota = 0
                 Exit Try
@@ -512,9 +513,8 @@ Public Class DatosPrestamoVO
             ' Sin intereses la cuota es el capital entre el número de cuotas
             ' ----------------------------------------------
             If (Me.InteresAnual = Decimal.Zero) Then
-                ' With no interest the cuota is capital divided by the row count. When the term is
-                ' under half a period, e.g. 5 months with annual payments, NumeroTotalDeCuotas is
-                ' 0, Decimal.Divide throws and the Catch below rethrows it as ArgumentException.
+                ' With no interest the cuota is capital divided by the row count. A row count of 0,
+                ' e.g. 5 months with annual payments, already left the cuota at 0 above.
                 auxResultadoAplicacionFormula = Decimal.Divide(Me.CapitalPrestado, Me.NumeroTotalDeCuotas)
 
             Else
@@ -558,7 +558,7 @@ Public Class DatosPrestamoVO
                 strWriter.WriteLine("{0,-30} = [{1}]", " Fecha formalización préstamo...", Me.FechaFormalizacionPrestamo)
                 strWriter.WriteLine("{0,-30} = [{1}]", " Interés Anual..................", Me.InteresAnual)
                 strWriter.WriteLine("{0,-30} = [{1}]", " Forma pago préstamo............", Me.FormaPagoPrestamo)
-                strWriter.WriteLine("{0,-30} = [{1}]", " Numero Pagos Anuales...........", Me.Periodicidad)
+                strWriter.WriteLine("{0,-30} = [{1}]", " Numero Pagos Anuales...........", Me.NumeroPagosHechosEnUnAño)
                 strWriter.WriteLine("{0,-30} = [{1}]", " Periodicidad...................", Me.Periodicidad)
                 strWriter.WriteLine("----")
                 strWriter.WriteLine("{0,-30} = [{1}]", " Importe de cada cuota..........", Me.ImporteDeCadaCuota)
@@ -595,7 +595,9 @@ Public Class DatosPrestamoVO
         End Try
 
         ' ------------------------------------------
+        Call Me.OnPropertyChanging(NameOf(ImporteDeCadaCuota))
         Me.campoImporteDeCadaCuota = auxResultadoAplicacionFormula
+        Call Me.OnPropertyChanged(NameOf(ImporteDeCadaCuota))
 
     End Sub ' End del calculo de la anualidad
 
