@@ -89,9 +89,9 @@ Public Class GetVersionInfo
 
         ' Variable para controlar el el nombre final de la fecha.
         Dim date1 As Date = System.DateTime.Now
-        ' The creation time is read in UTC, while the fallback from Now is local time.
+        ' The creation time is read in local time, the same as the fallback from Now.
         If (File.Exists(fi.FullName)) Then
-            date1 = File.GetCreationTimeUtc(fi.FullName)
+            date1 = File.GetCreationTime(fi.FullName)
         End If
         ' The format is yyyy/MM/dd T HH:mm, with each part zero padded and a trailing space.
         Me._FechaCompilacion = String.Format("Instalada: {0:0000}/{1:00}/{2:00} T {3:00}:{4:00} ", date1.Year, date1.Month, date1.Day, date1.Hour, date1.Minute)
