@@ -172,6 +172,7 @@ Public Class Application
         ' Matches the exact type only. Subclasses of UnauthorizedAccessException fall through and
         ' are logged as unexpected errors.
         If e.Exception.[GetType]() Is GetType(UnauthorizedAccessException) Then
+            e.Handled = True
             VentanaNoHayPermisosDeEscritura()
             Exit Sub
         End If
