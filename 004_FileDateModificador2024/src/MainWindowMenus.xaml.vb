@@ -203,7 +203,7 @@ Partial Public Class MainWindowMenus
 
                 ' The enum is stored as an integer so that LeerDatosVentanaDeIni can read it with
                 ' GetInt32.
-                Dim vWinState As Integer = Me.WindowState
+                Dim vWinState As Integer = CInt(If(Me.WindowState = System.Windows.WindowState.Minimized, System.Windows.WindowState.Normal, Me.WindowState))
                 abc.WriteValue(sección, CADENA_WIN_WINDOW_STATE, vWinState)
 
                 ' Visibility is stored the same way (Visible 0, Hidden 1, Collapsed 2).
