@@ -362,6 +362,10 @@ Public Class WindowAyudaEsperaUnMomento
         End Get
     End Property
 
+    Private Sub MainWindow_Closed(sender As Object, e As EventArgs) Handles MyBase.Closed
+        Me._ZIsClosed = True
+    End Sub
+
     ''' <summary>
     ''' Rutina para mover la ventana de diálog pulsado el botón izquierdo del ratón
     ''' </summary>
