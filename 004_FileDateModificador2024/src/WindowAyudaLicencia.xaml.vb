@@ -229,10 +229,10 @@ Public Class WindowAyudaLicencia
    End Sub
 
    ''' <summary>
-   ''' The window has no title bar, so a mouse-down anywhere on it is how the user drags it.
+   ''' The window has no title bar, so a left-button mouse-down anywhere on it is how the user drags it.
    ''' </summary>
    Private Sub Window_MouseDown(sender As Object, e As Input.MouseButtonEventArgs)
-      Me.DragMove()
+      If e.ChangedButton = Input.MouseButton.Left AndAlso e.LeftButton = Input.MouseButtonState.Pressed Then Me.DragMove()
    End Sub
 
    ''' <summary>
