@@ -49,7 +49,7 @@ Public Class WindowMensajeNoHayPermisosDeEscritura
     End Sub
 
     Private Sub Hyperlink_RequestNavigate(sender As Object, e As RequestNavigateEventArgs)
-        System.Diagnostics.Process.Start(New ProcessStartInfo(e.Uri.AbsoluteUri))
+        System.Diagnostics.Process.Start(New ProcessStartInfo(e.Uri.AbsoluteUri) With {.UseShellExecute = True})
     End Sub
 
 End Class
