@@ -533,11 +533,10 @@ Public Class TrabajoComprobacionCopiasDirectoriosTaskGALVAREL
                                 Dim itemFicheroCopia = itemCopiaFichero
                                 esEncontradoItemYBorrado = False
 
-                                ' Files are paired on Name alone, compared with
-                                ' InvariantCultureIgnoreCase, not on their relative path. Files
-                                ' sharing a name across folders are paired in collection order,
-                                ' first with first.
-                                If String.Equals(itemFicheroOrigen.Name, itemFicheroCopia.Name, StringComparison.InvariantCultureIgnoreCase) Then
+                                ' Files are paired on their path relative to each start folder,
+                                ' compared with InvariantCultureIgnoreCase, so files sharing a
+                                ' name in different folders are never paired.
+                                If String.Equals(Path.GetRelativePath(Me.EntradaDirectorioOrigen.FullName, itemFicheroOrigen.FullName), Path.GetRelativePath(Me.EntradaDirectorioDestino.FullName, itemFicheroCopia.FullName), StringComparison.InvariantCultureIgnoreCase) Then
 
                                     If itemFicheroOrigen.Length = itemFicheroCopia.Length Then
                                         mensajeCadena = String.Format("Copiado OK - Fichero [{0}]", itemFicheroOrigen.Name)
@@ -604,8 +603,8 @@ Public Class TrabajoComprobacionCopiasDirectoriosTaskGALVAREL
                 'Todos los ficheros SE han borrado en el destino  
                 'y los que queden NO se han copiado 
                 If miBuscadorFicherosOrigen.ColeccionFicherosObservableFI.Count > 0 Then
-                    ' After pairing, what remains in the origin list has no file of that name in
-                    ' the copy.
+                    ' After pairing, what remains in the origin list has no file with the same
+                    ' relative path in the copy.
                     For Each item In miBuscadorFicherosOrigen.ColeccionFicherosObservableFI
                         esHuboError = True
                         mensajeCadena = String.Format("Problema - [No copiado] FICHERO [{0}] NO se ha copiado en directorio [Copia] ",
@@ -631,7 +630,8 @@ Public Class TrabajoComprobacionCopiasDirectoriosTaskGALVAREL
                 'Todos los ficheros SE han borrado en el origen  
                 'y los que queden NO se han copiado 
                 If miBuscadorFicherosDestino.ColeccionFicherosObservableFI.Count > 0 Then
-                    ' What remains in the copy list has no file of that name in the origin.
+                    ' What remains in the copy list has no file with the same relative path in the
+                    ' origin.
                     For Each item In miBuscadorFicherosDestino.ColeccionFicherosObservableFI
                         esHuboError = True
                         mensajeCadena = String.Format("Problema - [Huérfano  ] FICHERO [{0}] SOLO existe en el directorio [Copia]. NO EXISTE en el directorio [Origen] ",
@@ -677,7 +677,7 @@ Public Class TrabajoComprobacionCopiasDirectoriosTaskGALVAREL
                 Me.TaskStatus = TaskStatus.RanToCompletion
                 Me.IsBusy = False
                 mensajeCadena = Me.TaskStatus.ToString()
-                ' Only the successful path sets IsBusy back to False.
+                ' The successful path sets IsBusy back to False here; Finally does it for every path.
                 Me.SalidaInformeProcesoComprobacion.WriteEntryInfo(mensajeCadena)
             Else
                 mensajeCadena = "Hay errores en la copia de directorios"
@@ -719,6 +719,7 @@ Public Class TrabajoComprobacionCopiasDirectoriosTaskGALVAREL
             Me.SalidaInformeLogErroresEnCopiaFicheros.WriteEntryError(mensajeCadena)
             Me.SalidaInformeProcesoComprobacion.WriteEntryError(ex.Message)
         Finally
+            Me.IsBusy = False
             Me.SalidaInformeProcesoComprobacion.Save()
             Me.SalidaInformeLogErroresEnCopiaFicheros.Save()
             ' The result is stored as a new ValidationResult. The next Validate or CanExecute call
