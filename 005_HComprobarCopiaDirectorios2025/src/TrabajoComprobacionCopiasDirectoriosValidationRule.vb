@@ -153,7 +153,7 @@ Public Class TrabajoComprobacionCopiasDirectoriosValidationRule
                     swProblemas.WriteLine("Encontrados  {0} problemas", lstProblemas.Count)
                 End If
                 For Each strProblema As String In lstProblemas
-                    swProblemas.Write(strProblema)
+                    swProblemas.WriteLine(strProblema)
                 Next
 
                 swProblemas.Flush()
