@@ -187,7 +187,11 @@ Namespace Command
             'y repercute a hacia fuera
             If Not Me.DispararEventosExecuterStartCompleted Then
                 ' Exceptions thrown by the action propagate straight to the caller on this path.
-                Me.campoExecuteAction.Invoke(parameter)
+                Try
+                    Me.campoExecuteAction.Invoke(parameter)
+                Finally
+                    _EstaEjecutandose = False
+                End Try
             Else
 
                 Dim miExceptionCapturada As Exception = Nothing
