@@ -82,7 +82,7 @@ Namespace Command
                 End If
 
             Catch ex As Exception
-
+                System.Windows.MessageBox.Show(ex.Message, "Selecciona un DIRECTORIO", System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Error)
             Finally
                 If Not miTextBoxFrom Is Nothing Then miTextBoxFrom = Nothing
             End Try
