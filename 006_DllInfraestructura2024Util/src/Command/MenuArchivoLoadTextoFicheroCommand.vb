@@ -109,6 +109,7 @@ Public Class MenuArchivoLoadTextoFicheroCommand
                 ' NO VAYAS AL INFIERNO, NO OLVIDES DEJAR VACIO EL CATCH 
                 'QUE EL DIOS DEL AMOR TE PERDONARÁ TODOS TUS PECADOS
                 '----------------------------------------------
+                MessageBox.Show(ex.Message, TextoParaInterfazUsuario, MessageBoxButton.OK, MessageBoxImage.Error)
             Finally
                 If Not IsNothing(pantallaText) Then
                     pantallaText = Nothing
