@@ -27,7 +27,7 @@ Public Class MenuArchivoSaveAsCommand
         ComandoNombre = System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.Name
         ComandoDescripcion = descripcionComando
         DispararEventosExecuterStartCompleted = False
-        KeyGesture = New KeyGesture(Key.None, ModifierKeys.None, "Ctrl+Shift+S")
+        KeyGesture = New KeyGesture(Key.S, ModifierKeys.Control Or ModifierKeys.Shift, "Ctrl+Shift+S")
         TextoParaInterfazUsuario = "Guardar como"
     End Sub
 
