@@ -44,9 +44,9 @@ Public NotInheritable Class MenuEdicionCopiarCommand
                             CType(pantallaText, System.Windows.Controls.Primitives.TextBoxBase).Copy()
                         End If
                         ' The values are put back even when nothing was copied.
+                        pantallaText.CaretIndex = selecCaretIndex
                         pantallaText.SelectionStart = inicio
                         pantallaText.SelectionLength = selecLength
-                        pantallaText.CaretIndex = selecCaretIndex
                     End If
                 End If
             Catch ex As Exception
