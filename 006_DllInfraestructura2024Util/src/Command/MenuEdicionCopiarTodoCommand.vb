@@ -47,9 +47,9 @@ Public NotInheritable Class MenuEdicionCopiarTodoCommand
                         ' is put back right after.
                         System.Media.SystemSounds.Beep.Play()
                         ' The user's original selection and caret are restored after the copy.
+                        pantallaText.CaretIndex = selecCaretIndex
                         pantallaText.SelectionStart = inicio
                         pantallaText.SelectionLength = selecLength
-                        pantallaText.CaretIndex = selecCaretIndex
                     End If
                 End If
             Catch ex As Exception
