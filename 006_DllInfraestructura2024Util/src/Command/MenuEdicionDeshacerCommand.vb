@@ -35,8 +35,8 @@ Public NotInheritable Class MenuEdicionDeshacerCommand
                 txt = TryCast(parameter, TextBox)
 
                 If txt IsNot Nothing Then
-                    ' With empty text nothing is undone, even when CanUndo is True.
-                    If txt.Text.Length > 0 Then
+                    ' With empty text the undo still runs when CanUndo is True.
+                    If txt.Text.Length > 0 OrElse txt.CanUndo Then
                         If txt.CanUndo Then
                             txt.Undo()
                         End If
