@@ -17,7 +17,7 @@ Public NotInheritable Class MenuEdicionUnSelectAllCommand
         MyBase.campoExecuteAction = AddressOf Me.CmdExecute
         MyBase.campoCanExecuteAction = Function(ByVal param) Me.CmdCanExecute(param)
 
-        Dim keyGestureDesSeleccionar As New KeyGesture(Key.None, ModifierKeys.Control And ModifierKeys.Shift, "Ctrl+Shift+E")
+        Dim keyGestureDesSeleccionar As New KeyGesture(Key.E, ModifierKeys.Control Or ModifierKeys.Shift, "Ctrl+Shift+E")
 
         MyBase.ComandoNombre = GetType(MenuEdicionUnSelectAllCommand).Name
         MyBase.ComandoDescripcion = " De selecciona TODO el contenido del Cuadro de texto"
