@@ -229,10 +229,10 @@ Namespace Converter
                 Throw New ArgumentNullException(NameOf(value), "El valor de entrada no debe de ser nulo")
             End If
 
-            ' A null targetType skips the check. Otherwise it must be exactly BitmapImage, so a
-            ' target typed as a base class such as ImageSource throws.
+            ' A null targetType skips the check. Otherwise it must accept a BitmapImage, so a
+            ' target typed as a base class such as ImageSource is allowed.
             If targetType IsNot Nothing Then
-                If targetType <> GetType(BitmapImage) Then
+                If Not targetType.IsAssignableFrom(GetType(BitmapImage)) Then
                     Throw New ArgumentException("El tipo  convertido tiene que ser exactamente [System.Windows.Media.Imaging.BitmapImage] ", NameOf(targetType))
                 End If
             End If
@@ -244,6 +244,10 @@ Namespace Converter
                 ' Leer el valor del Objeto asociado a el
                 ' Modificar el Objeto
                 Dim resultado As BitmapImage = ConvertFileInfoToBitmapImage(value)
+
+                If resultado Is Nothing OrElse resultado.UriSource Is Nothing Then
+                    Return Nothing
+                End If
 
                 Return resultado
 
