@@ -59,7 +59,7 @@ Namespace Converter
             ' Divides by 1024 while at least 1024 remains, stepping one unit each time. 512 stays
             ' "512.00 Bytes", 1536 gives "1.50 KB" and 1048576 gives "1.00 MB". Negative input is
             ' never divided: -2048 gives "-2048.00 Bytes".
-            While CInt(Fix(Bytes / 1024)) > 0 AndAlso i < unidadesDeBytes.Length
+            While Bytes >= 1024 AndAlso i < unidadesDeBytes.Length - 1
                 Bytes /= 1024
                 i = i + 1
             End While
