@@ -35,7 +35,7 @@ Namespace Converter.NombreFichero
             ' system separators turned into the alternate ones, so input already starting with the
             ' scheme keeps its separators as given.
             If sResultado.StartsWith(Uri.UriSchemeFile, StringComparison.CurrentCulture) = False Then
-                sResultado = Uri.UriSchemeFile & sResultado
+                sResultado = Uri.UriSchemeFile & Uri.SchemeDelimiter & sResultado
                 sResultado = sResultado.Replace(System.IO.Path.DirectorySeparatorChar, System.IO.Path.AltDirectorySeparatorChar)
             End If
 
@@ -67,6 +67,8 @@ Namespace Converter.NombreFichero
             'Jugamos con el tema de que puede llegar en el paraMetro de entrada con file: y con barra de / o \
             If sResultado.ToUpper(System.Globalization.CultureInfo.CurrentCulture).StartsWith(Uri.UriSchemeFile.ToUpper(System.Globalization.CultureInfo.CurrentCulture), StringComparison.CurrentCulture) Then
                 sResultado = sResultado.Substring(Uri.UriSchemeFile.Length)
+                If sResultado.StartsWith(Uri.SchemeDelimiter, StringComparison.Ordinal) Then sResultado = sResultado.Substring(Uri.SchemeDelimiter.Length)
+                If sResultado.Length > 2 AndAlso sResultado.Chars(0) = "/"c AndAlso sResultado.Chars(2) = ":"c Then sResultado = sResultado.Substring(1)
                 sResultado = sResultado.Replace(System.IO.Path.AltDirectorySeparatorChar, System.IO.Path.DirectorySeparatorChar)
             End If
 
