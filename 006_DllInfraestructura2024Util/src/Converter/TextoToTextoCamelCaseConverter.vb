@@ -132,9 +132,9 @@ Namespace Converter
                             builder.Append(Char.ToUpper(caracterEvaluado))
                             AnotarEnMyausculas = False
                         Else
-                            ' Kept characters are not lowercased, so a word written in capitals
-                            ' keeps its capitals.
-                            builder.Append(caracterEvaluado)
+                            ' Kept characters are lowercased, so a word written in capitals
+                            ' keeps only its initial capital.
+                            builder.Append(Char.ToLower(caracterEvaluado))
                         End If
                     End If
 
