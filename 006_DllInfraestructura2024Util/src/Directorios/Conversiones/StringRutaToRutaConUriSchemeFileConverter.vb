@@ -76,10 +76,10 @@ Class StringRutaToRutaConUriSchemeFileConverter
 
         Dim nombreCompletoUriFicheroString As String = paramNombreFicheroString
 
-        ' Uri.UriSchemeFile is the bare scheme name. Text that already starts with it, compared
-        ' case-sensitively here, is returned untouched, separators included.
-        If Not nombreCompletoUriFicheroString.StartsWith(Uri.UriSchemeFile, StringComparison.CurrentCulture) Then
-            nombreCompletoUriFicheroString = Uri.UriSchemeFile & nombreCompletoUriFicheroString
+        ' Uri.UriSchemeFile is the bare scheme name. Text that already starts with it and a colon,
+        ' compared case-sensitively here, is returned untouched, separators included.
+        If Not nombreCompletoUriFicheroString.StartsWith(Uri.UriSchemeFile & ":", StringComparison.CurrentCulture) Then
+            nombreCompletoUriFicheroString = Uri.UriSchemeFile & Uri.SchemeDelimiter & nombreCompletoUriFicheroString
             ' Backslashes become forward slashes only when the prefix was just added.
             nombreCompletoUriFicheroString = nombreCompletoUriFicheroString.Replace(System.IO.Path.DirectorySeparatorChar, System.IO.Path.AltDirectorySeparatorChar)
         End If
@@ -120,9 +120,9 @@ Class StringRutaToRutaConUriSchemeFileConverter
         Dim nombreCompletoUriFicheroString As String = paramNombreFicheroString
 
         ' Both sides are uppercased, so "FILE" and "file" both count as the prefix.
-        If nombreCompletoUriFicheroString.ToUpper(CultureInfo.CurrentCulture).StartsWith(Uri.UriSchemeFile.ToUpper(CultureInfo.CurrentCulture), StringComparison.CurrentCulture) Then
+        If nombreCompletoUriFicheroString.ToUpper(CultureInfo.CurrentCulture).StartsWith((Uri.UriSchemeFile & ":").ToUpper(CultureInfo.CurrentCulture), StringComparison.CurrentCulture) Then
             ' Nos quitamos el Scheme-Uri
-            nombreCompletoUriFicheroString = nombreCompletoUriFicheroString.Substring(Uri.UriSchemeFile.Length)
+            nombreCompletoUriFicheroString = nombreCompletoUriFicheroString.Substring(Uri.UriSchemeFile.Length + 1).TrimStart(System.IO.Path.AltDirectorySeparatorChar)
             ' Forward slashes turn back into backslashes only when the prefix was stripped.
             ' "C:\Datos\a" survives a Convert/ConvertBack round trip, but a path typed with "/"
             ' comes back with "\".
@@ -133,7 +133,7 @@ Class StringRutaToRutaConUriSchemeFileConverter
 
 
     ''' <summary>
-    ''' Binding entry point. A null value throws before the Try. Any exception raised while
+    ''' Binding entry point. A null value yields DependencyProperty.UnsetValue. Any exception raised while
     ''' converting, such as the empty-text rejection, yields Nothing instead of an error.
     ''' </summary>
     Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.Convert
@@ -144,9 +144,8 @@ Class StringRutaToRutaConUriSchemeFileConverter
         ' ---
 
         If value Is Nothing Then
-            ' This exception is outside the Try, so it reaches the binding rather than becoming
-            ' Nothing.
-            Throw New ArgumentNullException("value", "El valor de entrada no debe de ser nulo")
+            ' A null source yields UnsetValue, so the binding uses its fallback value.
+            Return DependencyProperty.UnsetValue
         End If
 
         Try
@@ -159,7 +158,7 @@ Class StringRutaToRutaConUriSchemeFileConverter
     End Function
 
     ''' <summary>
-    ''' Mirror of Convert: a null value throws, and any failure inside the Try returns Nothing.
+    ''' Unlike Convert, a null value throws; any failure inside the Try returns Nothing.
     ''' </summary>
     Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
         '1,2> Cojo el valor que pasa WPF al Convert y me lo llevo a una variable del tipo del valor origen
