@@ -6,6 +6,7 @@ Namespace Directorios
     Public Class CopiarDirectorioConXcopy
 
         Private WithEvents MyProceso As Process
+        Private ReadOnly bloqueoSalida As New Object()
         Public Property ValorSalidaInformacionDelPorceso As String
 
         Public Sub CopyDirectory(ByVal paramDirectorioOriginalDI As DirectoryInfo,
@@ -143,16 +144,23 @@ Namespace Directorios
                         startInfo.CreateNoWindow = True
                         MyProceso.StartInfo = startInfo
                         MyProceso.Start()
-                        ValorSalidaInformacionDelPorceso &= System.Environment.NewLine
+                        SyncLock bloqueoSalida
+                            ValorSalidaInformacionDelPorceso &= System.Environment.NewLine
+                        End SyncLock
 
                         MyProceso.BeginErrorReadLine()
 
-                        ValorSalidaInformacionDelPorceso &= MyProceso.StandardOutput.ReadToEnd()
+                        Dim salidaEstandar As String = MyProceso.StandardOutput.ReadToEnd()
+                        SyncLock bloqueoSalida
+                            ValorSalidaInformacionDelPorceso &= salidaEstandar
+                        End SyncLock
                         MyProceso.WaitForExit()
                     End Using
                 Catch ex As Exception
-                    ValorSalidaInformacionDelPorceso = ex.Message
-                    ValorSalidaInformacionDelPorceso &= Environment.NewLine
+                    SyncLock bloqueoSalida
+                        ValorSalidaInformacionDelPorceso &= ex.Message
+                        ValorSalidaInformacionDelPorceso &= Environment.NewLine
+                    End SyncLock
                 End Try
             End If
         End Sub
@@ -168,7 +176,9 @@ Namespace Directorios
 
                 myStringWrintger.WriteLine("Process ID:  [{0}", MyProceso.Id)
                 myStringWrintger.Flush()
-                ValorSalidaInformacionDelPorceso &= myStringWrintger.ToString()
+                SyncLock bloqueoSalida
+                    ValorSalidaInformacionDelPorceso &= myStringWrintger.ToString()
+                End SyncLock
             End Using
         End Sub
 
@@ -176,14 +186,19 @@ Namespace Directorios
             Using myStringWrintger As New StringWriter()
                 myStringWrintger.WriteLine()
                 myStringWrintger.WriteLine("**ErrorDataReceived*************************")
+                myStringWrintger.WriteLine(e.Data)
 
-                myStringWrintger.WriteLine("Exit time:   [{0}", MyProceso.ExitTime)
-                myStringWrintger.WriteLine("Exit code:   [{0}", MyProceso.ExitCode)
-                myStringWrintger.WriteLine("Elapsed time:[{0}", Math.Round((MyProceso.ExitTime - MyProceso.StartTime).TotalMilliseconds))
+                If MyProceso.HasExited Then
+                    myStringWrintger.WriteLine("Exit time:   [{0}", MyProceso.ExitTime)
+                    myStringWrintger.WriteLine("Exit code:   [{0}", MyProceso.ExitCode)
+                    myStringWrintger.WriteLine("Elapsed time:[{0}", Math.Round((MyProceso.ExitTime - MyProceso.StartTime).TotalMilliseconds))
+                End If
 
                 myStringWrintger.WriteLine("Process ID:  [{0}", MyProceso.Id)
                 myStringWrintger.Flush()
-                ValorSalidaInformacionDelPorceso &= myStringWrintger.ToString()
+                SyncLock bloqueoSalida
+                    ValorSalidaInformacionDelPorceso &= myStringWrintger.ToString()
+                End SyncLock
             End Using
         End Sub
     End Class
