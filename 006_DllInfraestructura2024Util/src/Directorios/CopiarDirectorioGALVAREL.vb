@@ -197,15 +197,15 @@ Public Class CopiarDirectorioGALVAREL
         ' Comprobamos los parámetgros entrada
         ' que no puede ser vacíos..
         ' -------------------------=
-        ArgumentNullException.ThrowIfNull("paramDirectorioOriginalDI",
-                                           "NameOf(paramDirectorioOriginalDI)")
+        ArgumentNullException.ThrowIfNull(paramDirectorioOriginalDI,
+                                           NameOf(paramDirectorioOriginalDI))
 
         ' -------------------------
         ' Comprobamos los parámetgros entrada
         ' que no puede ser vacíos..
         ' -------------------------=
-        ArgumentNullException.ThrowIfNull("paramDirectorioDestinoDI",
-                                           "NameOf(paramDirectorioDestinoDI)")
+        ArgumentNullException.ThrowIfNull(paramDirectorioDestinoDI,
+                                           NameOf(paramDirectorioDestinoDI))
 
         ' ----------------------------------
         ' Inicializemos las variables locales
@@ -520,6 +520,7 @@ Public Class CopiarDirectorioGALVAREL
 
             ' Gestión de ResultadoValidacion.. que en caso de 
             ' ERROR ya cambiará por sus cauces...
+            If Me.TaskStatus = Tasks.TaskStatus.Faulted OrElse Me.TaskStatus = Tasks.TaskStatus.Canceled Then Exit Sub
             Me.SetResultadoValidacion = ValidationResult.ValidResult
             Me.TaskStatus = Tasks.TaskStatus.RanToCompletion
             Me.IsBusy = False
@@ -678,9 +679,11 @@ Public Class CopiarDirectorioGALVAREL
                                                                           Me.ValorEntradaDirectorioDestinoDI,
                                                                           Me.ValorEntradaFormaDeHacerlaCopiaE))
 
-            Me.TaskStatus = Tasks.TaskStatus.RanToCompletion
-            Me.IsBusy = False
-            Me.SetResultadoValidacion = New ValidationResult(True, "[copia del directorio] - Terminado sin problemas")
+            If Me.TaskStatus <> Tasks.TaskStatus.Faulted AndAlso Me.TaskStatus <> Tasks.TaskStatus.Canceled Then
+                Me.TaskStatus = Tasks.TaskStatus.RanToCompletion
+                Me.IsBusy = False
+                Me.SetResultadoValidacion = New ValidationResult(True, "[copia del directorio] - Terminado sin problemas")
+            End If
 
         Catch ex As Exception
             Me.TaskStatus = Tasks.TaskStatus.Faulted
