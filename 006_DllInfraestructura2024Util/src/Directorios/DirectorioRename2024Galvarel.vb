@@ -92,8 +92,8 @@ Public Class DirectorioRename2024Galvarel
         ' Me.New() must run first so the wrappers exist before the two assignments below.
         Me.New()
 
-        ArgumentNullException.ThrowIfNull(NameOf(paramValorEntradaNombreDirectorioViejoFI))
-        ArgumentNullException.ThrowIfNull(NameOf(paramValorEntradaNombreDirectorioNuevoFI))
+        ArgumentNullException.ThrowIfNull(paramValorEntradaNombreDirectorioViejoFI, NameOf(paramValorEntradaNombreDirectorioViejoFI))
+        ArgumentNullException.ThrowIfNull(paramValorEntradaNombreDirectorioNuevoFI, NameOf(paramValorEntradaNombreDirectorioNuevoFI))
         Me.ValorEntradaNombreDirectorioViejoFI = paramValorEntradaNombreDirectorioViejoFI
         Me.ValorEntradaNombreDirectorioNuevoFI = paramValorEntradaNombreDirectorioNuevoFI
 
@@ -173,6 +173,9 @@ Public Class DirectorioRename2024Galvarel
             Using copiarConValidacionRules As CopiarDirectorioValidationRule = CopiarDirectorioValidationRule.CreateNew
 
                 Me.ResultadoValidacion = copiarConValidacionRules.Validate(copiarConValidacion, CultureInfo.CurrentCulture)
+                If Not Me.ResultadoValidacion.IsValid Then
+                    listaDeProblemasEncontrados.Add(Convert.ToString(Me.ResultadoValidacion.ErrorContent, CultureInfo.CurrentCulture))
+                End If
             End Using
 
         End Using
