@@ -494,6 +494,12 @@ Public Class UnDirectoryInfoValidacionRule
 
                                                       listaProblemasEncontrados.Add(String.Format("[14] [La unidad de disco] [{0}] Problema:  Es una Ruta [\\?\], [\\.\] de acceso de dispositivo DOS (que no se permiten porque no se tratan)", paramTextoInfo))
 
+                                                  ElseIf nombreUnidadDisco.StartsWith("\\", StringComparison.Ordinal) Then
+
+                                                      ValoresValidos = False
+
+                                                      listaProblemasEncontrados.Add(String.Format("[09] [La unidad de disco] [{0}] Problema: Es [\\] una ruta de acceso windows UNC - que no se permiten porque no se tratan", paramTextoInfo))
+
                                                   End If
                                               End If
 
@@ -512,14 +518,17 @@ Public Class UnDirectoryInfoValidacionRule
 
                                           If ValoresValidos = True Then
 
-                                              If paramDirectorio.FullName.StartsWith("AUX:", StringComparison.CurrentCultureIgnoreCase) OrElse
-                                                 paramDirectorio.FullName.StartsWith("CON:", StringComparison.CurrentCultureIgnoreCase) OrElse
-                                                 paramDirectorio.FullName.StartsWith("COM1:", StringComparison.CurrentCultureIgnoreCase) OrElse
-                                                 paramDirectorio.FullName.StartsWith("COM2:", StringComparison.CurrentCultureIgnoreCase) OrElse
-                                                 paramDirectorio.FullName.StartsWith("LPT1:", StringComparison.CurrentCultureIgnoreCase) OrElse
-                                                 paramDirectorio.FullName.StartsWith("LPT2:", StringComparison.CurrentCultureIgnoreCase) OrElse
-                                                 paramDirectorio.FullName.StartsWith("LPT3:", StringComparison.CurrentCultureIgnoreCase) OrElse
-                                                 paramDirectorio.FullName.StartsWith("LPT4:", StringComparison.CurrentCultureIgnoreCase) Then
+                                              Dim nombreCarpetaFinal As String = paramDirectorio.Name.Split("."c)(0).TrimEnd()
+
+                                              If String.Equals(nombreCarpetaFinal, "AUX", StringComparison.OrdinalIgnoreCase) OrElse
+                                                 String.Equals(nombreCarpetaFinal, "CON", StringComparison.OrdinalIgnoreCase) OrElse
+                                                 String.Equals(nombreCarpetaFinal, "COM1", StringComparison.OrdinalIgnoreCase) OrElse
+                                                 String.Equals(nombreCarpetaFinal, "COM2", StringComparison.OrdinalIgnoreCase) OrElse
+                                                 String.Equals(nombreCarpetaFinal, "LPT1", StringComparison.OrdinalIgnoreCase) OrElse
+                                                 String.Equals(nombreCarpetaFinal, "LPT2", StringComparison.OrdinalIgnoreCase) OrElse
+                                                 String.Equals(nombreCarpetaFinal, "LPT3", StringComparison.OrdinalIgnoreCase) OrElse
+                                                 String.Equals(nombreCarpetaFinal, "LPT4", StringComparison.OrdinalIgnoreCase) OrElse
+                                                 String.Equals(nombreCarpetaFinal, "NUL", StringComparison.OrdinalIgnoreCase) Then
 
                                                   ValoresValidos = False
 
