@@ -112,7 +112,7 @@ Namespace Directorios
 
                     ' PASO 4.3
                     ' Proteger contra BUCLE INFINITO que no debería estar en el bucle nunca, pero como protección
-                    If contadorNumeroIntentos > 100 Then
+                    If Not bucleFinalizado AndAlso contadorNumeroIntentos > 100 Then
                         Dim mensajeProteccionString As String
 
                         Using swMensajeError As System.IO.StringWriter = New System.IO.StringWriter()
@@ -271,11 +271,10 @@ Namespace Directorios
 
                 ' PASO 3.1
                 ' IndexOf busca la cadena maspeque*a en el mayor
-                indexOf = directorioTrabajoString.IndexOf(directorioRaizString)
+                indexOf = directorioTrabajoString.IndexOf(directorioRaizString, StringComparison.OrdinalIgnoreCase)
 
-                ' Only a match at position 0 strips the root. IndexOf(String) is case-sensitive
-                ' and culture-sensitive, unlike the ignore-case check above. A root that differs
-                ' only in case falls through to the Else branch.
+                ' Only a match at position 0 strips the root. The search ignores case, like the
+                ' check above, so a root that differs only in case is still stripped.
                 If indexOf = 0 Then
                     ' indexOf = 0 significa que la cadena a buscar esta al inicio de la cadena inicial
                     ' Ej. 'D:' se encuentra al inicio de 'D:\A-Borrar\MisDocumentos
