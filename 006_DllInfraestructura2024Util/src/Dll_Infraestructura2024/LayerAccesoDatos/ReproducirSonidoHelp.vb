@@ -150,7 +150,11 @@ Namespace Global.Dll_Infraestructura2024.LayerAccesoDatos
                                      Loop While Not reproductorMiniTest.HaTerminado
 
                                  End Using
-                             End Sub)
+                             End Sub).ContinueWith(Sub(t)
+                                                       Using miLog As New LogAplicacion2020(GetType(ReproducirSonidoHelp).Module.Name)
+                                                           miLog.WriteEntryError(t.Exception.ToString())
+                                                       End Using
+                                                   End Sub, System.Threading.Tasks.TaskContinuationOptions.OnlyOnFaulted)
                 Else
 
 
