@@ -98,7 +98,7 @@ Public Class UtilMediaPlayer
 
 			Dim elFichero As New Uri(Me.NombreCompletoFicheroFI.FullName)
 			CampoMediaPlayer.Open(elFichero)
-			' MediaOpened sets the playing flag once loading finishes.
+			' Play sets the playing flag.
 			campoSemaforoEstaReproduciendoSonido = False
 			campoSemaforoPausa = False
 
@@ -123,10 +123,12 @@ Public Class UtilMediaPlayer
 			Me.Open()
 		End If
 
-		' Runs whether or not Open passed validation.
-		Me.CampoMediaPlayer.Play()
-		campoSemaforoEstaReproduciendoSonido = True
-		campoSemaforoPausa = False
+		' Runs only when Open passed validation.
+		If (Me.ResultadoValidacion.IsValid) Then
+			Me.CampoMediaPlayer.Play()
+			campoSemaforoEstaReproduciendoSonido = True
+			campoSemaforoPausa = False
+		End If
 
 	End Sub
 
@@ -167,12 +169,12 @@ Public Class UtilMediaPlayer
 	End Sub
 
 	Private Sub CampoMediaPlayer_MediaFailed(sender As Object, e As ExceptionEventArgs) Handles CampoMediaPlayer.MediaFailed
+		campoSemaforoEstaReproduciendoSonido = False
 		campoSemaforoPausa = False
 	End Sub
 
 	Private Sub CampoMediaPlayer_MediaOpened(sender As Object, e As EventArgs) Handles CampoMediaPlayer.MediaOpened
-		' Marks the player as playing as soon as the media loads, even before Play is called.
-		campoSemaforoEstaReproduciendoSonido = True
+		' Leaves the playing flag to Play, so loading alone does not mark the player as playing.
 		campoSemaforoPausa = False
 	End Sub
 
