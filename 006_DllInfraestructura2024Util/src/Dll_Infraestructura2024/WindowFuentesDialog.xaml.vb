@@ -103,7 +103,7 @@ Public Class WindowFuentesDialog
                 End If
 
                 objFicheroIni.WriteValue(SeccionIni, "Topmost", Me.Topmost)
-                objFicheroIni.WriteValue(SeccionIni, "WindowState", Me.WindowState.ToString)
+                objFicheroIni.WriteValue(SeccionIni, "WindowState", CInt(Me.WindowState).ToString)
                 objFicheroIni.Flush()
 
             End Using
@@ -307,8 +307,8 @@ Public Class WindowFuentesDialog
             Next
 
             If Not encontrado Then
-                ' Index 1 is size 9. Any value above 36, such as 40, ends up as 9.
-                ListBox_Tamaño.SelectedIndex = 1
+                ' The last index is the largest size. Any value above 36, such as 40, ends up as 36.
+                ListBox_Tamaño.SelectedIndex = ListBox_Tamaño.Items.Count - 1
             End If
 
             ListBox_Tamaño.ScrollIntoView(ListBox_Tamaño.Items.GetItemAt(ListBox_Tamaño.SelectedIndex))
