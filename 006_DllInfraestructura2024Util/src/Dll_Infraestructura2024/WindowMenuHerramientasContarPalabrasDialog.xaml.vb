@@ -123,7 +123,7 @@ Public Class WindowMenuHerramientasContarPalabrasDialog
                 End If
 
                 archivoIni.WriteValue(nombreSeccionIni, NameOf(Me.Topmost), Me.Topmost)
-                archivoIni.WriteValue(nombreSeccionIni, NameOf(Me.WindowState), Me.WindowState.ToString())
+                archivoIni.WriteValue(nombreSeccionIni, NameOf(Me.WindowState), CInt(Me.WindowState).ToString())
                 archivoIni.Flush()
             End Using
 
@@ -213,6 +213,9 @@ Public Class WindowMenuHerramientasContarPalabrasDialog
 
         ' Accedemos al control de numero de lineas para obtener el número de líneas
         Dim valSum_lineas As Integer = paramTextoBoxParaAnalizar.LineCount
+        If valSum_lineas < 0 Then
+            valSum_lineas = paramTextoBoxParaAnalizar.Text.Split(nuevaLinea, StringSplitOptions.None).Length
+        End If
         ' Pages are always reported as 0.
         Dim valSum_paginas As Integer = 0
 
