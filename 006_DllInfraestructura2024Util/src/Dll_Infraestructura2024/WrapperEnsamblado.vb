@@ -74,12 +74,12 @@ Public Class WrapperEnsamblado
   End Function
 
   ''' <summary>
-  ''' Uses the full path cached by one of the two methods above, so one of them must run first.
-  ''' Otherwise String.Empty is passed to GetVersionInfo.
+  ''' Obtains the full path through ObtenerNombreCompletoDelEnsambladoString, so neither method
+  ''' above needs to run first.
   ''' </summary>
   Public Function ObtenerLaVersionDelEnsamblado() As System.Diagnostics.FileVersionInfo
     If Me.CampoFileVersionInfoAssembly Is Nothing Then
-      Me.CampoFileVersionInfoAssembly = System.Diagnostics.FileVersionInfo.GetVersionInfo(Me.CampoNombreCompletoDelEnsambladoString)
+      Me.CampoFileVersionInfoAssembly = System.Diagnostics.FileVersionInfo.GetVersionInfo(Me.ObtenerNombreCompletoDelEnsambladoString())
       If Me.CampoFileVersionInfoAssembly Is Nothing Then
         Throw New System.IO.FileNotFoundException("No he podido calcular (extraer) la ruta del ensamblado")
       End If
