@@ -37,7 +37,7 @@ Namespace Ensamblado
         Public ReadOnly Property AssemblyTitle() As String
 
             Get
-                Return AccesoFileVersionInfo.ProductName
+                Return AccesoFileVersionInfo.FileDescription
             End Get
         End Property 'AssemblyTitle
 
@@ -59,7 +59,7 @@ Namespace Ensamblado
 
         Public Function AssemblyProduct() As String
 
-            Return AccesoFileVersionInfo.ProductVersion
+            Return AccesoFileVersionInfo.ProductName
 
         End Function 'AssemblyProduct
 
