@@ -78,18 +78,18 @@ Namespace Ensamblado
 #Region "Métodos Públicos"
 
         Public Function ToStringVersionDosCifras() As String
-            Return String.Format(System.Globalization.CultureInfo.CurrentCulture, "V.: {0}.{1}", campoVersionInterna.Major, campoVersionInterna.MajorRevision)
+            Return String.Format(System.Globalization.CultureInfo.CurrentCulture, "V.: {0}.{1}", campoVersionInterna.Major, campoVersionInterna.Minor)
         End Function 'ToStringVersionDosCifras
 
         Public Function ToStringVersionCuatroCifras() As String
-            Return String.Format(System.Globalization.CultureInfo.CurrentCulture, "V.: {0}.{1}.{2}.{3}", campoVersionInterna.Major, campoVersionInterna.MajorRevision, campoVersionInterna.Minor, campoVersionInterna.MinorRevision)
+            Return String.Format(System.Globalization.CultureInfo.CurrentCulture, "V.: {0}.{1}.{2}.{3}", campoVersionInterna.Major, campoVersionInterna.Minor, campoVersionInterna.Build, campoVersionInterna.Revision)
         End Function 'ToStringVersionCuatroCifras
 
         ''' <summary>
         ''' Underscores take the place of dots so the result can serve as a single folder name.
         ''' </summary>
         Public Function ToStringVersionParaRutaFicherosCuatroCifras() As String
-            Return String.Format(System.Globalization.CultureInfo.CurrentCulture, "{0}_{1}_{2}_{3}", campoVersionInterna.Major, campoVersionInterna.MajorRevision, campoVersionInterna.Minor, campoVersionInterna.MinorRevision)
+            Return String.Format(System.Globalization.CultureInfo.CurrentCulture, "{0}_{1}_{2}_{3}", campoVersionInterna.Major, campoVersionInterna.Minor, campoVersionInterna.Build, campoVersionInterna.Revision)
 
         End Function 'ToStringVersionParaRutaFicherosCuatroCifras
 
