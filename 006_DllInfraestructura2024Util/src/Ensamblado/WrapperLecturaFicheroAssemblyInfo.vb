@@ -25,7 +25,7 @@ Namespace Ensamblado
 
             _ensambladoEnEjecucion = ensambladoEnEjecucion
             Try
-                If _fileVersionInfo Is Nothing Then
+                If _fileVersionInfo Is Nothing AndAlso _ensambladoEnEjecucion IsNot Nothing Then
 
                     _fileVersionInfo = System.Diagnostics.FileVersionInfo.GetVersionInfo(_ensambladoEnEjecucion.Location)
 
@@ -100,7 +100,7 @@ Namespace Ensamblado
         Public ReadOnly Property AssemblyTitle() As String
 
             Get
-                Return AccesoFileVersionInfo.ProductName
+                Return AccesoFileVersionInfo.FileDescription
             End Get
         End Property 'AssemblyTitle
 
@@ -138,7 +138,7 @@ Namespace Ensamblado
         Public ReadOnly Property AssemblyFileVersion() As String
             Get
 
-                Return AccesoFileVersionInfo.ProductVersion
+                Return AccesoFileVersionInfo.FileVersion
 
             End Get
         End Property 'AssemblyFileVersion
