@@ -24,6 +24,7 @@ Namespace Enumerable
                         ' platforms the rebuilt text cannot match the literal above.
                         montada &= item & System.IO.Path.DirectorySeparatorChar
                     Next
+                    If montada.Length > 0 Then montada = montada.Substring(0, montada.Length - 1)
 
                     ' The drive root is added back here, so the comparison passes only if the
                     ' enumeration yields the folders after "E:\".
