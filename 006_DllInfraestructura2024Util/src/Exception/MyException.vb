@@ -35,7 +35,7 @@ Public Class MyException
     ' Controlar que el message no sea nulo ni tenga espacios en blanco
     _TextoDelError = message
     If (String.IsNullOrWhiteSpace(message) = True) _
-    Then Throw New ArgumentException("Falta un [Mensaje] describiendo el error", message)
+    Then Throw New ArgumentException("Falta un [Mensaje] describiendo el error", NameOf(message))
 
     ' Controlar que la excepcion que contiene el error sea distinto de [Nothing]
     If (innerException Is Nothing) _
