@@ -157,7 +157,7 @@ Namespace Extension
         '''</summary>
         ''' <param name="paramNombreCompletoFichero">String que se va a manipular, Debe ser unn string válido de nombre de fichero</param>
         ''' <returns>String de entrada quitando todos menos la extensión</returns>
-        Public Function ExtensionConPunto(ByVal paramNombreCompletoFichero As String) As String
+        Public Shared Function ExtensionConPunto(ByVal paramNombreCompletoFichero As String) As String
             If String.IsNullOrWhiteSpace(paramNombreCompletoFichero) Then
                 Return String.Empty
             End If
@@ -177,10 +177,10 @@ Namespace Extension
         '''</summary>
         ''' <param name="paramNombreCompletoFichero">String que se va a manipular, Debe ser unn string válido de nombre de fichero</param>
         ''' <returns>String de entrada quitando todos menos la extensión</returns>
-        Public Function ExtensionSinPunto(ByVal paramNombreCompletoFichero As String) As String
+        Public Shared Function ExtensionSinPunto(ByVal paramNombreCompletoFichero As String) As String
             Dim extensionConPuntoString As String
 
-            extensionConPuntoString = Me.ExtensionConPunto(paramNombreCompletoFichero)
+            extensionConPuntoString = UtilExtension.ExtensionConPunto(paramNombreCompletoFichero)
 
             Dim extensionSinPuntoString As String
 
