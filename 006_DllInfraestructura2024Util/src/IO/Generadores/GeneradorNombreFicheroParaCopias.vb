@@ -82,15 +82,16 @@ Namespace IO.Generadores
             'Cuarto: Saco la extensión sin el punto
             Dim ext As String = System.IO.Path.GetExtension(paramNombreFicheroFileInfo.FullName)
             ext = ext.Trim
-            ' The dot is removed because every format below adds it back.
+            ' The dot is removed and put back only when there is an extension.
             If ext.StartsWith("."c) Then ext = ext.Remove(0, 1)
+            If ext.Length > 0 Then ext = "." & ext
 
             'Primer intento:
             soloNombreSinExtension = String.Format("{0}{1}",
                                                    soloNombreSinExtension,
                                                    TEXTO_COPIA)
             'Crea el nombre
-            cadenaNombreFinal = String.Format("{0}{1}.{2}",
+            cadenaNombreFinal = String.Format("{0}{1}{2}",
                                              directorio,
                                              soloNombreSinExtension,
                                              ext)
@@ -113,7 +114,7 @@ Namespace IO.Generadores
                 'Si no me ha encontrado ese texto, lo generamos
                 soloNombreSinExtension = String.Format("{0} (2)",
                                                             soloNombreSinExtension)
-                cadenaNombreFinal = String.Format("{0}{1}.{2}",
+                cadenaNombreFinal = String.Format("{0}{1}{2}",
                                                  directorio,
                                                  soloNombreSinExtension,
                                                  ext)
@@ -165,7 +166,7 @@ Namespace IO.Generadores
                                                        cadSinNumInicio,
                                                        CadenaNumeros,
                                                        cadSinNumFinal)
-                cadenaNombreFinal = String.Format("{0}{1}.{2}",
+                cadenaNombreFinal = String.Format("{0}{1}{2}",
                                        directorio,
                                        soloNombreSinExtension,
                                        ext)
