@@ -272,8 +272,10 @@ Namespace IO.Varios
         ''' <param name="paramInnerException">La excepción del sistema que recibe este objeto. NO OPCIONAL. NO ADMITE Null en la llamada. OBLIGATORIO.</param>
         Public Sub New(paramInnerException As Exception)
             ' A Nothing argument fails here with NullReferenceException, because Message is read
-            ' before the base constructor runs. This constructor does not set the name properties.
+            ' before the base constructor runs. The name properties start as empty names.
             MyBase.New(ComponerMensajeERROR(Nothing, Nothing, paramInnerException.Message, paramInnerException), paramInnerException)
+            campoNombreFicheroOriginal = NombreDeFichero2020.CreateNew
+            campoNombreFicheroDestino = NombreDeFichero2020.CreateNew
         End Sub
 
     End Class
