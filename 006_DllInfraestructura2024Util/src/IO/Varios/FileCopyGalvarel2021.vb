@@ -278,9 +278,9 @@ Public Class FileCopyGalvarel2021
                 '''' ESTE ERROR (precisamente este) hay que intentarlo más de una vez
                 Dim strMWNoError As String = ComponerMensajeParaErrorContent(False, Me.NombreFicheroDestino.Name, "IOException",
                                                                     "este error se debe a bloqueos por ficheros ocupados. Volver a intentarlo")
-                ' While retrying, the stored result stays valid; the next attempt's outcome
+                ' While retrying, the stored result is invalid; the next attempt's outcome
                 ' replaces it.
-                Me.ResultadoValidacion = New System.Windows.Controls.ValidationResult(True, strMWNoError)
+                Me.ResultadoValidacion = New System.Windows.Controls.ValidationResult(False, strMWNoError)
                 resultadoOk = False
             Catch ex As NotSupportedException
                 Me.ResultadoValidacion = ResultadoERROR(ex)
