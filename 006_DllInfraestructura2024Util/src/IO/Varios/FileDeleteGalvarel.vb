@@ -239,7 +239,7 @@ Namespace IO.Varios
                         ImplementacionValidationResult.ComponerMensajeParaErrorContent(False, "Delete",
                             paramNombreFicheroOriginal.NombreFicheroFileInfo.FullName, "IOException",
                             $"Este error se debe a bloqueos por ficheros ocupados. Volver a intentarlo - {ex.Message}")
-                    SetResultadoValidacion = New ValidationResult(True, ComponerMensaje)
+                    SetResultadoValidacion = New ValidationResult(False, ComponerMensaje)
                     ' There is no pause between attempts, so a locked file is retried as fast as
                     ' the loop runs until the deadline.
                     OK = False
@@ -285,11 +285,11 @@ Namespace IO.Varios
 
                 'Controlamos el TimeOut
                 'Reviso si hay que seguir probando
-                If Not (Date.Compare(max_Time, Date.Now) > 0) Then
+                If Not OK AndAlso Not (Date.Compare(max_Time, Date.Now) > 0) Then
                     ' The IOException handler checks the deadline earlier. If the deadline passes
-                    ' between that check and this one, the loop ends without an exception, and the
-                    ' stored result keeps the last IOException message.
-                    OK = True
+                    ' between that check and this one, the delete has still failed, so it ends in
+                    ' FileDeleteException, and the stored result keeps the last IOException message.
+                    Throw New FileDeleteException(paramNombreFicheroOriginal, "[IOException] No se ha borrado el fichero", Nothing)
                 End If
             Loop Until OK
 
