@@ -195,15 +195,15 @@ Namespace IO.Varios
                 Throw New FormatException($"[A] Nombre de fichero Copia [{campoNombreFicheroDestino.Name}] extraño, no puedo tratarlo")
             End If
 
-            ' Takes the first ")" anywhere in the name.
-            IndexCopySecond = NombreFicheroSinExtension.IndexOf(CIERRA_PARENTESIS)
+            ' Takes the first ")" found after the start of the number.
+            IndexCopySecond = NombreFicheroSinExtension.IndexOf(CIERRA_PARENTESIS, IndexCopyFirts, StringComparison.Ordinal)
 
             If IndexCopySecond = -1 Then
                 Throw New FormatException($"[B] Nombre de fichero Copia [{campoNombreFicheroDestino.Name}] extraño, no puedo tratarlo")
             End If
 
-            ' Rejects names where the first ")" is not after the number, e.g. a base name such as
-            ' "a(1)" already holding ")" gives [C].
+            ' Rejects names where the ")" directly follows "(", with no number between them, which
+            ' gives [C].
             If Not IndexCopyFirts < IndexCopySecond Then
                 Throw New FormatException($"[C] Nombre de fichero  Copia[{campoNombreFicheroDestino.Name}] extraño, no puedo tratarlo")
             End If
