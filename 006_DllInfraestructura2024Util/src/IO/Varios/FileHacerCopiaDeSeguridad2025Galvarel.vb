@@ -246,28 +246,30 @@ Namespace IO.Varios
                 End Try
 
                 'Ya no lo quiero más
-                Try
-                    ' Unlike the Back file delete, a failure here is not ignored: it is wrapped
-                    ' and thrown.
-                    Dim deleteFile2013Galvarel As New FileDeleteGalvarel(Me.NombreDeFicheroLogUsadoFI)
-                    deleteFile2013Galvarel.ExecuteTrabajo()
-                Catch ex As FileDeleteException
-                    Throw New LogSencillo2020Exception(New NombreDeFichero2020(Me.NombreDeFicheroLogUsadoFI),
-                                                       New NombreDeFichero2020(Me.campoNombreCompletoFicheroBackString),
-                                                       Me.campoSemaforoCopiaSeguridadRealizada,
-                                                       FileHacerCopiaDeSeguridad2025Galvarel.EXTENSION_POR_DEFECTO,
-                                                       Nothing,
-                                                       "Ha ocurrido haciendo una copia de seguridad. Proceso de borrado del fichero viejo LOG",
-                                                       ex)
-                Catch ex2 As Exception
-                    Throw New LogSencillo2020Exception(New NombreDeFichero2020(Me.NombreDeFicheroLogUsadoFI),
-                                                       New NombreDeFichero2020(Me.campoNombreCompletoFicheroBackString),
-                                                       Me.campoSemaforoCopiaSeguridadRealizada,
-                                                       FileHacerCopiaDeSeguridad2025Galvarel.EXTENSION_POR_DEFECTO,
-                                                       Nothing,
-                                                       "Ha ocurrido haciendo una copia de seguridad. Proceso de borrado del fichero viejo LOG",
-                                                       ex2)
-                End Try
+                If Me.campoSemaforoCopiaSeguridadRealizada Then
+                    Try
+                        ' Unlike the Back file delete, a failure here is not ignored: it is wrapped
+                        ' and thrown.
+                        Dim deleteFile2013Galvarel As New FileDeleteGalvarel(Me.NombreDeFicheroLogUsadoFI)
+                        deleteFile2013Galvarel.ExecuteTrabajo()
+                    Catch ex As FileDeleteException
+                        Throw New LogSencillo2020Exception(New NombreDeFichero2020(Me.NombreDeFicheroLogUsadoFI),
+                                                           New NombreDeFichero2020(Me.campoNombreCompletoFicheroBackString),
+                                                           Me.campoSemaforoCopiaSeguridadRealizada,
+                                                           FileHacerCopiaDeSeguridad2025Galvarel.EXTENSION_POR_DEFECTO,
+                                                           Nothing,
+                                                           "Ha ocurrido haciendo una copia de seguridad. Proceso de borrado del fichero viejo LOG",
+                                                           ex)
+                    Catch ex2 As Exception
+                        Throw New LogSencillo2020Exception(New NombreDeFichero2020(Me.NombreDeFicheroLogUsadoFI),
+                                                           New NombreDeFichero2020(Me.campoNombreCompletoFicheroBackString),
+                                                           Me.campoSemaforoCopiaSeguridadRealizada,
+                                                           FileHacerCopiaDeSeguridad2025Galvarel.EXTENSION_POR_DEFECTO,
+                                                           Nothing,
+                                                           "Ha ocurrido haciendo una copia de seguridad. Proceso de borrado del fichero viejo LOG",
+                                                           ex2)
+                    End Try
+                End If
 
             End If
 
