@@ -127,9 +127,11 @@ Namespace IO.Varios
         End Sub
 
         Public Sub New(paramInnerException As Exception)
-            ' A Nothing argument throws when its Message is read. This constructor leaves both
-            ' name fields Nothing.
+            ' A Nothing argument throws when its Message is read. This constructor sets both
+            ' names to empty names.
             MyBase.New(ComponerMensajeERROR(Nothing, Nothing, paramInnerException.Message, paramInnerException), paramInnerException)
+            Me.NombreFicheroOriginal = NombreDeFichero2020.CreateNew()
+            Me.NuevoNombreDeFichero = NombreDeFichero2020.CreateNew()
 
         End Sub
 
