@@ -267,9 +267,9 @@ Namespace IO.Varios
                     Throw New FileRenameException(NombreFicheroOriginal, NuevoNombreDeFichero, Nothing, ex)
                 End Try
 
-                ' Once the window has closed, the loop ends after this pass whatever happened, so
-                ' the copy fallback is tried at most once.
-                If Not (DateTime.Compare(auxLimiteReintentos, DateTime.Now) > 0) Then
+                ' Once the window has closed and the copy fallback has been tried, the loop ends
+                ' after this pass whatever happened, so the copy fallback is tried at most once.
+                If auxSegundaVez AndAlso Not (DateTime.Compare(auxLimiteReintentos, DateTime.Now) > 0) Then
                     auxExistenProblemasFicheTemporal = True
                 End If
 
