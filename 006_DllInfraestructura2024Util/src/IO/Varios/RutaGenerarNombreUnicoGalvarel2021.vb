@@ -152,7 +152,7 @@ Namespace IO.Varios
             Try
                 ' These checks run before Path.Combine, so a missing pair is reported as an
                 ' argument error of this class.
-                If (paramRutaInicial Is Nothing AndAlso paramRutaAñadida Is Nothing) Then
+                If (paramRutaInicial Is Nothing OrElse paramRutaAñadida Is Nothing) Then
                     Throw New ArgumentNullException
                 End If
                 If (paramRutaInicial Is Nothing AndAlso paramRutaAñadida.Length = 0) Then
