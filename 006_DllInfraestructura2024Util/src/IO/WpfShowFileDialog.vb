@@ -377,20 +377,20 @@ Namespace IO
             'Siempre SOLO QUEREMOS FICHEROS QUE EXISTAN 
             CheckFileExists = True
 
-            'Definimos el título del cuadro de diálogo
-            If TituloCuadroDialogo.Length < 1 Then
-                ' TituloCuadroDialogo must not be Nothing here, because Length is read directly.
-                ' The default title is stored on the property, so a later save on the same
-                ' instance keeps the open title.
-                TituloCuadroDialogo = TITLE_OPEN
-            End If
-
             'Iniciamos un objeto de tipo FileOpen
             pfileOpen = New OpenFileDialog
 
             'Hacemos el trabajo de configuración del control [pfileOpen]
             'en Readonly
             pfileOpen = CType(GetFileDialogHaceTrabajo(pfileOpen), OpenFileDialog)
+
+            'Definimos el título del cuadro de diálogo
+            If TituloCuadroDialogo.Length < 1 Then
+                ' TituloCuadroDialogo must not be Nothing here, because Length is read directly.
+                ' The default title is set only on this dialog, so the property stays empty
+                ' for later calls on the same instance.
+                pfileOpen.Title = TITLE_OPEN
+            End If
 
             'Devolvemos el cuadro de diálogo OPEN
             Return pfileOpen
@@ -408,19 +408,19 @@ Namespace IO
             '1. En modo SAVE el fichero puede NO existir
             CheckFileExists = False
 
-            '2. Definimos el título del cuadro de diálogo
-            If TituloCuadroDialogo.Length < 1 Then
-                ' Same rule as in open mode: once assigned, the default title stays on the
-                ' instance for every later dialog.
-                TituloCuadroDialogo = TITLE_SAVE
-            End If
-
             '3. Iniciamos un objeto de tipo SaveFileDialog
             pfileSave = New SaveFileDialog
 
 
             '4. Hacemos el trabajo de configuración del control [pfileTrabajo]
             pfileSave = CType(GetFileDialogHaceTrabajo(pfileSave), SaveFileDialog)
+
+            '2. Definimos el título del cuadro de diálogo
+            If TituloCuadroDialogo.Length < 1 Then
+                ' Same rule as in open mode: the default title is set only on this dialog,
+                ' not on the instance.
+                pfileSave.Title = TITLE_SAVE
+            End If
 
             'Devolvemos el cuadro de diálogo SAVE
             Return pfileSave
@@ -558,8 +558,8 @@ Namespace IO
                 ' no default extension on the dialog.
                 pfileDialog.DefaultExt = DefaultExt
 
-                ' The title is never empty here, because both Get*FileDialog callers fill it
-                ' before calling.
+                ' The title may be empty here. The Get*FileDialog callers then set the default
+                ' title for their mode on the dialog afterwards.
                 pfileDialog.Title = _TituloCuadroDialogo
 
             Catch ex As Exception
