@@ -106,8 +106,8 @@ Namespace IO
     ''' </summary>
     Public ReadOnly Property PendienteDeGrabar As Boolean
       Get
-        ' True after an edit that leaves text. False after New, Open, Insert, a completed save, or
-        ' when the box is emptied.
+        ' True after an edit or Insert that leaves text. False after New, Open, a completed save,
+        ' or when the box is emptied.
         Return Me.campoPendienteDeGrabar
       End Get
     End Property
@@ -207,9 +207,10 @@ Namespace IO
     ''' Opcion de menú de Archivo/New
     ''' </summary>
     Public Sub FileNew()
-      ' Clear already fires the box handler, which clears the flag. The file name is kept, so a
-      ' later Save targets the previous file.
+      ' Clear already fires the box handler, which clears the flag. The file name is cleared, so a
+      ' later Save asks for a new one.
       Me.CampoReferenciaTextBox.Clear()
+      Me.NombreFicheroFI = Nothing
       Me.campoPendienteDeGrabar = False
       Me.OnTextChanged()
     End Sub
@@ -230,7 +231,7 @@ Namespace IO
             '...........................................................................
             'Datos modificados de entrada/salida
             '...........................................................................
-            Me.NombreFicheroFI = New FileInfo(objProcedeLeerFicheroTextoDeEntrada.FullName)
+            Dim nombreDocumentoFI As FileInfo = Me.NombreFicheroFI
             '...........................................................................
             'Cargar el contenido del fichero seleccionado
             Me.ObjLector.ValorEntradaNombreFicheroFI = New FileInfo(objProcedeLeerFicheroTextoDeEntrada.FullName)
@@ -245,12 +246,12 @@ Namespace IO
             ' Setting CaretIndex has already collapsed the selection, so this inserts nothing.
             Me.CampoReferenciaTextBox.SelectedText = String.Empty
             '...........................................................................
-            'Sincronizar Lector --> Grabador
-            Me.NombreFicheroFI = Me.ObjLector.ValorEntradaNombreFicheroFI
+            'Mantener el nombre del documento en edición
+            Me.NombreFicheroFI = nombreDocumentoFI
             '...........................................................................
             'No grabado en disco el texto leido
-            Me.campoPendienteDeGrabar = False
-            ' The flag reset comes after the insertion, which has already fired the box's
+            Me.campoPendienteDeGrabar = Me.CampoReferenciaTextBox.Text.Length > 0
+            ' The flag is set after the insertion, which has already fired the box's
             ' TextChanged.
             Me.OnTextChanged()
         End Select
@@ -307,7 +308,7 @@ Namespace IO
       'Caso que el fichero de grabación NO exista, invocar al menú de grabación como
       'Else caución  por si los programadores principalaes utilizan la funcionalidad
       'de forma directa + incorrecta....
-      If Not Me.ObjGrabador.ValorEntradaNombreFicheroFI.Exists Then
+      If Me.campoNombreFicheroFI Is Nothing OrElse Not Me.ObjGrabador.ValorEntradaNombreFicheroFI.Exists Then
         '...............................................................................
         Using objProcedeGrabarFichero = New NombreDeFicheroSaveFileDialog2021
           ' With no file on disk under the current name, Save falls back to a save dialog. The
@@ -430,7 +431,7 @@ Namespace IO
     End Sub
 
     Public Sub New(innerException As Exception)
-      MyBase.New(innerException.Message, innerException)
+      MyBase.New(innerException?.Message, innerException)
       '.................................................................
       If innerException Is Nothing Then
         Throw New ArgumentException("Falta el objeto 'Exception' que contiene el error", innerException)
@@ -617,9 +618,9 @@ Namespace IO
     ''' de ellas.... y si no...
     ''' </summary>
     Public Function ToWpfFiltros() As WpfFiltros
-      ' The new object shares the same list instance. Add or Clear on either one is seen by both.
+      ' The new object gets its own copy of the list. Add or Clear on either one is not seen by the other.
       Dim salidaGrabar = New WpfFiltros With {
-        ._listaFiltros = Me._listaFiltros
+        ._listaFiltros = New List(Of ParejasFiltrosExtensionDescripcionStructure)(Me._listaFiltros)
       }
       '........................................
       Return salidaGrabar
@@ -632,8 +633,8 @@ Namespace IO
     ''' </summary>
     ''' <param name="unObjetoFiltros">Objeto del que se copian los filtros</param>
     Public Sub FromWpfFiltros(unObjetoFiltros As WpfFiltros)
-      ' Shares, rather than copies, the other object's list.
-      Me._listaFiltros = unObjetoFiltros._listaFiltros
+      ' Copies, rather than shares, the other object's list.
+      Me._listaFiltros = New List(Of ParejasFiltrosExtensionDescripcionStructure)(unObjetoFiltros._listaFiltros)
     End Sub
 
     ''' <summary>
