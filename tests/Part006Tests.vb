@@ -164,6 +164,29 @@ Namespace Tests
             Assert.Equal("45001", leida.CodigoPostal)
         End Sub
 
+        <Fact>
+        Public Sub Xml_ConOtraCodificacionElTextoSeRecuperaIgual()
+            Dim fichero As New FileInfo(Path.Combine(carpeta, "DireccionLatin1.xml"))
+            Dim direccion As New FileSerializacionXml2021_Test.Direccion With {
+                .Nombre = "Peñalara", .Line1 = "Calle Mayor 1", .Ciudad = "Cádiz", .CodigoPostal = "11001"}
+
+            Using serializar As New FileSerializaXmlGalvarel2021(fichero)
+                serializar.Codificacion = Encoding.Latin1
+                serializar.ObjetoQueSeSerializa = direccion
+                serializar.ExecuteTrabajo()
+            End Using
+
+            Dim leida As FileSerializacionXml2021_Test.Direccion
+            Using deserializar As New FileDeserializaGalvarelXml2021(fichero, New FileSerializacionXml2021_Test.Direccion)
+                deserializar.Codificacion = Encoding.Latin1
+                deserializar.ExecuteTrabajo()
+                leida = CType(deserializar.ObjetoQueSeDeserializa, FileSerializacionXml2021_Test.Direccion)
+            End Using
+
+            Assert.Equal("Peñalara", leida.Nombre)
+            Assert.Equal("Cádiz", leida.Ciudad)
+        End Sub
+
         ' ---- Loading and saving a text file ----
 
         <Fact>

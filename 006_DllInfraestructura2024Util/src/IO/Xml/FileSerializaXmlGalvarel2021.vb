@@ -80,6 +80,17 @@ Namespace IO.Xml
             ' file. The finished event comes last, after both steps succeed.
             Try
                 campoCadenaXml = FileSerializaXmlGalvarel2021.ExecuteCreacionCadenaXml(ObjetoQueSeSerializa)
+                ' The serializer declares UTF-8; only another encoding needs the declaration changed.
+                If Codificacion IsNot Nothing AndAlso Codificacion.WebName <> Encoding.UTF8.WebName Then
+                    Dim documentoXml As New Global.System.Xml.XmlDocument()
+                    documentoXml.PreserveWhitespace = True
+                    documentoXml.LoadXml(campoCadenaXml)
+                    Dim declaracion As Global.System.Xml.XmlDeclaration = TryCast(documentoXml.FirstChild, Global.System.Xml.XmlDeclaration)
+                    If declaracion IsNot Nothing Then
+                        declaracion.Encoding = Codificacion.WebName
+                        campoCadenaXml = documentoXml.OuterXml
+                    End If
+                End If
                 Using objCommand As New FileSaveTxtGalvarel2024
                     objCommand.ValorEntradaNombreFicheroFI = MyBase.NombreFicheroFileInfo
                     objCommand.Codificacion = Codificacion
