@@ -444,8 +444,8 @@ Public Class IniFile
             Dim ValorEncontrado As String = localvalorRetorno
 
 
-            ' A value beginning with '#' is returned as stored, without decoding any escapes.
-            If ValorEncontrado.StartsWith("#"c) Then
+            ' A value without any '#' holds no escapes and is returned as stored.
+            If Not ValorEncontrado.Contains("#"c) Then
 
                 localvalorRetorno = ValorEncontrado
 
@@ -484,6 +484,19 @@ Public Class IniFile
     End Function
 
     ''' <summary>
+    ''' Devuelve el texto original de un valor guardado por WriteValue (marcador de vacío y códigos entre '#').
+    ''' </summary>
+    Private Shared Function DecodificarValor(valor As String) As String
+        If valor = CADENA_VACIA Then Return String.Empty
+        If String.IsNullOrEmpty(valor) OrElse Not valor.Contains("#"c) Then Return valor
+        Dim valoresTrozos() As String = valor.Split("#"c)
+        For i As Integer = 1 To valoresTrozos.GetUpperBound(0) Step 2
+            valoresTrozos(i) = Convert.ToChar(Convert.ToInt32(valoresTrozos(i)))
+        Next
+        Return String.Join("", valoresTrozos)
+    End Function
+
+    ''' <summary>
     ''' Obtiene el valor de una clave a partir de la sección 
     ''' </summary>
     ''' <param name="seccion">Sección a explorar</param>
@@ -504,7 +517,7 @@ Public Class IniFile
             cadenaTemp = GetString(seccion, clave, valorPorDefecto.ToString(proveedorFormato))
 
             ' A stored value that does not parse yields 0, not the default.
-            If Not Double.TryParse(cadenaTemp, NumberStyles.Number, proveedorFormato, objetoretorno) Then
+            If Not Double.TryParse(cadenaTemp, NumberStyles.Number Or NumberStyles.AllowExponent, proveedorFormato, objetoretorno) Then
                 objetoretorno = 0
             End If
 
@@ -653,14 +666,25 @@ Public Class IniFile
         Dim bufferLocal As String = New String(NullChar(), MaxSectionSize)
 
         ' Same layout as the section names, with each entry as "key=value": "a=1\0b=2\0\0" returns
-        ' 8 and, split on NUL and '=', gives {"a", "1", "b", "2"}.
+        ' 8 and, split on NUL and then on the first '=', gives {"a", "1", "b", "2"}.
         longitudaRetornar = SafeNativeMethods.GetPrivateProfileSection(seccion, bufferLocal, bufferLocal.Length, ValorEntradaNombreFicheroFI.FullName)
 
         If longitudaRetornar > 0 Then
             bufferLocal = bufferLocal.Substring(0, longitudaRetornar - 1).TrimEnd()
             ' Pairs are read back by position, so each entry must split into exactly two pieces:
             ' one key and one value.
-            ArrayRetorno = bufferLocal.Split(NullChar(), CType("="c, Char))
+            Dim listaPiezas As New List(Of String)
+            For Each entrada As String In bufferLocal.Split(NullChar())
+                Dim posicionIgual As Integer = entrada.IndexOf("="c)
+                If posicionIgual < 0 Then
+                    listaPiezas.Add(entrada)
+                    listaPiezas.Add(String.Empty)
+                Else
+                    listaPiezas.Add(entrada.Substring(0, posicionIgual))
+                    listaPiezas.Add(entrada.Substring(posicionIgual + 1))
+                End If
+            Next
+            ArrayRetorno = listaPiezas.ToArray()
         End If
 
         Return ArrayRetorno
@@ -684,7 +708,7 @@ Public Class IniFile
         For Cuenta = arrayDatosCrudos.GetLowerBound(0) To arrayDatosCrudos.GetUpperBound(0) Step 2
             ' Dictionary.Add throws ArgumentException if the same key appears twice in the
             ' section.
-            miDiccionarioRetorno.Add(arrayDatosCrudos(Cuenta), arrayDatosCrudos(Cuenta + 1))
+            miDiccionarioRetorno.Add(arrayDatosCrudos(Cuenta), DecodificarValor(arrayDatosCrudos(Cuenta + 1)))
         Next
 
         Return miDiccionarioRetorno
@@ -706,7 +730,7 @@ Public Class IniFile
 
         ' Unlike the dictionary, the list keeps duplicate keys and the order of the file.
         For cuenta = obtenidoEntero.GetLowerBound(0) To obtenidoEntero.GetUpperBound(0) Step 2
-            ValorKeyValuePair = New KeyValuePair(Of String, String)(obtenidoEntero(cuenta), obtenidoEntero(cuenta + 1))
+            ValorKeyValuePair = New KeyValuePair(Of String, String)(obtenidoEntero(cuenta), DecodificarValor(obtenidoEntero(cuenta + 1)))
             miListaRetorno.Add(ValorKeyValuePair)
         Next
 
@@ -843,14 +867,14 @@ Public Class IniFile
             Dim localCaracterLF As Char = ChrW(10) ' char(10). &H0A (10)
             Dim localCaracterNull As Char = ChrW(0) ' char(0). &H00 (0)
 
-            ' CR and LF become NUL so the value stays on a single INI line; a line break would end
-            ' the entry and leave the rest as a separate line.
-            valor = valor.Replace(localCaracterCR, localCaracterNull)
-            valor = valor.Replace(localCaracterLF, localCaracterNull)
-
             ' A literal '#' is written as "#35#", 35 being its code, so the reader can treat every
             ' '#' as a delimiter; "a#b" is stored as "a#35#b".
             Dim valorPasoIntermedio As String = valor.Replace("#", "#" & Convert.ToInt32("#"c) & "#")
+
+            ' CR and LF are written as their codes between '#' so the value stays on a single INI
+            ' line; a line break would end the entry and leave the rest as a separate line.
+            valorPasoIntermedio = valorPasoIntermedio.Replace(localCaracterCR.ToString(), "#" & Convert.ToInt32(localCaracterCR) & "#")
+            valorPasoIntermedio = valorPasoIntermedio.Replace(localCaracterLF.ToString(), "#" & Convert.ToInt32(localCaracterLF) & "#")
 
             Dim valorAGrabar As String = valorPasoIntermedio
 
