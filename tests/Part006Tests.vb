@@ -57,6 +57,14 @@ Namespace Tests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub IniFileXml_UnaClaveQueFaltaConDefectoVacioDevuelveTextoVacio()
+            Using ini As New IniFileXml(New FileInfo(Path.Combine(carpeta, "Vacio.IniXml")))
+                ini.WriteValue("Ventana", "Titulo", "Hola")
+                Assert.Equal(String.Empty, ini.GetString("Ventana", "Subtitulo", ""))
+            End Using
+        End Sub
+
         ' ---- Report logs (LogParaInformesBase2025) ----
 
         Private NotInheritable Class InformeDePrueba

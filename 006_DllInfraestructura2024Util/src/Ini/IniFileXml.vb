@@ -753,15 +753,15 @@ Namespace Ini
                 If mNodoSeccion Is Nothing Then
 
                     'Tenemos que crear la seccion y la clave.
-                    mNodoSeccion = mNodoSeccionPlantilla.Clone
-                    ' Clone is deep, so each new section gets its own copy of the template's id
+                    mNodoSeccion = mXmlDoc.ImportNode(mNodoSeccionPlantilla, True)
+                    ' ImportNode is deep, so each new section gets its own copy of the template's id
                     ' attribute.
                     mNodoSeccion.Attributes(TEXTO_ID_SECCION).Value = sSeccion
 
-                    mNodoClave = mNodoClavePlantilla.Clone
+                    mNodoClave = mXmlDoc.ImportNode(mNodoClavePlantilla, True)
                     mNodoClave.Attributes(TEXTO_ID_CLAVE).Value = sClave
 
-                    mNodoValor = CType(mNodoValorPlantilla.Clone, XmlText)
+                    mNodoValor = CType(mXmlDoc.ImportNode(mNodoValorPlantilla, True), XmlText)
                     mNodoValor.Value = sValor
 
                     mNodoClave.AppendChild(mNodoValor)
@@ -781,11 +781,11 @@ Namespace Ini
                     If mNodoClave Is Nothing Then
 
                         'La clave no existe
-                        mNodoClave = mNodoClavePlantilla.Clone
+                        mNodoClave = mXmlDoc.ImportNode(mNodoClavePlantilla, True)
 
                         mNodoClave.Attributes(TEXTO_ID_CLAVE).Value = sClave
 
-                        mNodoValor = CType(mNodoValorPlantilla.Clone, XmlText)
+                        mNodoValor = CType(mXmlDoc.ImportNode(mNodoValorPlantilla, True), XmlText)
 
                         mNodoValor.Value = sValor
 
@@ -856,10 +856,9 @@ Namespace Ini
             End If
 
             If String.IsNullOrWhiteSpace(sValorPorDefecto) Then
-                ' A blank default is swapped for the CADENA_VACIA marker and returned as is,
-                ' without Decode. A missing key with a blank default therefore yields the marker
-                ' text, while a stored blank value yields an empty string.
-                sValorPorDefecto = CADENA_VACIA
+                ' A blank default is swapped for an empty string, so a missing key with a blank
+                ' default yields an empty string, as a stored blank value does.
+                sValorPorDefecto = String.Empty
             End If
 
             sSeccion = EncodeSeccion(sSeccion)
@@ -1844,8 +1843,7 @@ Namespace Ini
         Public Function GetString(sectionName As String, keyClave As String, defaultValue As String) As String Implements IIniFile.GetString
 
             ' Unlike the typed getters, blank section or key names throw ArgumentException here.
-            ' With a blank defaultValue and a missing key, the CADENA_VACIA marker itself comes
-            ' back, not an empty string.
+            ' With a blank defaultValue and a missing key, an empty string comes back.
             Return LeerINI(sectionName, keyClave, defaultValue)
 
         End Function
