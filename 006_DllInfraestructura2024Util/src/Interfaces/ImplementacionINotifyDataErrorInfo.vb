@@ -1,5 +1,6 @@
 Imports System.ComponentModel
 Imports System.Runtime.CompilerServices
+Imports System.Linq
 
 Namespace Interfaces
 ''' <summary>
@@ -90,7 +91,11 @@ Public Class ImplementacionINotifyDataErrorInfo
             Dim clave As String = kvpListaErrores.Key
 
             For Each item In kvpListaErrores.Value
-                lista.Add(clave, item)
+                If (lista.ContainsKey(clave) = True) Then
+                    lista(clave) = lista(clave) & Environment.NewLine & item
+                Else
+                    lista.Add(clave, item)
+                End If
             Next
         Next
 
@@ -98,18 +103,25 @@ Public Class ImplementacionINotifyDataErrorInfo
     End Function
 
     Private Sub NotifyDataErrorInfoSetListaErrores(listaErrores As Dictionary(Of String, String))
-        ' Clearing raises no ErrorsChanged. Only properties present in the new set get an event,
-        ' one per entry.
-        _diccionarioErrores.Clear()
+        ' Clearing raises ErrorsChanged for each property that had errors. Properties present in
+        ' the new set then get an event, one per entry.
+        SyncLock (_lockDiccionarioErrores)
+            Dim clavesAnteriores As New List(Of String)(_diccionarioErrores.Keys)
+            _diccionarioErrores.Clear()
 
-        If (listaErrores Is Nothing OrElse listaErrores.Count = 0) Then
-            Return
-        End If
+            For Each claveAnterior In clavesAnteriores
+                OnErrorsChanged(claveAnterior)
+            Next
 
-        For Each kvpErrores In listaErrores
-            ' Each key is a property name and its value is one message.
-            NotifyDataErrorInfoAddUnError(kvpErrores.Value, kvpErrores.Key)
-        Next
+            If (listaErrores Is Nothing OrElse listaErrores.Count = 0) Then
+                Return
+            End If
+
+            For Each kvpErrores In listaErrores
+                ' Each key is a property name and its value is one message.
+                NotifyDataErrorInfoAddUnError(kvpErrores.Value, kvpErrores.Key)
+            Next
+        End SyncLock
     End Sub
 
 #End Region
@@ -130,8 +142,8 @@ Public Class ImplementacionINotifyDataErrorInfo
     Public Function GetErrors(propertyName As String) As System.Collections.IEnumerable Implements INotifyDataErrorInfo.GetErrors
         If (String.IsNullOrEmpty(propertyName) = True) Then
             ' A null or empty name asks for errors of the whole object. This returns the
-            ' per-property lists themselves, not the individual messages.
-            Return _diccionarioErrores.Values
+            ' individual messages of every property.
+            Return _diccionarioErrores.Values.SelectMany(Function(l) l).ToList()
         Else
             If (_diccionarioErrores.ContainsKey(propertyName) = True) Then
                 Return _diccionarioErrores(propertyName)
