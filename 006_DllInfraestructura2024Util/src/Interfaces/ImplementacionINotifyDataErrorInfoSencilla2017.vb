@@ -244,7 +244,7 @@ Public Class ImplementacionINotifyDataErrorInfoSencilla2017
   Public Function GetErrors(paramPropertyName As String) As IEnumerable Implements INotifyDataErrorInfo.GetErrors
     ' paramPropertyName is ignored. The same multiline text is returned for any name, including
     ' Nothing or empty.
-    Return Me.ErrorDescripcionMultilinea
+    Return If(String.IsNullOrEmpty(Me.ErrorDescripcionMultilinea), New String() {}, New String() {Me.ErrorDescripcionMultilinea})
   End Function 'GetErrors
 
 #End Region
