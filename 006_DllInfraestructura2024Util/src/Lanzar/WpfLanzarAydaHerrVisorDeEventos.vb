@@ -48,8 +48,8 @@ Namespace Lanzar
                 Using oCommand = New InternetProcessStartUrlCommnad()
                     DirectCast(oCommand, DelegateCommand).Execute(lofile.FullName)
                     ' The result must be created inside the Using, since oCommand is disposed on
-                    ' exit. A True result still carries ErrorContent text.
-                    Return New ValidationResult(True, oCommand.ResultadoOperacion.ErrorContent.ToString())
+                    ' exit. The result carries the command's validity and ErrorContent text.
+                    Return New ValidationResult(oCommand.ResultadoOperacion.IsValid, oCommand.ResultadoOperacion.ErrorContent.ToString())
                 End Using
 
             Catch ex As Exception
