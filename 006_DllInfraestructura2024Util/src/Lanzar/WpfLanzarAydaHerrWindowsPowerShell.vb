@@ -127,11 +127,11 @@ Namespace Lanzar
                     Call _comandoInternetProcessStartUrl.Execute _
         (lOficheroPowerShellFI.FullName)
 
-                    ' The result is always True here, whatever the command reports. ErrorContent
+                    ' The result follows what the command reports. ErrorContent
                     ' must not be Nothing, or ToString throws and the Catch turns that into an
                     ' InvalidOperationException.
                     Return New ValidationResult _
-                (True, _comandoInternetProcessStartUrl.ResultadoOperacion.ErrorContent.ToString())
+                (_comandoInternetProcessStartUrl.ResultadoOperacion.IsValid, _comandoInternetProcessStartUrl.ResultadoOperacion.ErrorContent.ToString())
 
                 End Using
 
