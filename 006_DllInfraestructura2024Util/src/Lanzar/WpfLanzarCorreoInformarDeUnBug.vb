@@ -104,10 +104,10 @@ Namespace Lanzar
 
                 Dim mailToFinalString As String = String.Empty
 
-                ' Subject and body go into the mailto query as they are, with no escaping applied
-                ' here.
+                ' Subject and body are escaped before they go into the mailto query.
                 mailToFinalString =
-                    String.Format("{0}?subject={1}&body={2}", lMailToString, lSubject, lBody)
+                    String.Format("{0}?subject={1}&body={2}", lMailToString,
+                                  System.Uri.EscapeDataString(lSubject), System.Uri.EscapeDataString(lBody))
 
 
                 ' Connectivity is checked first, and the mail client is opened only when the
