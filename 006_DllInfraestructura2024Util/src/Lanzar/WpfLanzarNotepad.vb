@@ -83,10 +83,12 @@ Namespace Lanzar
 
             End If
 
-            ' This writes an empty temporary file. That file fails the length check in the
-            ' FileInfo overload, so Notepad opens with no file and the value returned is the
-            ' not-valid "vacío" result.
-            Return WpfLanzarNotepad.MostarTextoToNotePad(String.Empty)
+            ' Notepad is started with no file, so it opens an empty document. Disposing the
+            ' Process object only releases the local handle.
+            Using Proceso As Process = Process.Start(lOficheroNotepadFI.FullName)
+            End Using
+
+            Return New ValidationResult(True, Nothing)
 
         End Function
 
