@@ -70,6 +70,7 @@ Public NotInheritable Class WpfLanzarUnTextoToNavegador
                 rutaApp = Path.GetDirectoryName(nombreFicheroTemporalCompleto)
                 reportError.WriteLine("Fichero Temporal - Obtención del nombre (sin extension)")
                 nombreFicheroSinExtension = Path.GetFileNameWithoutExtension(nombreFicheroTemporalCompleto)
+                File.Delete(nombreFicheroTemporalCompleto)
                 reportError.WriteLine("Fichero Temporal - Montando nombre completo")
                 fichero = New FileInfo(Path.Combine(rutaApp, nombreFicheroSinExtension & ".html"))
                 reportError.WriteLine("Fichero Temporal - [{0}] ", fichero.FullName)
@@ -181,14 +182,15 @@ Public NotInheritable Class WpfLanzarUnTextoToNavegador
                 fichero.Refresh()
                 Using vuelca As New LanzarLinkProcessStartGalvarel(fichero.FullName)
                     reportError.WriteLine("Lanzar el navegador con la pagina Web - CanExecute [{0}]", vuelca.CanExecute)
-                    ' When CanExecute is False nothing is opened, and the method still returns the
-                    ' same success result below.
+                    ' When CanExecute is False nothing is opened, and the method returns a result
+                    ' marked not valid.
                     If vuelca.CanExecute Then
                         vuelca.Execute()
                         fueOcasionado = True
                         reportError.WriteLine("Lanzar el navegador con la pagina Web - Hecho")
                     Else
                         reportError.WriteLine("Lanzar el navegador con la pagina Web - PROBLEMA - No se ha hecho")
+                        Return New ValidationResult(False, reportError.ToString())
                     End If
                 End Using
                 '
@@ -205,7 +207,7 @@ Public NotInheritable Class WpfLanzarUnTextoToNavegador
                 reportError.WriteLine("FECHA (UTC)  : " & DateTime.Now.ToUniversalTime.ToString(CultureInfo.CurrentCulture))
                 reportError.WriteLine("DESCRIPCION  : ")
                 reportError.WriteLine("Proceso de lanzar un texto en el navegador por defecto")
-                reportError.WriteLine("Problemas al cargar la página [{0}] ", fichero.FullName)
+                reportError.WriteLine("Problemas al cargar la página [{0}] ", If(fichero Is Nothing, String.Empty, fichero.FullName))
                 reportError.WriteLine("MENSAJE DEL SISTEMA : ")
                 reportError.WriteLine(ex.Message)
                 reportError.Flush()
@@ -217,8 +219,8 @@ Public NotInheritable Class WpfLanzarUnTextoToNavegador
                 ' total before the file is deleted.
                 Threading.Thread.Sleep(1000)
                 reportError.WriteLine("Borrando fichero temporal del disco ")
-                fichero.Refresh()
                 If fichero IsNot Nothing Then
+                    fichero.Refresh()
                     If fichero.Exists Then
                         fichero.Delete()
                         fichero = Nothing
@@ -254,7 +256,7 @@ Public NotInheritable Class WpfLanzarUnTextoToNavegador
                 End Using
             End If
             '
-            Return New ValidationResult(fueOcasionado, Salida)
+            Return New ValidationResult(Not fueOcasionado, Salida)
             '
         End Using
         '
