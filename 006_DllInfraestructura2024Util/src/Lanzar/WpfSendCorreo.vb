@@ -71,7 +71,7 @@ Public NotInheritable Class WpfSendCorreo
             mailtoFinal = String.Format("{0}?subject={1}&body={2}",
                                         mailtoTo,
                                         subject,
-                                        textoConvertido)
+                                        Uri.EscapeDataString(textoConvertido))
             '
             Using vuelcaCorreo As New InternetProcessStartUrlCommnad()
                 vuelcaCorreo.Execute(mailtoFinal)
