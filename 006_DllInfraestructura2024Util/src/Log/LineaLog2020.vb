@@ -56,18 +56,19 @@ Namespace Log
             ' The timestamp is fixed in UTC when the object is built, not when the line is
             ' written, so a line buffered for a while keeps its creation time. The pattern
             ' yyyy-MM-dd T HH:mm:ssZ is 22 characters long, which matches TamañoCadenaHora.
+            Dim ahora As DateTime = DateTime.UtcNow
             Me.Hora = String.Format(CultureInfo.CurrentCulture,
                                     "{0,4:0000}-{1,2:00}-{2,2:00} T {3,2:00}:{4,2:00}:{5,2:00}Z",
-                                     DateTime.UtcNow.Year,
-                                     DateTime.UtcNow.Month,
-                                     DateTime.UtcNow.Day,
-                                     DateTime.UtcNow.Hour,
-                                     DateTime.UtcNow.Minute,
-                                     DateTime.UtcNow.Second)
+                                     ahora.Year,
+                                     ahora.Month,
+                                     ahora.Day,
+                                     ahora.Hour,
+                                     ahora.Minute,
+                                     ahora.Second)
 
 
             ' These defaults keep the fields non-null, so WriteLineaLog can call Split on the
-            ' text. A constructor that receives Nothing as the text would make that Split throw.
+            ' text. A constructor that receives Nothing as the text is written as 'Sin descripción'.
             Me.EntryType = MyEventLogEntryType.Information
             Me.LocalizacionDelEvento = String.Empty
             Me.TextoDelEvento = String.Empty
@@ -202,7 +203,7 @@ Namespace Log
             ' The text is split only on Environment.NewLine, and empty pieces are dropped. For
             ' example, "a" + NewLine + NewLine + "b" gives 2 pieces. Text that uses a bare
             ' line-feed stays as one piece.
-            Dim lineasDelErrorString As String() = Me.TextoDelEvento.Split(lineasParaElFicheroString, System.StringSplitOptions.RemoveEmptyEntries)
+            Dim lineasDelErrorString As String() = If(Me.TextoDelEvento, String.Empty).Split(lineasParaElFicheroString, System.StringSplitOptions.RemoveEmptyEntries)
             Dim contadorLineas As Integer = lineasDelErrorString.Length
 
             ' Empty or whitespace text is replaced and counted as exactly one line. This means an
@@ -391,7 +392,7 @@ Namespace Log
 
                 Me.Hora = Nothing
                 ' After this, every text field is Nothing. Calling WriteLineaLog on a disposed
-                ' line would then fail at the Split.
+                ' line would then fail at the first Write.
                 Me.EntryType = MyEventLogEntryType.None
                 Me.LocalizacionDelEvento = Nothing
                 Me.TextoDelEvento = Nothing
