@@ -242,6 +242,16 @@ Namespace Log
 
                     Catch ex As Exception
 
+                        ' The writer opened above is released here, so a failed write does not keep
+                        ' the file handle open.
+                        If campoObjEscritor IsNot Nothing Then
+                            Try
+                                campoObjEscritor.Dispose()
+                            Catch
+                            End Try
+                            campoObjEscritor = Nothing
+                        End If
+
                         Dim textoDelError As String
                         Using sw As New StringWriter
                             sw.WriteLine("Función EscibeTodoElAlmacen(")
