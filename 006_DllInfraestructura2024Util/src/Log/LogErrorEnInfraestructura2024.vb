@@ -29,7 +29,11 @@ Namespace Log
 
                 ' WPF clipboard access needs an STA thread and throws if the clipboard is busy; by
                 ' then the log entry is already written.
-                Clipboard.SetText(filePath, TextDataFormat.Text)
+                Try
+                    Clipboard.SetText(filePath, TextDataFormat.Text)
+                Catch exHilo As System.Threading.ThreadStateException
+                Catch exPortapapeles As Runtime.InteropServices.ExternalException
+                End Try
                 Dim STS_Texto = ""
                 Using SS As New System.IO.StringWriter
                     SS.WriteLine()
