@@ -35,6 +35,10 @@ Public MustInherit Class LogParaInformesBase2025
     ''' after the lock is released.
     ''' </summary>
     Private objBloqueador As Object = New Object()
+    ''' <summary>
+    ''' The buffer that has already been given the column headers.
+    ''' </summary>
+    Private objBufferConCabeceras As System.IO.StringWriter = Nothing
 
 #End Region 'Campos Privados y Protegidos
 
@@ -105,7 +109,12 @@ Public MustInherit Class LogParaInformesBase2025
 
                 ' "Empty" means nothing has been written yet. After Reset the buffer is new, so
                 ' the next entry carries the headers again.
-                If Me.ObjetoContenidoStringWriter.ToString().Length = 0 Then
+                Dim bufferVacio As Boolean
+                SyncLock Me.ObjetoContenidoSynchronizedWriter
+                    bufferVacio = Me.ObjetoContenidoStringWriter.ToString().Length = 0
+                End SyncLock
+                If bufferVacio AndAlso Not Object.ReferenceEquals(Me.objBufferConCabeceras, Me.ObjetoContenidoStringWriter) Then
+                    Me.objBufferConCabeceras = Me.ObjetoContenidoStringWriter
                     Renglon = objLinea.WriteCabeceras()
 
                     Renglon &= Environment.NewLine
@@ -497,15 +506,16 @@ Public MustInherit Class LogParaInformesBase2025
                 ' UTC timestamp shaped as "| yyyy/MM/ddTHH:mm:ssZ" with zero padding, so a year
                 ' prints with four digits and a month as two. It is taken each time ToString runs,
                 ' so every call gives a new footer.
+                Dim AhoraUtc As Date = Date.UtcNow
                 FormatoSalidaStringWriter.WriteLine(
                     value:=String.Format(
                         "| {0:0000}/{1:00}/{2:00}T{3:00}:{4:00}:{5:00}Z",
-                        Date.UtcNow.Year,
-                        Date.UtcNow.Month,
-                        Date.UtcNow.Day,
-                        Date.UtcNow.Hour,
-                        Date.UtcNow.Minute,
-                        Date.UtcNow.Second)
+                        AhoraUtc.Year,
+                        AhoraUtc.Month,
+                        AhoraUtc.Day,
+                        AhoraUtc.Hour,
+                        AhoraUtc.Minute,
+                        AhoraUtc.Second)
                     )
                 FormatoSalidaStringWriter.WriteLine(value:="| /Eof Informe ")
                 FormatoSalidaStringWriter.Flush()
