@@ -61,7 +61,12 @@ Public Class LogSencillo2020
     ''' Mutex compartido para la escritura sincrona
     ''' </summary>
     ''' <remarks></remarks>
-    Private Shared campoMutex As System.Threading.Mutex = Nothing
+    Private Shared campoMutex As System.Threading.Mutex = New System.Threading.Mutex
+    ''' <summary>
+    ''' Ultima escritura asincrona lanzada sobre el escritor
+    ''' </summary>
+    ''' <remarks></remarks>
+    Private campoTareaEscrituraPendiente As System.Threading.Tasks.Task = Nothing
 #End Region
 
 #Region "Propiedades fisicas de las clases"
@@ -103,11 +108,18 @@ Public Class LogSencillo2020
         campoNombreDeFicheroLogUsadoFI = paramNombreFicheroFileInfo
 
         ' -------------
-        Dim laUnidad As New System.IO.DriveInfo(paramNombreFicheroFileInfo.FullName)
+        Dim esUnidadFija As Boolean = False
+        Try
+            Dim laUnidad As New System.IO.DriveInfo(paramNombreFicheroFileInfo.FullName)
+            esUnidadFija = (laUnidad.DriveType = System.IO.DriveType.Fixed)
+        Catch ex As ArgumentException
+            ' una ruta de red no tiene letra de unidad
+            esUnidadFija = False
+        End Try
         ' A log path on any drive that is not fixed is replaced by the same file name under the
         ' current user's Desktop\Log_Borrable\. NombreDeFicheroLogUsadoFI then reports the
         ' replaced path.
-        If laUnidad.DriveType <> System.IO.DriveType.Fixed Then
+        If esUnidadFija = False Then
             ' 1/2 organizar en el escritorio LA NARANJA !! 
             Dim RutaBase As String = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory)
             ' 
@@ -447,10 +459,10 @@ Public Class LogSencillo2020
             campoObjStopWatch.Stop()
             ' Mostrar los resultados
             Dim ts As TimeSpan = campoObjStopWatch.Elapsed
-            ' VB "/" yields a fractional value that the "00" format rounds, so the last field
-            ' shows hundredths: 1 h 2 min 3 s 456 ms prints "01:02:03.46". Hours excludes whole
+            ' VB "\" truncates to whole hundredths, so the last field
+            ' shows hundredths: 1 h 2 min 3 s 456 ms prints "01:02:03.45". Hours excludes whole
             ' days, so a log open longer than 24 hours shows only the remainder.
-            Dim elapsedTime As String = String.Format("Tiempo invertido: {0:00}:{1:00}:{2:00}.{3:00}", ts.Hours, ts.Minutes, ts.Seconds, ts.Milliseconds / 10)
+            Dim elapsedTime As String = String.Format("Tiempo invertido: {0:00}:{1:00}:{2:00}.{3:00}", ts.Hours, ts.Minutes, ts.Seconds, ts.Milliseconds \ 10)
             Dim lineLog2000Time As New LineaLog2020(MyEventLogEntryType.SuccessAudit, "Elapsed Time", elapsedTime)
 
             ' escribir el tiempo transcurrido
@@ -936,10 +948,22 @@ Public Class LogSencillo2020
             ' waits on the same one, even when they write to different files. It does not
             ' coordinate with other processes, and the asynchronous write path never takes it.
             campoMutex.WaitOne()
-            '
-            campoObjEscritor.WriteLine(paramLineaLog.WriteLineaLog)
-            '
-            campoMutex.ReleaseMutex()
+            Try
+                ' esperar a que termine la escritura asincrona pendiente, si la hay
+                Dim laTareaPendiente As System.Threading.Tasks.Task = campoTareaEscrituraPendiente
+                If laTareaPendiente IsNot Nothing Then
+                    Try
+                        laTareaPendiente.Wait()
+                    Catch exTarea As AggregateException
+                        ' el fallo lo informa WriteEntryAsyncrono
+                    End Try
+                End If
+                '
+                campoObjEscritor.WriteLine(paramLineaLog.WriteLineaLog)
+                '
+            Finally
+                campoMutex.ReleaseMutex()
+            End Try
 
         Catch ex As LogSencillo2020Exception
             ' This rethrows unchanged, so the missing-writer error is not wrapped a second time by
@@ -1013,8 +1037,8 @@ Public Class LogSencillo2020
             ' AutoFlush stays True on this writer after the call, so from then on every
             ' synchronous WriteEntry also flushes immediately.
             campoObjEscritor.AutoFlush = True
-            Await campoObjEscritor.WriteLineAsync(paramLineaLog.WriteLineaLog)
-            Await campoObjEscritor.FlushAsync()
+            campoTareaEscrituraPendiente = AuxEscribirLineaAsync(campoObjEscritor, paramLineaLog.WriteLineaLog)
+            Await campoTareaEscrituraPendiente
 
         Catch ex As LogSencillo2020Exception
             Throw
@@ -1037,6 +1061,14 @@ Public Class LogSencillo2020
                 contenido, ex)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Escribe la linea y vacia el escritor de forma asincrona
+    ''' </summary>
+    Private Shared Async Function AuxEscribirLineaAsync(paramEscritor As System.IO.StreamWriter, paramTexto As String) As System.Threading.Tasks.Task
+        Await paramEscritor.WriteLineAsync(paramTexto).ConfigureAwait(False)
+        Await paramEscritor.FlushAsync().ConfigureAwait(False)
+    End Function
 
     ''' <summary>
     ''' This requires an open writer; after Close or Dispose the field is Nothing.
