@@ -26,7 +26,10 @@ Public Class TextoInformativoLog
         End If
         'Inicializamos solo una vez y en la primera llamada esta a nulo, mutex para gestion de proceso
         If campoMutex Is Nothing Then
-            campoMutex = New Mutex()
+            Dim localMutexNuevo As New Mutex()
+            If Interlocked.CompareExchange(campoMutex, localMutexNuevo, Nothing) IsNot Nothing Then
+                localMutexNuevo.Dispose()
+            End If
         End If
 
         ' Any exception inside becomes the returned text instead of propagating, so composing a
