@@ -333,6 +333,13 @@ Namespace Tests
             End Using
         End Sub
 
+        <Theory>
+        <InlineData("foto.NEF")>
+        <InlineData("foto.dng")>
+        Public Sub IsImageRaw_LasExtensionesRawDeLaListaSonRaw(nombre As String)
+            Assert.True(IsImageRaw.IsRaw(New FileInfo(Path.Combine(carpeta, nombre))))
+        End Sub
+
         ' ---- Counters and progress percentage ----
 
         <Fact>

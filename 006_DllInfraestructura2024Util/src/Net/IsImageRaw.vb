@@ -39,18 +39,25 @@ Namespace Net
             Return True
 
           Case ".DNG"
+            Return True
 
           Case ".NEF"
+            Return True
 
           Case ".NRW"
+            Return True
 
           Case ".ORF"
+            Return True
 
           Case ".RAF"
+            Return True
 
           Case ".RW2"
+            Return True
 
           Case ".SRW"
+            Return True
 
           Case Else
 
