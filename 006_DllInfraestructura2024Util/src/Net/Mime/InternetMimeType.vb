@@ -99,6 +99,7 @@ Public Class InternetMimeType
     ''' </summary>
     Private ReadOnly campoColeccionDeTiposMime As New MimeTypeColeccion()
     Private campoListaConLosResultados As List(Of MimeTypeVO) = New List(Of MimeTypeVO)
+    Private campoExtensionBuscada As String = Nothing
 
     '===[CAMPOS PARA MANEJAR LAS PROPIEDADES]===
     '******* PROPIEDADES GET DE SOLO LECTURA **********
@@ -246,12 +247,10 @@ Public Class InternetMimeType
 
             'controlar que la busqueda actual sea distinta a la de la
             'propiedad Extension
-            If String.Equals(extensionControlada, Me.Extension) Then
-                ' Me.Extension reads the first held result from any earlier search, including a
-                ' search by mime string, so a matching extension returns that list without
-                ' querying again. If no results are held, Extension is an empty string, and an
-                ' empty controlled extension returns the empty list here without the not-found
-                ' exception.
+            If String.Equals(extensionControlada, Me.Extension) AndAlso String.Equals(extensionControlada, campoExtensionBuscada) Then
+                ' The held list is only reused when it came from an earlier search by this same
+                ' extension; results of a search by mime string or of an invented type are
+                ' queried again.
                 Return campoListaConLosResultados
             End If
 
@@ -267,6 +266,7 @@ Public Class InternetMimeType
 
             'Actualizar la variable global con los resultados
             campoListaConLosResultados = miListaBusqueda
+            campoExtensionBuscada = extensionControlada
 
         Catch ex As Exception
             ' A bare Throw rethrows with the original stack trace; the exception reaches the
@@ -335,6 +335,7 @@ Public Class InternetMimeType
     Public Function BuscarLasExtensionesDeUnValorMime(paramCadenaMimeType As String) As List(Of MimeTypeVO)
         'limpiar las variables resultados
         campoListaConLosResultados = New List(Of MimeTypeVO)
+        campoExtensionBuscada = Nothing
 
         ' The field was cleared above, so if this search fails, the properties return empty
         ' strings instead of the previous result.
@@ -391,6 +392,7 @@ Public Class InternetMimeType
     Public Function BuscarTipoMimeInventado(paramExtension As String) As List(Of MimeTypeVO)
         'limpiar las variables resultados
         campoListaConLosResultados = New List(Of MimeTypeVO)
+        campoExtensionBuscada = Nothing
 
         Dim miListaBusqueda As List(Of MimeTypeVO)
         Try
