@@ -1632,7 +1632,7 @@ Namespace Net.Mime
             ' Several extensions map to the same "application/msword" type as the "msword" name
             ' entry above. A reverse lookup from that type can therefore meet several entries.
             AddLocal(".doc", "application/msword ")
-            AddLocal(".docx", "application/msword ")
+            AddLocal(".docx", "application/vnd.openxmlformats-officedocument.wordprocessingml.document ")
             AddLocal(".dot", "application/msword ")
             AddLocal(".w6w", "application/msword ")
             AddLocal(".wiz", "application/msword ")
