@@ -167,10 +167,10 @@ Partial Public Class MimeTypeColeccion
         AddLocal(" vnd.nuera.ecelp9600 ", "audio/vnd.nuera.ecelp9600 ")
         AddLocal(" vnd.octel.sbc ", "audio/vnd.octel.sbc ")
         AddLocal(" vnd.presonus.multitrack ", "audio/vnd.presonus.multitrack ")
-        ' The first argument carries the whole note text, spaces included, so this entry is keyed
-        ' on " vnd.qcelp - DEPRECATED in favor of audio/qcelp " and not on the bare subtype. The
+        ' This subtype is deprecated in favor of audio/qcelp, and the entry is keyed on the bare
+        ' subtype like its neighbours. The
         ' ".qcp" entry further down maps to the same type, "audio/vnd.qcelp ".
-        AddLocal(" vnd.qcelp - DEPRECATED in favor of audio/qcelp ", "audio/vnd.qcelp ")
+        AddLocal(" vnd.qcelp ", "audio/vnd.qcelp ")
         AddLocal(" vnd.rhetorex.32kadpcm ", "audio/vnd.rhetorex.32kadpcm ")
         AddLocal(" vnd.rip ", "audio/vnd.rip ")
         AddLocal(" vnd.sealedmedia.softseal.mpeg ", "audio/vnd.sealedmedia.softseal.mpeg ")
@@ -411,7 +411,7 @@ Partial Public Class MimeTypeColeccion
         ' them. So "raw " is the key here, not "raw".
         AddLocal("raw ", "image/raw")
         AddLocal("cr2 ", "image/cr2")
-        AddLocal("arw ", "image/arv")
+        AddLocal("arw ", "image/arw")
     End Sub
 
     ''' <summary>
