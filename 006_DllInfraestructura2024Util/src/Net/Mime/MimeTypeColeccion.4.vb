@@ -107,7 +107,7 @@ Partial Public Class MimeTypeColeccion
 
         AddLocal(" ulpfec ", " text/ulpfec ")
 
-        AddLocal(" System.Uri-list ", " text/uri-list ")
+        AddLocal(" uri-list ", " text/uri-list ")
 
         AddLocal(" vcard ", " text/vcard ")
 
