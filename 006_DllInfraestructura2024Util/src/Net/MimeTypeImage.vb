@@ -68,6 +68,7 @@ Namespace Net
             _NombreFicheroFileInfo = Nothing
           End Try
           _IsImagen = False
+          _EventLogEntryType = EventLogEntryType.Error
           ErrorAdd(KeyMensajesErrorE.ArgumentNullException, _writerMain.ToString)
 
           Return False
@@ -395,8 +396,8 @@ Namespace Net
     ''' Obtiene la descripción de los errores del nombre de la propiedad especificado.
     ''' </summary>
     Public Function GetErrors(paramPropertyName As String) As System.Collections.IEnumerable Implements System.ComponentModel.INotifyDataErrorInfo.GetErrors
-      ' The property name is ignored, so any name gets the same latest description.
-      Return Me.ErrorDescripcion
+      ' The property name is ignored, so any name gets the same latest description while an error is set.
+      Return If(Me.HasErrors, New String() {Me.ErrorDescripcion}, New String() {})
     End Function
 
 
