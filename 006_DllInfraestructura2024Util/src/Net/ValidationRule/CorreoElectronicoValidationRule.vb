@@ -232,7 +232,7 @@ Namespace Net.ValidationRule
             '      http://msdn.microsoft.com/es-es/library/system.text.regularexpressions.regex.aspx
             '
             Try
-                Const EXPRESION_REGULAR_VALIDAR_EMAIL As String = "\A(mailto:)?([\w|\-]{2,})(\.[\w|\-]{2,})*@(\w{2,}\.){1,}(\w{2,4})\Z"
+                Const EXPRESION_REGULAR_VALIDAR_EMAIL As String = "\A(mailto:)?([\w\-]{2,})(\.[\w\-]{2,})*@([\w\-]{2,}\.){1,}(\w{2,4})\Z"
                 If String.IsNullOrEmpty(EXPRESION_REGULAR_VALIDAR_EMAIL) Then Return New ValidationResult(False, "La cadena con la expresión regular de validación no puede ser una cadena nula o vacía")
 
                 ' IgnoreCase makes "MAILTO:" match as well as "mailto:".
