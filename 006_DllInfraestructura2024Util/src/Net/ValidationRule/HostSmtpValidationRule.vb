@@ -213,12 +213,11 @@ Namespace Net.ValidationRule
             '
             Try
                 ' The first label must be exactly smtp, pop3 or imap. Any middle labels need at
-                ' least 3 word characters, and the last label needs 2 to 4. The optional suffix
-                ' must be a colon, exactly 3 digits, a colon and exactly 1 digit. Examples:
-                ' "smtp.gmail.com:465:1" matches. "mail.gmail.com" fails on the first label,
-                ' "smtp.gmail.com:587" fails because the trailing ":digit" is missing, and
-                ' "smtp.ab.com" fails because "ab" is too short for a middle label.
-                Const EXPRESION_REGULAR_VALIDAR_SMTP_HOST As String = "\A(smtp|pop3|imap)(\.\w{3,})*(\.)(\w{2,4})(:[0-9]{3}:[0-9]{1})?\Z"
+                ' least 3 word characters or hyphens, and the last label needs 2 or more. The optional
+                ' suffix is a colon and 1 to 5 digits, optionally followed by a colon and exactly 1 digit. Examples:
+                ' "smtp.gmail.com:465:1" and "smtp.gmail.com:587" match. "mail.gmail.com" fails on the first label,
+                ' and "smtp.ab.com" fails because "ab" is too short for a middle label.
+                Const EXPRESION_REGULAR_VALIDAR_SMTP_HOST As String = "\A(smtp|pop3|imap)(\.[\w-]{3,})*(\.)(\w{2,})(:[0-9]{1,5}(:[0-9]{1})?)?\Z"
                 If String.IsNullOrEmpty(EXPRESION_REGULAR_VALIDAR_SMTP_HOST) Then Return New ValidationResult(False, "La cadena con la expresión regular de validación no puede ser una cadena nula o vacía")
 
                 ' IgnoreCase makes "SMTP.Gmail.COM" match as well.
