@@ -319,7 +319,7 @@ Namespace Net.ValidationRule
                     miColeccioStringProblemas.Add(String.Format("Problema, La contraseña [{0}] tiene los caracteres de la fila inferior del teclado [{1}]", paramContraseña, miFila))
                 End If
 
-                miFila = "zxcvbnm".ToUpper
+                miFila = "zxcv".ToUpper
                 If (miPassword.Contains(miFila)) Then
                     miColeccioStringProblemas.Add(String.Format("Problema, La contraseña [{0}] tiene los caracteres de la fila inferior del teclado [{1}]", paramContraseña, miFila))
                 End If
