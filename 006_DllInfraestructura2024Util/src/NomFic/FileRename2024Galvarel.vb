@@ -70,8 +70,8 @@ Namespace NomFic
         Public Sub New(paramValorEntradaNombreFicheroViejoFI As System.IO.FileInfo, paramValorEntradaNombreFicheroNuevoFI As System.IO.FileInfo)
             Me.New()
 
-            ArgumentNullException.ThrowIfNull("paramValorEntradaNombreFicheroViejoFI", "NameOf(paramValorEntradaNombreFicheroViejoFI)")
-            ArgumentNullException.ThrowIfNull("paramValorEntradaNombreFicheroNuevoFI", "NameOf(paramValorEntradaNombreFicheroNuevoFI)")
+            ArgumentNullException.ThrowIfNull(paramValorEntradaNombreFicheroViejoFI, NameOf(paramValorEntradaNombreFicheroViejoFI))
+            ArgumentNullException.ThrowIfNull(paramValorEntradaNombreFicheroNuevoFI, NameOf(paramValorEntradaNombreFicheroNuevoFI))
 
             ValorEntradaNombreFicheroViejoFI = paramValorEntradaNombreFicheroViejoFI
             ValorEntradaNombreFicheroNuevoFI = paramValorEntradaNombreFicheroNuevoFI
@@ -119,10 +119,11 @@ Namespace NomFic
             End Using
 
             ' Reglas de negocio: EL FICHERO A MOVER DEBE EXISTIR físicamente en el directorio.
+            ValorEntradaNombreFicheroViejoFI.Refresh()
             If Not ValorEntradaNombreFicheroViejoFI.Exists Then
                 ' Exists is read from FileInfo's cached state, filled at its first query and
-                ' renewed only by Refresh. The new name is never refreshed, so repeated
-                ' validations on the same objects can see the disk as it was at that first query.
+                ' renewed only by Refresh. Both names are refreshed before their check, so each
+                ' validation sees the disk as it is now.
                 auxListaResultados.Add(String.Format("{0} -- {1}", "Parámetro Nombre Fichero Viejo ", "ERROR - Regla de negocio: El nombre nuevo del viejo DEBE EXISTIR en el disco"))
             End If
 
@@ -138,13 +139,14 @@ Namespace NomFic
             End Using
 
             ' Reglas de negocio: EL FICHERO NO PUEDE EXISTIR físicamente en el directorio.
+            ValorEntradaNombreFicheroNuevoFI.Refresh()
             If ValorEntradaNombreFicheroNuevoFI.Exists Then
                 auxListaResultados.Add(String.Format("{0} -- {1}", "Parámetro Nombre Fichero Nuevo ", "ERROR - Regla de negocio: El nombre nuevo del fichero NO PUEDE existir en el disco"))
             End If
 
             'Casos particularizados a este objeto. Los parametros Nombres de Ficheros
             'no pueden ser iguales 
-            If ResultadoValidacion.IsValid Then
+            If ValorEntradaNombreFicheroViejoFI IsNot Nothing AndAlso ValorEntradaNombreFicheroNuevoFI IsNot Nothing Then
 
                 If String.Equals(ValorEntradaNombreFicheroViejoFI.FullName.ToUpper, ValorEntradaNombreFicheroNuevoFI.FullName.ToUpper) Then
                     auxListaResultados.Add(String.Format("{0} -- {1}", "Parámetros, Nombre de Fichero", "ERROR - Regla de negocio: Los Nombres de fichero viejo y nuevo SON IGUALES"))
@@ -280,14 +282,13 @@ Namespace NomFic
             Dim auxValidationResult As New ValidationResult(auxIsValid, memoMensaje)
 
             Try
-                ' Refresh renews the state cached during validation. RenameFile itself works from
+                ' Refresh renews the state cached during validation. MoveFile itself works from
                 ' FullName only.
                 ValorEntradaNombreFicheroViejoFI.Refresh()
 
-                ' Only the new FileInfo's Name is passed, because RenameFile rejects a path there.
-                ' The file stays in the old name's folder, while validation checked the new
-                ' FileInfo at its own full path.
-                Microsoft.VisualBasic.FileIO.FileSystem.RenameFile(ValorEntradaNombreFicheroViejoFI.FullName, ValorEntradaNombreFicheroNuevoFI.Name)
+                ' The new FileInfo's full path is passed, so the file ends at the same path that
+                ' validation checked for the new FileInfo.
+                Microsoft.VisualBasic.FileIO.FileSystem.MoveFile(ValorEntradaNombreFicheroViejoFI.FullName, ValorEntradaNombreFicheroNuevoFI.FullName)
 
                 auxIsValid = True
 
