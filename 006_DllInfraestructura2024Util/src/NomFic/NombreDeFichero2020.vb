@@ -978,9 +978,9 @@ Namespace NomFic
 
             ' String hash codes in .NET 8 are randomized per process, so this value must not be
             ' stored or compared across runs.
-            Dim hash As Long = Me.Ruta.GetHashCode()
-            hash = hash Xor Me.GetNombreSinExtension.GetHashCode()
-            hash = hash Xor Me.Extension.GetHashCode()
+            Dim hash As Long = Me.Ruta.ToUpper.GetHashCode()
+            hash = hash Xor Me.GetNombreSinExtension.ToUpper.GetHashCode()
+            hash = hash Xor Me.Extension.ToUpper.GetHashCode()
 
             ' Each Integer hash widens to Long with sign extension, and the XOR of sign-extended
             ' values stays inside the Int32 range, so Convert.ToInt32 cannot overflow.
