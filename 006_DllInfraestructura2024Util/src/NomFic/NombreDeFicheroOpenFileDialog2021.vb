@@ -66,6 +66,7 @@ Namespace NomFic
                     textoDelMensaje.WriteLine("GetType: [{0}]", ex.GetType().ToString())
                     textoDelMensaje.WriteLine("Message: [{0}]", ex.Message)
                     textoDelMensaje.WriteLine("/Eof")
+                    Throw New Exception(textoDelMensaje.ToString(), ex)
                 End Using
             End Try
         End Function
