@@ -213,8 +213,8 @@ Public Class NombreFicheroFileInfoValidationRule : Inherits System.Windows.Contr
                 ' Example: "C:\Windows\temp\prueba.txt" gives _unidad "C:\", DirectoryName
                 ' "C:\Windows\temp", and after removing the root _ruta "Windows\temp". _nombre is
                 ' "prueba" and _extension is ".txt".
-                _ruta = _nombreFicheroFileInfo.DirectoryName
-                If Not String.IsNullOrWhiteSpace(_unidad) Then
+                _ruta = If(_nombreFicheroFileInfo.DirectoryName, String.Empty)
+                If Not String.IsNullOrWhiteSpace(_unidad) AndAlso _ruta.Length >= _unidad.Length Then
                     ' Removing by length relies on DirectoryName starting with the same root,
                     ' which holds because both come from FullName.
                     _ruta = _ruta.Remove(0, _unidad.Length)
