@@ -371,9 +371,9 @@ Namespace NomFic
         End Function
 
         '----------------------------------------------------------------- metodo de instancia de igualdad de objeto
-        Public Overloads Function Equals(obj As Object) As Boolean
+        Public Overloads Overrides Function Equals(obj As Object) As Boolean
             '---- Lo primero es asegurarte que ambos son del mismo tipo
-            If obj.GetType IsNot GetType(UnFicheroFI) Then
+            If obj Is Nothing OrElse obj.GetType IsNot GetType(UnFicheroFI) Then
                 ' Only an object whose runtime type is exactly UnFicheroFI can match. A
                 ' UtilFichero passed as Object gives False.
                 Return False
