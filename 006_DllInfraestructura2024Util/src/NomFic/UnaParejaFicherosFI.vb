@@ -218,8 +218,8 @@ Namespace NomFic
       ' This runs Reset first, so both UnFicheroFI holders exist before the property setters write
       ' into them. Without it the setters would dereference Nothing.
       Me.New()
-      ArgumentNullException.ThrowIfNull("paramFicheroOriginalViejoFI", "NameOf(paramFicheroOriginalViejoFI)")
-      ArgumentNullException.ThrowIfNull("paramFicheroGeneradoNuevoFI", "NameOf(paramFicheroGeneradoNuevoFI)")
+      ArgumentNullException.ThrowIfNull(paramFicheroOriginalViejoFI, NameOf(paramFicheroOriginalViejoFI))
+      ArgumentNullException.ThrowIfNull(paramFicheroGeneradoNuevoFI, NameOf(paramFicheroGeneradoNuevoFI))
       Me.FicheroViejoFI = paramFicheroOriginalViejoFI
       Me.FicheroNuevoFI = paramFicheroGeneradoNuevoFI
     End Sub
@@ -588,7 +588,7 @@ Namespace NomFic
               miSW.WriteLine("Problemas de conversión")
               miSW.WriteLine("ERROR - Regla de negocio, El objeto a validar Debe ser sel tipo [UnaParejaFicherosFI]")
               miSW.WriteLine("En teoría... el objeto [paramValue] debe contener (en realidad) un objeto [UnaParejaFicherosFI]")
-              miSW.WriteLine("Pero contiene un objeto del tipo : {0}", uneparejafichero.GetType)
+              miSW.WriteLine("Pero contiene un objeto del tipo : {0}", paramValue.GetType)
               miSW.WriteLine("Problema: {0}", ex.Message)
               miSW.Flush()
               mensaje_error = miSW.ToString
@@ -639,7 +639,7 @@ Namespace NomFic
                                          '' ---------------------------------------------------------------------------
 
                                          '' ---------------------------------------------------------------------------
-                                         If Me.ResultadoValidacion.IsValid Then
+                                         If listaDeErroresEncontrados.Count = 0 Then
                                            If Util.Directorios.UtilDirectorios.Equals(uneparejafichero.FicheroViejoFI, uneparejafichero.FicheroNuevoFI) Then
                                              listaDeErroresEncontrados.Add(String.Format("{0} -- {1}",
                                                                                          "Parámetros, [Nombres de Ficheros]",
