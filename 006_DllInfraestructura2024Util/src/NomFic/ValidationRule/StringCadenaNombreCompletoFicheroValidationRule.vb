@@ -441,7 +441,7 @@ Namespace NomFic.ValidationRule
                     errorDeSistema = swError.ToString
                 End Using
 
-                If result.IsValid = False Then
+                If Not String.IsNullOrWhiteSpace(errorDeSistema) Then
                     Using swError As New StringWriter(CultureInfo.CurrentCulture)
                         If Not String.IsNullOrWhiteSpace(errorFinal) Then
                             swError.Write(errorFinal)
