@@ -14,9 +14,9 @@ Public Class PorcentajeRealizado2021
     Implements IPorcentajeRealizadoTiemposString
     Implements IDisposable
     ''' <summary>
-    ''' Shared by all instances and created on the first Identificador write.
+    ''' Shared by all instances and created when the class is first used.
     ''' </summary>
-    Private Shared campoMutex As Threading.Mutex = Nothing 'Se inicializa aquí para evitar problemas.
+    Private Shared campoMutex As Threading.Mutex = New Threading.Mutex() 'Se inicializa aquí para evitar problemas.
 
 #Region "Informacion de la clase"
     Public Shared ReadOnly Property CompanyName As String
@@ -78,10 +78,10 @@ Public Class PorcentajeRealizado2021
                     ByVal paranValorCienPorCien As Int64,
                     ByVal paramIdentificacionObjetoLanzador As String)
         MyBase.New()
-        ' Set before the total. The total is still 0 here, so the partial value is floored at zero
-        ' but not capped by the total.
-        ValorParcial = paramValorParcial
+        ' Set after the total, so the partial value is floored at zero and capped by a positive
+        ' total.
         Me.Valor100Por100 = paranValorCienPorCien
+        ValorParcial = paramValorParcial
         Me._identificacionObjetoLanzador = paramIdentificacionObjetoLanzador
     End Sub
 
@@ -92,11 +92,11 @@ Public Class PorcentajeRealizado2021
     Public Overloads Shared Function Create(ByVal pValorParcial As Int64,
                                             ByVal pValorCienPorCien As Int64,
                                             ByVal pIdentificacionObjetoLanzador As String) As PorcentajeRealizado2021
-        ' The initializer runs after New(), whose total is 0, so ValorParcial is not capped here
-        ' either. The identifier is written directly, without the mutex.
+        ' The initializer runs after New(); the total is set first so ValorParcial is capped by
+        ' it. The identifier is written directly, without the mutex.
         Dim retorno As PorcentajeRealizado2021 = New PorcentajeRealizado2021() With
-                                                                   {.ValorParcial = pValorParcial,
-                                                                    .Valor100Por100 = pValorCienPorCien,
+                                                                   {.Valor100Por100 = pValorCienPorCien,
+                                                                    .ValorParcial = pValorParcial,
                                                                     ._identificacionObjetoLanzador = pIdentificacionObjetoLanzador}
         Return retorno
     End Function
@@ -157,7 +157,7 @@ Public Class PorcentajeRealizado2021
             ' Reading the percentage here also starts or stops the stopwatch. For example,
             ' identifier Copia at 37 of 150 gives "Copia .: 24.67%", with the decimal separator of
             ' the current culture.
-            If _identificacionObjetoLanzador.Length > 0 Then
+            If Not String.IsNullOrEmpty(_identificacionObjetoLanzador) Then
                 retorno = String.Format(CultureInfo.CurrentCulture,
                                         "{0} .: {1:#0.##}%",
                                             _identificacionObjetoLanzador,
@@ -245,7 +245,7 @@ Public Class PorcentajeRealizado2021
         If Me.objStopWatch Is Nothing Then Exit Sub
         Me.objStopWatch.Stop()
     End Sub
-    Private objStopWatch As Stopwatch
+    <NonSerialized> Private objStopWatch As Stopwatch
 
 #Region "IPorcentajeRealizadoTiempos"
     ''' <summary>
@@ -376,7 +376,7 @@ Public Class PorcentajeRealizado2021
                         If paramElapsedTime.Seconds > 10 Then
                             retorno = String.Format("Quedan menos de {0,2:#0} segundos", paramElapsedTime.Seconds)
                         Else
-                            retorno = String.Format("{0,2:#0}.{1,2:#0} segundos", paramElapsedTime.Seconds, paramElapsedTime.Milliseconds / 10)
+                            retorno = String.Format("{0,2:#0}.{1:00} segundos", paramElapsedTime.Seconds, paramElapsedTime.Milliseconds \ 10)
                         End If
                     End If
                 End If
