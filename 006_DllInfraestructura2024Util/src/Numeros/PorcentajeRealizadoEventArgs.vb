@@ -42,6 +42,7 @@ Public Class PorcentajeRealizadoEventArgs
         Set(value As String)
             If Me.CampoObjCalculosPorcentajeRealizado Is Nothing Then
                 Me.CampoObjCalculosPorcentajeRealizado = New PorcentajeRealizado2021(0, 100, String.Empty)
+                Me._disposedValue = False
             End If
             Me.CampoObjCalculosPorcentajeRealizado.Identificador = value
         End Set
