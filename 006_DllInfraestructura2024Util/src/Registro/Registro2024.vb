@@ -56,14 +56,15 @@ Namespace Registro
                             ' The value name is the local time down to the millisecond. Two writes
                             ' in the same millisecond use the same name, and SetValue replaces the
                             ' earlier text.
+                            Dim ahora As DateTime = DateTime.Now
                             Dim cadFecha As String = String.Format("{0:0000}/{1:00}/{2:00}T{3:00}:{4:00}:{5:00}:{6:000}Z",
-                                                            DateTime.Now.Year,
-                                                            DateTime.Now.Month,
-                                                            DateTime.Now.Day,
-                                                            DateTime.Now.Hour,
-                                                            DateTime.Now.Minute,
-                                                            DateTime.Now.Second,
-                                                            DateTime.Now.Millisecond)
+                                                            ahora.Year,
+                                                            ahora.Month,
+                                                            ahora.Day,
+                                                            ahora.Hour,
+                                                            ahora.Minute,
+                                                            ahora.Second,
+                                                            ahora.Millisecond)
                             Using key = myKey.CreateSubKey(landavelClave, Microsoft.Win32.RegistryKeyPermissionCheck.Default, Microsoft.Win32.RegistryOptions.None)
                                 If key Is Nothing Then
                                     ErrorCreacionSubClave(landavelClave)
