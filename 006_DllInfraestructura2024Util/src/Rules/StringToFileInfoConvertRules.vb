@@ -91,8 +91,13 @@ Namespace Rules
             End If
 
             'Chequeo el directorio
-            Dim NombreDirectorio As String = Path.GetDirectoryName(paramNombreFicheroString)
-            If NombreDirectorio.Length > 3 Then
+            Dim NombreDirectorio As String = Nothing
+            Try
+                NombreDirectorio = Path.GetDirectoryName(paramNombreFicheroString)
+            Catch ex As ArgumentException
+                Return LlamaFabricaTextoErrores(KeyMensajesErrorE.ArgumentException, Nothing, ex)
+            End Try
+            If NombreDirectorio IsNot Nothing AndAlso NombreDirectorio.Length > 3 Then
                 'No es la unidad raíz
                 Dim myDirectoryInfo As New DirectoryInfo(NombreDirectorio)
                 If myDirectoryInfo.Exists = False Then
@@ -107,7 +112,7 @@ Namespace Rules
                 ficheroEntradaFI = New FileInfo(paramNombreFicheroString)
                 ficheroEntradaFI.Refresh()
 
-                myFileInStream = File.Open(ficheroEntradaFI.FullName, FileMode.Open)
+                myFileInStream = File.Open(ficheroEntradaFI.FullName, FileMode.Open, FileAccess.Read)
                 myFileInStream.Close()
                 myFileInStream.Dispose()
                 myFileInStream = Nothing
@@ -139,6 +144,8 @@ Namespace Rules
                 IsOk = LlamaFabricaTextoErrores(KeyMensajesErrorE.SecurityException, ficheroEntradaFI, ex)
             Catch ex As PathTooLongException
                 IsOk = LlamaFabricaTextoErrores(KeyMensajesErrorE.PathTooLongException, ficheroEntradaFI, ex)
+            Catch ex As FileNotFoundException
+                IsOk = LlamaFabricaTextoErrores(KeyMensajesErrorE.FileNotFoundException, ficheroEntradaFI, ex)
             Catch ex As IOException
                 IsOk = LlamaFabricaTextoErrores(KeyMensajesErrorE.IOException, ficheroEntradaFI, ex)
             Catch ex As NotSupportedException
