@@ -27,7 +27,9 @@ Public Class ButtonParpadeante : Inherits Button
     Public Sub ZParpadeoStop()
         ' This only signals the loop. The loop notices at its next check, up to half a second
         ' later.
-        sourceCancellationToken.Cancel()
+        If Me.campoDisposedValue = False Then
+            sourceCancellationToken.Cancel()
+        End If
         Me.Background = ZColorInicialBoton
     End Sub
 
@@ -85,6 +87,9 @@ Public Class ButtonParpadeante : Inherits Button
 
     Public Async Sub ZParpadeoStart()
         'Levanto la bandera roja el estar en marchar el led parpadeando del mert
+        If Me.campoDisposedValue = False Then
+            sourceCancellationToken.Cancel()
+        End If
         sourceCancellationToken = New System.Threading.CancellationTokenSource()
         tokenCancellation = sourceCancellationToken.Token
 
@@ -110,6 +115,7 @@ Public Class ButtonParpadeante : Inherits Button
             If paramQuienMeLLama = True Then
                 'Libere otros estados (objetos administrados).
                 If Me.sourceCancellationToken IsNot Nothing Then
+                    Me.sourceCancellationToken.Cancel()
                     Me.sourceCancellationToken.Dispose()
                 End If
                 'Libere sus recursos no administrados propios y establezca los campos grandes en Nothing.
