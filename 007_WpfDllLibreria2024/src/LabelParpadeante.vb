@@ -91,11 +91,13 @@ Public Class LabelParpadeante : Inherits Label
 
     Public Async Sub ZParpadeoStart()
         'Levanto la bandera roja el estar en marchar el led parpadeando del mert
+        ZParpadeoStop()
         sourceCancellationToken = New System.Threading.CancellationTokenSource()
         tokenCancellation = sourceCancellationToken.Token
+        Dim tokenEjecucion As System.Threading.CancellationToken = tokenCancellation
 
         ' The await resumes on the UI thread, so the colour reset below can touch the control.
-        Await Task.Run(Function() DoProcessing(informeProgreso, tokenCancellation))
+        Await Task.Run(Function() DoProcessing(informeProgreso, tokenEjecucion))
 
         ' Reached after both the two-minute timeout and a cancellation, leaving the first colour.
         Me.Background = ZColorInicialBoton
