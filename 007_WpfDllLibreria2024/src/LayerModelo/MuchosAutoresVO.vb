@@ -360,10 +360,12 @@ Namespace LayerModelo
                         ' read. Each one is passed whole as outer XML to a new UnAutorVO. Other
                         ' elements, including this class's root, are only stepped through.
                         If xmlTextRead.Name.Equals(datoUnico.XMLGetNombreNodoRaiz) Then
-                            Dim XMLdelDato As String = xmlTextRead.ReadOuterXml()
-                            datoUnico = UnAutorVO.CreateNew()
-                            datoUnico.XMLFromCadena(XMLdelDato)
-                            Me.Add(datoUnico)
+                            Do
+                                Dim XMLdelDato As String = xmlTextRead.ReadOuterXml()
+                                datoUnico = UnAutorVO.CreateNew()
+                                datoUnico.XMLFromCadena(XMLdelDato)
+                                Me.Add(datoUnico)
+                            Loop While xmlTextRead.NodeType = Xml.XmlNodeType.Element AndAlso xmlTextRead.Name.Equals(datoUnico.XMLGetNombreNodoRaiz)
                         End If
                     End If ''If xmlTextRead.NodeType = 
                 Loop ''Do While xmlTextRead.Read()
