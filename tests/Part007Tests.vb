@@ -2,6 +2,7 @@ Imports System.IO
 Imports Xunit
 Imports Wpf_Dll_Libreria_2024
 Imports Wpf_Dll_Libreria_2024.Util.Ficheros.Busquedas
+Imports Wpf_Dll_Libreria_2024.LayerModelo
 
 Namespace Tests
 
@@ -181,6 +182,18 @@ Namespace Tests
                 Assert.False(resultado.IsValid)
                 Assert.Equal(TipoProblemaValidacionE.Exception, resultado.TipoProblema)
             End Using
+        End Sub
+
+        ' ---- Authors (UnAutorVO) ----
+
+        <Fact>
+        Public Sub UnAutorVO_UnAutorSinCompañiaNiComentariosDaSuEtiquetaMeta()
+            Dim autor As UnAutorVO = UnAutorVO.CreateNew()
+            autor.Nombre = "Ana"
+            autor.TipoDeAutor = EnumTipoAutor.Autor
+
+            Assert.StartsWith("<meta name=""author""", autor.ToMeta())
+            Assert.Contains("name=Ana", autor.ToListaDeValoresDublinCore())
         End Sub
 
     End Class

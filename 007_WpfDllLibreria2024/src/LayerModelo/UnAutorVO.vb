@@ -352,8 +352,8 @@ Namespace LayerModelo
                 ' N and company C give "     name=N; " + newline + "     cia=C" + newline.
                 Dim HuboInsercion As Boolean = False
 
-                ' Nombre, Companyia and Comentarios must not be Nothing here because Length is
-                ' read directly. No escaping is applied in this list.
+                ' Nombre must not be Nothing here because its Length is read directly. No
+                ' escaping is applied in this list.
                 If Me.Nombre.Length > 0 Then
                     Writer.Write("    ") : Writer.Write(" name=" & Me.Nombre)
                     HuboInsercion = True
@@ -370,13 +370,13 @@ Namespace LayerModelo
                     Writer.Write("    ") : Writer.Write(" email=" & Me.CorreoE.ZUriGenerada)
                     HuboInsercion = True
                 End If
-                If Me.Companyia.Length > 0 Then
+                If Not String.IsNullOrEmpty(Me.Companyia) Then
                     If HuboInsercion Then Writer.WriteLine("; ")
                     Writer.Write("    ") : Writer.Write(" cia=" & Me.Companyia)
                     HuboInsercion = True
                 End If
 
-                If Me.Comentarios.Length > 0 Then
+                If Not String.IsNullOrEmpty(Me.Comentarios) Then
                     If HuboInsercion Then Writer.WriteLine("; ")
                     ' Comentarios is always last, so the flag is not updated afterwards.
                     Writer.Write("    ") : Writer.Write(" comments=" & Me.Comentarios)
@@ -440,8 +440,8 @@ Namespace LayerModelo
 
         Public Function ToMeta(MostrarComentarios As Boolean) As String
 
-            ' An empty instance produces no tag at all. The Length reads below need Nombre,
-            ' Companyia and Comentarios to be non-Nothing.
+            ' An empty instance produces no tag at all. The Length read below needs Nombre
+            ' to be non-Nothing.
             If IsEmpty() Then Return String.Empty
 
             Dim Cadena As New System.Text.StringBuilder(2048) 'Cadena donde me llegarán las propiedades
@@ -472,12 +472,12 @@ Namespace LayerModelo
                 Cadena.Append("    ") : Cadena.Append(" email=" & Me.CorreoE.ZUriGenerada)
             End If
             'Compañia
-            If (Companyia.Length > 0) Then
+            If (Not String.IsNullOrEmpty(Companyia)) Then
                 Cadena.Append("; ") : Cadena.Append(vbCrLf)
                 Cadena.Append("    ") : Cadena.Append(" cia=" & Dll_Infraestructura2024.Util.Converter.ConvertEntidades.MontarTextoParaNodoXhtml(Me.Companyia))
                 'Comentarios
             End If
-            If (Me.Comentarios.Length > 0) Then
+            If (Not String.IsNullOrEmpty(Me.Comentarios)) Then
                 Cadena.Append("; ") : Cadena.Append(vbCrLf)
                 Cadena.Append("    ") : Cadena.Append(" comments=" & Dll_Infraestructura2024.Util.Converter.ConvertEntidades.MontarTextoParaNodoXhtml(Me.Comentarios))
             End If
@@ -495,7 +495,7 @@ Namespace LayerModelo
                         Texto.Append("<!--  '  --> " & vbCrLf)
                         Texto.Append("<!-- Autor, El autor del documento  --> " & vbCrLf)
                     End If
-                    Texto.Append(String.Format("< meta name={0}author{0} content={0}{1}{0} />", Comillas, Cadena.ToString))
+                    Texto.Append(String.Format("<meta name={0}author{0} content={0}{1}{0} />", Comillas, Cadena.ToString))
 
                 Case EnumTipoAutor.Publicador
 
@@ -503,7 +503,7 @@ Namespace LayerModelo
                         Texto.Append("<!--  '  --> " & vbCrLf)
                         Texto.Append("<!-- Publicador (editor), quien lo pone en la red  --> " & vbCrLf)
                     End If
-                    Texto.Append(String.Format("< meta name={0}Publisher{0} content={0}{1}{0} />", Comillas, Cadena.ToString))
+                    Texto.Append(String.Format("<meta name={0}Publisher{0} content={0}{1}{0} />", Comillas, Cadena.ToString))
 
                 Case EnumTipoAutor.Colaborador
 
@@ -511,7 +511,7 @@ Namespace LayerModelo
                         Texto.Append("<!--  '  --> " & vbCrLf)
                         Texto.Append("<!-- Contribuidor (Contributor), alguien que contribuye a escribir el documento --> " & vbCrLf)
                     End If
-                    Texto.Append(String.Format("< meta name={0}Contributor{0} content={0}{1}{0} />", Comillas, Cadena.ToString))
+                    Texto.Append(String.Format("<meta name={0}Contributor{0} content={0}{1}{0} />", Comillas, Cadena.ToString))
 
                 ' This branch is reached only by a value outside the named members, such as an
                 ' integer cast to EnumTipoAutor. The message includes the current UTC time.
@@ -571,12 +571,12 @@ Namespace LayerModelo
                 Cadena.Append("    ") : Cadena.Append(" email=" & Me.CorreoE.ZUriGenerada)
             End If
             'Compañia
-            If (Companyia.Length > 0) Then
+            If (Not String.IsNullOrEmpty(Companyia)) Then
                 Cadena.Append("; ") : Cadena.Append(vbCrLf)
                 Cadena.Append("    ") : Cadena.Append(" cia=" & Dll_Infraestructura2024.Util.Converter.ConvertEntidades.MontarTextoParaNodoXhtml(Me.Companyia))
             End If
             'Comentarios
-            If (Me.Comentarios.Length > 0) Then
+            If (Not String.IsNullOrEmpty(Me.Comentarios)) Then
                 Cadena.Append("; ") : Cadena.Append(vbCrLf)
                 Cadena.Append("    ") : Cadena.Append(" comments=" & Dll_Infraestructura2024.Util.Converter.ConvertEntidades.MontarTextoParaNodoXhtml(Me.Comentarios))
             End If
@@ -591,7 +591,7 @@ Namespace LayerModelo
                         Texto.Append("<!--  '  --> " & vbCrLf)
                         Texto.Append("<!-- Autor, El autor del documento  --> " & vbCrLf)
                     End If
-                    Texto.Append(String.Format("< meta name={0}DC.creator{0} content={0}{1}{0} />", Comillas, Cadena.ToString))
+                    Texto.Append(String.Format("<meta name={0}DC.creator{0} content={0}{1}{0} />", Comillas, Cadena.ToString))
 
                 Case EnumTipoAutor.Publicador
 
@@ -599,7 +599,7 @@ Namespace LayerModelo
                         Texto.Append("<!--  '  --> " & vbCrLf)
                         Texto.Append("<!-- Publicador (editor), quien lo pone en la red  --> " & vbCrLf)
                     End If
-                    Texto.Append(String.Format("< meta name={0}DC.publisher{0} content={0}{1}{0} />", Comillas, Cadena.ToString))
+                    Texto.Append(String.Format("<meta name={0}DC.publisher{0} content={0}{1}{0} />", Comillas, Cadena.ToString))
 
                 Case EnumTipoAutor.Colaborador
 
@@ -607,7 +607,7 @@ Namespace LayerModelo
                         Texto.Append("<!--  '  --> " & vbCrLf)
                         Texto.Append("<!-- Contribuidor, alguien que contribuye en el documento --> " & vbCrLf)
                     End If
-                    Texto.Append(String.Format("< meta name={0}DC.contributor{0} content={0}{1}{0} />", Comillas, Cadena.ToString))
+                    Texto.Append(String.Format("<meta name={0}DC.contributor{0} content={0}{1}{0} />", Comillas, Cadena.ToString))
 
                 ' Here None leaves Texto empty, so the result is String.Empty, just as ToMeta
                 ' returns for None.
