@@ -371,9 +371,9 @@ Public Class UnaUriVO
         ' type is not part of the hash. String hashes vary from one process to the next in .NET,
         ' so this value must not be stored.
         Dim temp As Double
-        temp = Me.ZUriGenerada.GetHashCode()
-        temp += Me.ZDireccionLlegada.GetHashCode()
-        temp += Me.ZDireccionSalida.GetHashCode()
+        temp = Me.ZUriGenerada.ToUpper().GetHashCode()
+        temp += Me.ZDireccionLlegada.ToUpper().GetHashCode()
+        temp += Me.ZDireccionSalida.ToUpper().GetHashCode()
         While (temp < System.Int32.MinValue)
             temp += System.Int32.MaxValue
         End While
@@ -386,8 +386,8 @@ Public Class UnaUriVO
     Public Overloads Overrides Function Equals(paramObj As Object) As Boolean
         Dim iguales As Boolean = False
         ' The runtime types must match exactly, so an instance of a derived class never equals a
-        ' plain UnaUriVO. paramObj must not be Nothing.
-        If paramObj.GetType() IsNot Me.GetType() Then
+        ' plain UnaUriVO. A Nothing paramObj gives False.
+        If paramObj Is Nothing OrElse paramObj.GetType() IsNot Me.GetType() Then
             iguales = False
         Else
             Dim objOtro = CType(paramObj, UnaUriVO)
@@ -732,9 +732,9 @@ Public Class UnaUriVO
                 ' para poder trabajar con el Memory Stream
                 '
                 miXMLWriter.Flush()
-                ' StreamReader detects the byte-order mark the writer emitted, so it decodes the
-                ' bytes written with m_CodificacionXML.
-                Dim sr As New IO.StreamReader(ms)
+                ' StreamReader decodes the bytes with m_CodificacionXML, the encoding the writer
+                ' used, whether or not a byte-order mark was emitted.
+                Dim sr As New IO.StreamReader(ms, Me.m_CodificacionXML)
                 ms.Seek(0, SeekOrigin.Begin)
                 xmlSalida = sr.ReadToEnd()
 
