@@ -228,7 +228,15 @@ Class WindowMostarEnNavegador
 #Region "WebBrowser"
     Public Property Text As String
         Get
-            Return Me.myWebBrowser.Document.ToString
+            Dim documento As Object = Me.myWebBrowser.Document
+            If documento Is Nothing Then
+                Return String.Empty
+            End If
+            Dim raiz As Object = documento.GetType().InvokeMember("documentElement", BindingFlags.GetProperty, Nothing, documento, Nothing)
+            If raiz Is Nothing Then
+                Return String.Empty
+            End If
+            Return CStr(raiz.GetType().InvokeMember("outerHTML", BindingFlags.GetProperty, Nothing, raiz, Nothing))
         End Get
         Set(value As String)
             ' Null, empty or whitespace text shows a fixed notice page, so NavigateToString never
@@ -260,6 +268,8 @@ Class WindowMostarEnNavegador
             ' Failures raised by the browser control are ignored, and the current page stays as it
             ' was.
             Return
+        Catch ex As UriFormatException
+            MessageBox.Show("La dirección debe ser ABSOLUTA. Por ejemplo: 'http://www.microsoft.com'")
         Catch ex As Exception
             Throw
         End Try
