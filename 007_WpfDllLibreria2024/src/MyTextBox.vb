@@ -27,6 +27,8 @@ Public Class MyTextBox
 #Region "Declaraciones - CampoIU - PropiedadeIU - Constructor"
 
     Private Separador As System.Windows.Controls.Separator
+    Private commandBindingNuevo As CommandBinding
+    Private keyBindingNuevo As KeyBinding
     ''' <summary>
     ''' Field initializers run after MyBase.New and before the constructor body, so the helper
     ''' already holds this control when the menus are built. The menu items created here are
@@ -272,7 +274,7 @@ Public Class MyTextBox
 
         ' The property is registered only on MyTextBox, so the target is always a MyTextBox or a
         ' subclass.
-        TryCast(target, MyTextBox).Text = e.NewValue.ToString
+        TryCast(target, MyTextBox).Text = Convert.ToString(e.NewValue)
     End Sub
 
     Public Property ZSpellCheck() As Boolean Implements IMyTextBox.ZSpellCheck
@@ -440,8 +442,8 @@ Public Class MyTextBox
     Private Sub MyTextBox_ContextMenuOpening(sender As Object, e As ContextMenuEventArgs) Handles Me.ContextMenuOpening
         ' The menu is rebuilt on every opening so that spelling suggestions from an earlier
         ' opening do not pile up. Rebuilding also reassigns every WithEvents menu field, which
-        ' moves the Handles wiring to the new items. Each call adds another command binding and
-        ' key binding to the control.
+        ' moves the Handles wiring to the new items. Each call replaces the command binding and
+        ' key binding added by the previous one.
         Me.ContextMenu = Me.GetContextMenu()
 
         ' Lógica para mostrar sugerencias de RevisiónOrtografica en la posición al abrir ContextMenu
@@ -516,10 +518,15 @@ Public Class MyTextBox
         Dim command As New CommandBinding(ApplicationCommands.[New], AddressOf MenuArchivo01NuevoExecuted, AddressOf MenuArchivo01NuevoCanExecute)
 
 
-        ' Each build adds a new key binding to InputBindings. Nothing here removes the earlier
-        ' ones.
+        ' Each build replaces the key binding and command binding added by the previous one.
         Dim keyGestureNew As New KeyGesture(Key.U, ModifierKeys.Control, "Ctrl+U")
-        Dim keyBindingNew As New KeyBinding(ApplicationCommands.Open, keyGestureNew)
+        Dim keyBindingNew As New KeyBinding(ApplicationCommands.[New], keyGestureNew)
+        If Me.keyBindingNuevo IsNot Nothing Then
+            Me.InputBindings.Remove(Me.keyBindingNuevo)
+            Me.CommandBindings.Remove(Me.commandBindingNuevo)
+        End If
+        Me.keyBindingNuevo = keyBindingNew
+        Me.commandBindingNuevo = command
         Me.InputBindings.Add(keyBindingNew)
         ' Binding New on the control routes the Nuevo item's command to the handlers below.
         ' CanExecute is always true, so the item is never greyed out.
@@ -1104,7 +1111,7 @@ Public Class MyTextBox
     End Sub
 
     Private campoPalabraQueSeBusca As String
-    Private campoPosicionInicioPalabra As Integer
+    Private campoPosicionInicioPalabra As Integer = -1
     Private campoCoincidirMayusculasYMinusculas As Boolean? = Nothing
     Private campoComparacionTipo As StringComparison
     Private campoDireccionDeBusqueda As Dll_Infraestructura2024.Util.WindowMenuEdicionBuscarDialog.DireccionDeBusquedaEnum
@@ -1158,9 +1165,9 @@ Public Class MyTextBox
         If Me.campoPosicionInicioPalabra = -1 Then
             Dim msg As String = $"No se encontró [{Me.campoPalabraQueSeBusca}] "
             MessageBox.Show(msg, "Buscar", MessageBoxButton.OK, MessageBoxImage.Information, MessageBoxResult.OK, MessageBoxOptions.None)
-            ' After a failed search the position goes back to 0, so the next forward search begins
-            ' at index 1.
-            Me.campoPosicionInicioPalabra = 0
+            ' After a failed search the position goes back to -1, so the next forward search begins
+            ' at index 0.
+            Me.campoPosicionInicioPalabra = -1
 
         Else
             Me.SelectionStart = Me.campoPosicionInicioPalabra
@@ -1199,9 +1206,12 @@ Public Class MyTextBox
 
         End Select
 
-        ' LastIndexOf searches backwards from position - 1. A stored 0 is raised to 1 so that the
-        ' start index is 0 and not -1.
-        If Me.campoPosicionInicioPalabra = 0 Then
+        ' LastIndexOf searches backwards from position - 1. A stored 0 or -1 is raised to 1 so that the
+        ' start index is 0 and not negative.
+        If Me.campoPosicionInicioPalabra > Me.Text.Length Then
+            Me.campoPosicionInicioPalabra = Me.Text.Length
+        End If
+        If Me.campoPosicionInicioPalabra <= 0 Then
             Me.campoPosicionInicioPalabra = 1
         End If
 
@@ -1340,9 +1350,9 @@ Public Class MyTextBox
 
             strSelected = strSelected.Trim
 
-            ' Only spaces become '+'. Other characters go into the query string unescaped, and an
-            ' empty selection gives an empty query.
-            strSelected = strSelected.Replace(" "c, "+"c)
+            ' Spaces become '+' and other reserved characters are percent-encoded. An empty
+            ' selection gives an empty query.
+            strSelected = Uri.EscapeDataString(strSelected).Replace("%20", "+")
 
             Dim url As String = $"https://www.google.es/search?q={strSelected}"
 
