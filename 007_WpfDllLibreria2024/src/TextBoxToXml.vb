@@ -238,11 +238,12 @@
         Get
             Dim rta As Double
             Try
-                ' CDbl and the setter's ToString both use the current culture. A size saved as
-                ' "10,5" reads back as 10.5 only where the comma is the decimal separator;
-                ' where it is a group separator it reads as 105. Any text that does not
-                ' convert gives 10.
-                rta = CDbl(campoCadenaFontSize)
+                ' The setter stores the size with the current culture, so a saved size may use
+                ' a comma or a dot as decimal mark. A font size has no group separator, so a
+                ' comma is read as the decimal mark. Any text that does not convert gives 10.
+                If Not Double.TryParse(campoCadenaFontSize.Replace(","c, "."c), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, rta) Then
+                    rta = CDbl(campoCadenaFontSize)
+                End If
             Catch ex As Exception
                 'No mas comprobaciones
                 rta = 10
