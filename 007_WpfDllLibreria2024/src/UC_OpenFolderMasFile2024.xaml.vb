@@ -67,7 +67,6 @@ Public Class UC_OpenFolderMasFile2024
     ''' </summary>
     Private Sub TextBoxDirectorio_TextChanged(sender As Object, e As TextChangedEventArgs) Handles TextBoxDirectorio.TextChanged
         OnZTextChanged(sender, e)
-        OnValueChanged()
         e.Handled = True
 
     End Sub
