@@ -60,7 +60,7 @@ Partial Public Class Uc_Wpf_TxtBoxMultiLinea2019Contadores
 
 		' 2) Contador de palabras
 		' 2.1) Metodo 1 
-		Dim lPalabras As Integer = Regex.Matches(ZText, "[\W]+").Count '  ---> Es mas preciso
+		Dim lPalabras As Integer = Regex.Matches(ZText, "[\w]+").Count '  ---> Es mas preciso
 		If lPalabras < 0 Then
 			lPalabras = 0
 		End If
