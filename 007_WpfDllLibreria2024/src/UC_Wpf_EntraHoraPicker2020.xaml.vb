@@ -37,19 +37,38 @@ Friend Class UC_Wpf_EntraHoraPicker2020
     Private Sub TextBoxHora_TextChanged(sender As Object, e As TextChangedEventArgs)
         ' Non-numeric text is ignored, and the field keeps its last value.
         If IsNumeric(TextBoxHora.Text) Then
-            ZHora = TextBoxHora.Text
+            Dim valorHora As Integer = TextBoxHora.Text
+            If valorHora >= 0 AndAlso valorHora <= 23 Then
+                ' In-range values are kept as typed so the caret stays in place.
+                campoHora = valorHora
+                OnTextChanged()
+            Else
+                ZHora = valorHora
+            End If
         End If
     End Sub
 
     Private Sub TextBoxMinuto_TextChanged(sender As Object, e As TextChangedEventArgs)
         If IsNumeric(TextBoxMinuto.Text) Then
-            ZMinuto = TextBoxMinuto.Text
+            Dim valorMinuto As Integer = TextBoxMinuto.Text
+            If valorMinuto >= 0 AndAlso valorMinuto <= 59 Then
+                campoMinuto = valorMinuto
+                OnTextChanged()
+            Else
+                ZMinuto = valorMinuto
+            End If
         End If
     End Sub
 
     Private Sub TextBoxSegundo_TextChanged(sender As Object, e As TextChangedEventArgs)
         If IsNumeric(TextBoxSegundo.Text) Then
-            ZSegundo = TextBoxSegundo.Text
+            Dim valorSegundo As Integer = TextBoxSegundo.Text
+            If valorSegundo >= 0 AndAlso valorSegundo <= 59 Then
+                campoSegundo = valorSegundo
+                OnTextChanged()
+            Else
+                ZSegundo = valorSegundo
+            End If
         End If
     End Sub
 
@@ -99,8 +118,7 @@ Friend Class UC_Wpf_EntraHoraPicker2020
 
     ''' <summary>
     ''' Checking all three boxes lets this run before they all exist. Writing the boxes re-enters
-    ''' the TextChanged handlers and Z setters. The loop stops once the formatted text matches what
-    ''' the box already holds.
+    ''' the TextChanged handlers, which keep the in-range values without writing the boxes again.
     ''' </summary>
     Private Sub EscribirLaHora()
         If TextBoxHora IsNot Nothing AndAlso TextBoxMinuto IsNot Nothing AndAlso TextBoxSegundo IsNot Nothing Then
