@@ -18,7 +18,7 @@ Partial Public Class Uc_Wpf_TxtBoxUnaLinea2020 : Inherits System.Windows.Control
             MyBase.RemoveHandler(Uc_Wpf_TxtBoxUnaLinea2020.ZValueChangedEventArgs, value)
         End RemoveHandler
 
-        RaiseEvent(ByVal sender As Object, ByVal e As EventArgs)
+        RaiseEvent(ByVal sender As Object, ByVal e As RoutedEventArgs)
         End RaiseEvent
     End Event
 
