@@ -515,8 +515,9 @@ Partial Public Class Uc_Wpf_SaveFileDialog2024
     Public ReadOnly Property ZHayErrores As Boolean
 
         Get
-            ' Only ZSetError and ZResetError change DescripcionDelError, so a failure found by
-            ' ZValidarLaEntrada shows the error button but leaves this value False.
+            ' ZSetError sets DescripcionDelError and only ZResetError or a successful validation
+            ' clear it, so a failure found by ZValidarLaEntrada shows the error button but leaves
+            ' this value False.
             Return Not String.IsNullOrWhiteSpace(Me.DescripcionDelError)
         End Get
 
@@ -548,6 +549,7 @@ Partial Public Class Uc_Wpf_SaveFileDialog2024
         Me.DescripcionDelError = String.Empty
 
         'Ocultar el boton del error
+        Me.ButtonError.ZParpadeoStop()
         Me.ButtonError.ToolTip = "[Error] El nombre de fichero tiene algún error [Normalmente esta vacío]"
         ' A generic tooltip is left on the hidden button instead of an empty one. The constructor
         ' also calls this method to start with no error.
@@ -781,6 +783,7 @@ Partial Public Class Uc_Wpf_SaveFileDialog2024
         If (resultadoEsCorrecto) Then
 
             'Borrar el Error si lo hubiera
+            Me.DescripcionDelError = String.Empty
             Me.ButtonError.ZParpadeoStop()
             Me.ButtonError.Visibility = Visibility.Hidden
             ' Unlike ZResetError, this leaves an empty tooltip on the hidden button.
