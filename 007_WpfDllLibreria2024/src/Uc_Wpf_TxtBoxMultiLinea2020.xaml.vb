@@ -113,9 +113,8 @@ Public Class Uc_Wpf_TxtBoxMultiLinea2020
 
         ' The text is rebuilt in full and assigned back to ZText, rather than added at the caret.
         Using zStringWriter As New StringWriter
-            zStringWriter.WriteLine()
             zStringWriter.Write(Me.ControlLocalTextBox.ZText)
-            zStringWriter.Write(" "c)
+            zStringWriter.WriteLine()
             zStringWriter.Write(paramTextoQueSeAñade)
             zStringWriter.Flush()
             Me.ControlLocalTextBox.ZText = zStringWriter.ToString
@@ -134,7 +133,7 @@ Public Class Uc_Wpf_TxtBoxMultiLinea2020
         RemoveHandler(ByVal value As RoutedEventHandler)
             Me.RemoveHandler(Uc_Wpf_TxtBoxMultiLinea2020.ZValueChangedEventArgs, value)
         End RemoveHandler
-        RaiseEvent(ByVal sender As Object, ByVal e As EventArgs)
+        RaiseEvent(ByVal sender As Object, ByVal e As RoutedEventArgs)
 
         End RaiseEvent
     End Event
