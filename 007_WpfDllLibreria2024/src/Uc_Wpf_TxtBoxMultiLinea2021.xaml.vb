@@ -222,11 +222,17 @@ Public Class Uc_Wpf_TxtBoxMultiLinea2021
                 ' same key, so they start in agreement. Only the menu item is written back.
                 MenuFormatoAjusteDeLinea.IsChecked = IniFileVb.GetBoolean(NombreDeLaSeccion, "MenuFormatoAjusteDeLinea", True)
                 MenuAjusteDeLinea.IsChecked = IniFileVb.GetBoolean(NombreDeLaSeccion, "MenuFormatoAjusteDeLinea", True)
+                If MenuFormatoAjusteDeLinea.IsChecked Then
+                    ControlLocalTextBox.ZTextWrapping = System.Windows.TextWrapping.Wrap
+                Else
+                    ControlLocalTextBox.ZTextWrapping = System.Windows.TextWrapping.NoWrap
+                End If
 
                 ' The key is "MenuFormatoSpellChecker", not the element name. The writer below
                 ' uses the same key and must stay in step.
                 MenuFormatoItemSpellChecker.IsChecked = IniFileVb.GetBoolean(NombreDeLaSeccion, "MenuFormatoSpellChecker", False)
                 MenuItemSpellChecker.IsChecked = IniFileVb.GetBoolean(NombreDeLaSeccion, "MenuFormatoSpellChecker", False)
+                ControlLocalTextBox.ZSpellCheck = MenuFormatoItemSpellChecker.IsChecked
 
             End Using
         Catch ex As Exception
@@ -286,14 +292,14 @@ Public Class Uc_Wpf_TxtBoxMultiLinea2021
 
 #Region "CommandBinding para EditionMenu"
     ''' <summary>
-    ''' True only for a non-empty selection. It also moves keyboard focus into the text box.
-    ''' Because CanExecute handlers run on every command requery, any handler that uses this
-    ''' pulls focus back often.
+    ''' True only for a non-empty selection. When keyboard focus is already inside this control,
+    ''' it also moves it into the text box. Because CanExecute handlers run on every command
+    ''' requery, any handler that uses this pulls focus back often within this control.
     ''' </summary>
     Private Function Auxiliar_HayAlgunTextoSeleccionado() As Boolean
         If Me.ControlLocalTextBox Is Nothing Then Return False
 
-        If Not Me.ControlLocalTextBox.IsFocused Then Me.ControlLocalTextBox.Focus()
+        If Not Me.ControlLocalTextBox.IsFocused AndAlso Me.IsKeyboardFocusWithin Then Me.ControlLocalTextBox.Focus()
 
         If ControlLocalTextBox.ZSelectionLength > 0 Then
             Return True
