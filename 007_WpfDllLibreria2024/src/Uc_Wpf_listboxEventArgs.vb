@@ -34,8 +34,8 @@ Public Class Uc_Wpf_listboxEventArgs
 
     Public Overrides Function ToString() As String
 
-        ' Throws NullReferenceException when the object is Nothing, which the constructor accepts.
-        Return m_Indice.ToString() & " " & m_objetoAModifiar.ToString()
+        ' An object that is Nothing, which the constructor accepts, is shown as empty text.
+        Return m_Indice.ToString() & " " & If(m_objetoAModifiar Is Nothing, String.Empty, m_objetoAModifiar.ToString())
 
     End Function
 
