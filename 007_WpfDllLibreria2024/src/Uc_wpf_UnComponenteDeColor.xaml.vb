@@ -23,7 +23,7 @@ Class Uc_Wpf_UnComponenteDeColor
         RemoveHandler(value As RoutedEventHandler)
             MyBase.RemoveHandler(ZValueChangedEventArgs, value)
         End RemoveHandler
-        RaiseEvent(sender As Object, e As EventArgs)
+        RaiseEvent(sender As Object, e As RoutedEventArgs)
         End RaiseEvent
     End Event
 
@@ -64,8 +64,8 @@ Class Uc_Wpf_UnComponenteDeColor
     Private Sub Uc_ScrollBar_ValueChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of Double))
         If TextBoxHexadecimal Is Nothing Then Return
         ' When this runs from a slider move, the text write re-enters the text handler, which
-        ' normalises the text and sets the slider again. With an unchanged value the slider raises
-        ' no further ValueChanged, but ZValueChanged is raised twice.
+        ' normalises the text, sets the slider again and raises ZValueChanged, so it is not raised
+        ' here a second time. With an unchanged value the slider raises no further ValueChanged.
         If semaforoPuedoEjecutarEventoTextChanged Then
             Using ConvertidorDecimalHexadecimal As New Dll_Infraestructura2024.Util.Converter.DecimalToHexadecimalConverter
                 Dim valor As Decimal = Convert.ToDecimal(Uc_ScrollBar.Value)
@@ -74,7 +74,6 @@ Class Uc_Wpf_UnComponenteDeColor
                 If valor > 255 Then valor = 255
                 TextBoxHexadecimal.Text = ConvertidorDecimalHexadecimal.Convert(valor)
             End Using
-            OnValueChanged()
             semaforoPuedoEjecutarEventoTextChanged = True
             e.Handled = True
         End If
