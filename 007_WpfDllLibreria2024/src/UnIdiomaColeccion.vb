@@ -625,11 +625,14 @@ Public Class UnIdiomaColeccion
             ' A deserialized instance reaches this point with the cache set to Nothing,
             ' because the field is marked NonSerialized. The rebuild goes through
             ' ZCargaColeccionTodaLa, and that method also replaces the list's own contents
-            ' with all 487 catalogue entries whenever the counts differ. So the first lookup
-            ' after deserialization can turn a five-entry or two-letter-only list back into
-            ' the full one.
+            ' with all 487 catalogue entries whenever the counts differ. The list's entries
+            ' are therefore saved first and put back afterwards, so a five-entry or
+            ' two-letter-only list keeps its subset.
             If campoListaDeTodaLaColeccion Is Nothing Then
+                Dim lActual As New List(Of UnIdiomaVO)(Me)
                 ZCargaColeccionTodaLa()
+                Me.Clear()
+                Me.AddRange(lActual)
             End If
             ' If the cache is still empty, the null object is returned instead of searching.
             If campoListaDeTodaLaColeccion.Count = 0 Then
