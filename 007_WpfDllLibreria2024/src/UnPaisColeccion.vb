@@ -224,7 +224,7 @@ Public Class UnPaisColeccion
       Add(UnPaisVo.Create("MR", "MRT", "478", "Mauritania", "Mauritania", "Mauritania", "Mauritanie", "Nuakchot", ".mr", "222", "Sin Observaciones"))
       Add(UnPaisVo.Create("YT", "MYT", "175", "Mayotte", "Mayotte", "Mayotte", "Mayotte", "", ".yt", "262", "Departamento de ultramar francés."))
       Add(UnPaisVo.Create("MX", "MEX", "484", "México", "México", "Mexico", "Mexique", "México", ".mx", "52", "Sin Observaciones"))
-      Add(UnPaisVo.Create("FM", "FSM", "583", "Micronesia (Estados Federados de)", "Micronesia", "Estados Federados de", "Federados Estados de", "Palikir", ".fm", "691", "Sin Observaciones"))
+      Add(UnPaisVo.Create("FM", "FSM", "583", "Micronesia (Estados Federados de)", "Micronesia", "Micronesia", "Micronésie", "Palikir", ".fm", "691", "Sin Observaciones"))
       Add(UnPaisVo.Create("MD", "MDA", "498", "Moldova (la República de)", "Moldavia", "Moldova", "Moldavie", "Chisináu", ".md", "373", "Sin Observaciones"))
       Add(UnPaisVo.Create("MC", "MCO", "492", "Mónaco", "Mónaco", "Monaco", "Monaco", "Mónaco", ".mc", "377", "Sin Observaciones"))
       Add(UnPaisVo.Create("MN", "MNG", "496", "Mongolia", "Mongolia", "Mongolia", "Mongolie", "Ulán Bator", ".mn", "976", "Sin Observaciones"))
@@ -285,7 +285,7 @@ Public Class UnPaisColeccion
       Add(UnPaisVo.Create("SC", "SYC", "690", "Seychelles", "Seychelles", "Seychelles", "Les Seychelles", "Victoria", ".sc", "248", "Sin Observaciones"))
       Add(UnPaisVo.Create("SL", "SLE", "694", "Sierra leona", "Sierra Leona", "Sierra Leone", "Sierra Leone", "Freetown", ".sl", "232", "Sin Observaciones"))
       Add(UnPaisVo.Create("SG", "SGP", "702", "Singapur", "Singapur", "Singapore", "Singapour", "Singapur", ".sg", "65", "Sin Observaciones"))
-      Add(UnPaisVo.Create("SX", "SXM", "534", "Sint Maarten (parte neerlandesa)", "San Martín", "Sint Maarten", "Saint-Martin", "", ".sx", ",1 721", "Forma parte del Reino de los Países Bajos. - Nombre oficial en neerlandés."))
+      Add(UnPaisVo.Create("SX", "SXM", "534", "Sint Maarten (parte neerlandesa)", "San Martín", "Sint Maarten", "Saint-Martin", "", ".sx", "1 721", "Forma parte del Reino de los Países Bajos. - Nombre oficial en neerlandés."))
       Add(UnPaisVo.Create("SY", "SYR", "760", "República Árabe Siria", "Siria", "Syria", "Syrie", "Damasco", ".sy", "963", "Sin Observaciones"))
       Add(UnPaisVo.Create("SO", "SOM", "706", "Somalia", "Somalia", "Somalia", "Somalie", "Mogadiscio", ".so", "252", "Sin Observaciones"))
       Add(UnPaisVo.Create("LK", "LKA", "144", "Sri Lanka", "Sri Lanka", "Sri Lanka", "Sri Lanka", "Sri Jayawardenapura Kotte", ".lk", "94", "Sin Observaciones"))
@@ -337,7 +337,7 @@ Public Class UnPaisColeccion
          Return UnPaisVoNothing.CreateNew
       End If
       ' The loaders store the codes in upper case, so this lets "es" find "ES".
-      paramCodigo_ISO_3166_ALPHA = paramCodigo_ISO_3166_ALPHA.ToUpper
+      paramCodigo_ISO_3166_ALPHA = paramCodigo_ISO_3166_ALPHA.ToUpperInvariant
 
       ' This check runs before the length is validated, so on an empty list a code of any length,
       ' even four characters, returns UnPaisVoNothing.CreateNew instead of throwing
