@@ -163,22 +163,27 @@ Public Class UnPaisVo
 
         Using miauxRetorno As New IO.StringWriter
 
-            miauxRetorno.Write("{0}{1}{0},", Chr(34), Codigo_ISO_3166_ALPHA_2)
-            miauxRetorno.Write("{0}{1}{0},", Chr(34), Codigo_ISO_3166_ALPHA_3)
-            miauxRetorno.Write("{0}{1}{0},", Chr(34), Codigo_Numerico)
-            miauxRetorno.Write("{0}{1}{0},", Chr(34), Nombre_ISO_oficial)
-            miauxRetorno.Write("{0}{1}{0},", Chr(34), Nombre_Español)
-            miauxRetorno.Write("{0}{1}{0},", Chr(34), Nombre_Ingles)
-            miauxRetorno.Write("{0}{1}{0},", Chr(34), Nombre_Frances)
-            miauxRetorno.Write("{0}{1}{0},", Chr(34), Capital_DelPais)
-            miauxRetorno.Write("{0}{1}{0},", Chr(34), Dominio_Nivel_Superior)
-            miauxRetorno.Write("{0}{1}{0},", Chr(34), Prefijo_Telefonico_Internacional)
-            miauxRetorno.Write("{0}{1}{0}", Chr(34), Observaciones)
+            miauxRetorno.Write("{0}{1}{0},", Chr(34), CampoCsv(Codigo_ISO_3166_ALPHA_2))
+            miauxRetorno.Write("{0}{1}{0},", Chr(34), CampoCsv(Codigo_ISO_3166_ALPHA_3))
+            miauxRetorno.Write("{0}{1}{0},", Chr(34), CampoCsv(Codigo_Numerico))
+            miauxRetorno.Write("{0}{1}{0},", Chr(34), CampoCsv(Nombre_ISO_oficial))
+            miauxRetorno.Write("{0}{1}{0},", Chr(34), CampoCsv(Nombre_Español))
+            miauxRetorno.Write("{0}{1}{0},", Chr(34), CampoCsv(Nombre_Ingles))
+            miauxRetorno.Write("{0}{1}{0},", Chr(34), CampoCsv(Nombre_Frances))
+            miauxRetorno.Write("{0}{1}{0},", Chr(34), CampoCsv(Capital_DelPais))
+            miauxRetorno.Write("{0}{1}{0},", Chr(34), CampoCsv(Dominio_Nivel_Superior))
+            miauxRetorno.Write("{0}{1}{0},", Chr(34), CampoCsv(Prefijo_Telefonico_Internacional))
+            miauxRetorno.Write("{0}{1}{0}", Chr(34), CampoCsv(Observaciones))
 
             miauxRetorno.Flush()
 
             Return miauxRetorno.ToString
         End Using
+    End Function
+
+    ' Dobla las comillas internas; Nothing se escribe como cadena vacía.
+    Private Shared Function CampoCsv(paramValor As String) As String
+        Return If(paramValor, String.Empty).Replace("""", """""")
     End Function
 
 #Region "IDisposable Support"
