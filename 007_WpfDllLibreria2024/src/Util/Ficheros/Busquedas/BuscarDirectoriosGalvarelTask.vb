@@ -219,7 +219,7 @@ Public Class BuscarDirectoriosGalvarelTask
             End If
 
             log.WriteEntry(Contadores.ToInforme)
-            Me.TaskStatus = TaskStatus.RanToCompletion
+            If Me.TaskStatus <> TaskStatus.Canceled Then Me.TaskStatus = TaskStatus.RanToCompletion
         Catch ex As Exception
             Me.TaskStatus = TaskStatus.Faulted
             Dim informeError = ""
@@ -272,6 +272,7 @@ Public Class BuscarDirectoriosGalvarelTask
         If Me.TokenCancelacion <> Nothing Then
             If Me.TokenCancelacion.IsCancellationRequested Then
                 Me.TaskStatus = TaskStatus.Canceled
+                Me.SetResultadoValidacion = New Windows.Controls.ValidationResult(False, "Tarea cancelada por el usuario")
                 Exit Sub
             End If
         End If
@@ -305,7 +306,7 @@ Public Class BuscarDirectoriosGalvarelTask
 
             Dim ArrayDirs As String() = IO.Directory.GetDirectories(paramDirectorioString)
             For Each directorio As String In ArrayDirs
-                paramDirectorioString = UtilDirectorios.RutaAñadirAlFinalElCaracterDirectorySeparatorChar(paramDirectorioString)
+                directorio = UtilDirectorios.RutaAñadirAlFinalElCaracterDirectorySeparatorChar(directorio)
                 CargarDirectoriosRecursiva(directorio)
             Next
 
