@@ -468,11 +468,11 @@ Namespace Util.Ficheros.Busquedas
 
                                 campoPorcentajeTextoInformacion = $"Tratando el fichero [{nombreFichero}] "
 
-                                ' ValorParcial restarts at the directory position for each
-                                ' directory and then gains one per file. With 5 directories and 3
-                                ' files in the second one, the reports for that directory read 2,
-                                ' 3, 4, 5 against a total of 5.
-                                ProcentajeEvent.ValorParcial += 1
+                                ' ValorParcial stays at the directory position for every file of
+                                ' that directory. With 5 directories and 3 files in the second
+                                ' one, the reports for that directory all read 2 against a total
+                                ' of 5.
+                                ProcentajeEvent.ValorParcial = Valor
                                 ProcentajeEvent.Identificador = campoPorcentajeTextoInformacion
                                 MyBase.Progress.Report(ProcentajeEvent)
 
