@@ -137,6 +137,31 @@ Namespace Tests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub DirectorioStringValidationRule_UnDirectorioQueNoExisteSoloPasaSiLasOpcionesLoPermiten()
+            Dim opciones As OpcionesDeBusquedaVO = OpcionesDeBusquedaVO.CreateNew
+            opciones.PermitirDirectoriosQueNoExistenEnDisco = True
+            Using regla As New DirectorioStringValidationRule(opciones)
+                Dim resultado As ResultadoValidacionPersonalizada = regla.Validate(Path.Combine(carpeta, "no_existe"))
+                Assert.True(resultado.IsValid)
+                Assert.Equal(TipoProblemaValidacionE.None, resultado.TipoProblema)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub DirectorioStringValidationRule_UnDirectorioOcultoPermitidoSigueSiendoErroneoSiEstaVacio()
+            ' A name that starts with a dot is Hidden on Linux; on Windows the attribute is set.
+            Dim oculto As String = Path.Combine(carpeta, ".oculto")
+            Directory.CreateDirectory(oculto)
+            File.SetAttributes(oculto, File.GetAttributes(oculto) Or FileAttributes.Hidden)
+            Dim opciones As OpcionesDeBusquedaVO = OpcionesDeBusquedaVO.CreateNew
+            opciones.PermitirDirectoriosVacios = False
+            opciones.PermitirDirectoriosOcultos = True
+            Using regla As New DirectorioStringValidationRule(opciones, oculto)
+                Assert.False(regla.Validate().IsValid)
+            End Using
+        End Sub
+
         ' ---- File-name check (NombreFicheroStringValidationRule) ----
 
         <Fact>

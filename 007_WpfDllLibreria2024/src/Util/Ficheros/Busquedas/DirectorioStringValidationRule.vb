@@ -178,6 +178,7 @@ Public Class DirectorioStringValidationRule
 																				 resultadoValidacionTipoProblema,
 																				 "OBSERVACION - Se permiten nombres de directorio que no existen en disco, pero este directorio no existe en el disco")
 					resultadoValidacionListaMensajes.Add(resultadoValidacionMensaje)
+					GoTo Comprobar_Resultado
 				End If
 			End If
 
@@ -235,10 +236,8 @@ Public Class DirectorioStringValidationRule
 					' case. For example, "c:\" matches a drive named "C:\".
 					Dim rootDirectoryInfo As DriveInfo = New DriveInfo(str_DirectorioQueSeAnalizaString)
 					If Me.OpcionesDeBusqueda.PermitirDirectoriosRaizDeUnidades AndAlso String.Equals(rootDirectoryInfo.Name.ToUpper(), str_DirectorioQueSeAnalizaString.ToUpper()) Then
-						' Setting True here, and in the other allowed branches below, replaces any
-						' False left by the empty or read-only checks. The order of the checks
-						' decides the final flag.
-						resultadoValidacionBoolean = True
+						' The flag is left as it is here, and in the other allowed branches below,
+						' so any False left by the empty or read-only checks still stands.
 						resultadoValidacionMensaje = ComponerMensajeParaErrorContent(True,
 																				 str_DirectorioQueSeAnalizaString,
 																				 resultadoValidacionTipoProblema,
@@ -262,8 +261,7 @@ Public Class DirectorioStringValidationRule
 																					 "ERROR - El directorio es oculto (Hidden)")
 						resultadoValidacionListaMensajes.Add(resultadoValidacionMensaje)
 					Else
-						resultadoValidacionBoolean = True
-						resultadoValidacionMensaje = ComponerMensajeParaErrorContent(resultadoValidacionBoolean,
+						resultadoValidacionMensaje = ComponerMensajeParaErrorContent(True,
 																					 str_DirectorioQueSeAnalizaString,
 																					 resultadoValidacionTipoProblema,
 																					 "OBSERVACION - Se permiten directorios ocultos, y El directorio es oculto (Hidden)")
@@ -282,7 +280,6 @@ Public Class DirectorioStringValidationRule
 					If Me.OpcionesDeBusqueda.PermitirDirectoriosRaizDeUnidades Then
 						Dim rootDirectoryInfo As DriveInfo = New DriveInfo(str_DirectorioQueSeAnalizaString)
 						If String.Equals(rootDirectoryInfo.Name.ToUpper(), str_DirectorioQueSeAnalizaString.ToUpper()) Then
-							resultadoValidacionBoolean = True
 							resultadoValidacionMensaje = ComponerMensajeParaErrorContent(True,
 																						 str_DirectorioQueSeAnalizaString,
 																						 resultadoValidacionTipoProblema,
@@ -307,6 +304,7 @@ Public Class DirectorioStringValidationRule
 				End If
 			End If
 
+Comprobar_Resultado:
 			' The DirectoryInfo is kept only on success, so callers can rely on it matching the
 			' last valid path.
 			If resultadoValidacionBoolean Then 'Si hasta aquí no ha habido errores, procedo a asignar la propiedad _DirectorioQueSeAnalizaDI
