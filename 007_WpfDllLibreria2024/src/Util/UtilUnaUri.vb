@@ -466,7 +466,7 @@ Namespace Util
       If encontrado = False Then
 
         Dim primeraParte As String
-        primeraParte = pUnaDireccionURI.Substring(0, Uri.UriSchemeFtp.Length + 1).ToLower
+        primeraParte = ObtenerPrefijo(pUnaDireccionURI, Uri.UriSchemeFtp.Length + 1)
         If primeraParte = Uri.UriSchemeFtp + "." Then
           respondeStr = Uri.UriSchemeFtp + Uri.SchemeDelimiter + pUnaDireccionURI
           encontrado = True
@@ -483,7 +483,7 @@ Namespace Util
       If encontrado = False Then
 
         Dim primeraParte As String
-        primeraParte = pUnaDireccionURI.Substring(0, Uri.UriSchemeGopher.Length + 1).ToLower
+        primeraParte = ObtenerPrefijo(pUnaDireccionURI, Uri.UriSchemeGopher.Length + 1)
         If primeraParte = Uri.UriSchemeGopher + "." Then
           respondeStr = Uri.UriSchemeGopher + Uri.SchemeDelimiter + pUnaDireccionURI
           encontrado = True
@@ -499,7 +499,7 @@ Namespace Util
       ' Https
       If encontrado = False Then
         Dim segura2aParte As String
-        segura2aParte = pUnaDireccionURI.Substring(0, Uri.UriSchemeHttps.Length + 1).ToLower
+        segura2aParte = ObtenerPrefijo(pUnaDireccionURI, Uri.UriSchemeHttps.Length + 1)
         If segura2aParte = Uri.UriSchemeHttps + ":" Then
           respondeStr = pUnaDireccionURI
           encontrado = True
@@ -509,7 +509,7 @@ Namespace Util
       ' ¿News?
       If encontrado = False Then
         Dim segura2aParte As String
-        segura2aParte = pUnaDireccionURI.Substring(0, Uri.UriSchemeNews.Length + 1).ToLower
+        segura2aParte = ObtenerPrefijo(pUnaDireccionURI, Uri.UriSchemeNews.Length + 1)
         If segura2aParte = Uri.UriSchemeNews + "." Then
           respondeStr = Uri.UriSchemeNews + Uri.SchemeDelimiter + pUnaDireccionURI
           encontrado = True
@@ -524,7 +524,7 @@ Namespace Util
       'compruebe si la uri es de tipo NNTP
       If encontrado = False Then
         Dim nntp As String
-        nntp = pUnaDireccionURI.Substring(0, Uri.UriSchemeNntp.Length + 1).ToLower
+        nntp = ObtenerPrefijo(pUnaDireccionURI, Uri.UriSchemeNntp.Length + 1)
         If nntp = Uri.UriSchemeNntp + ":" Then
           respondeStr = pUnaDireccionURI
           encontrado = True
@@ -534,7 +534,7 @@ Namespace Util
       'compruebe si la uri es de tipo MAILTO
       If encontrado = False Then
         Dim Mailto As String
-        Mailto = pUnaDireccionURI.Substring(0, Uri.UriSchemeMailto.Length + 1).ToLower
+        Mailto = ObtenerPrefijo(pUnaDireccionURI, Uri.UriSchemeMailto.Length + 1)
         If Mailto = Uri.UriSchemeMailto + ":" Then
           respondeStr = pUnaDireccionURI
           encontrado = True
@@ -545,7 +545,8 @@ Namespace Util
       ' ES UNA DIRECCION MAILTO PERO CON FORMA INCORRECTA
       If encontrado = False Then
         Dim indexArroba As Integer = pUnaDireccionURI.IndexOf("@", 0)
-        If indexArroba <> -1 Then
+        Dim indexRuta As Integer = pUnaDireccionURI.IndexOfAny(New Char() {"/"c, "?"c})
+        If indexArroba <> -1 AndAlso (indexRuta = -1 OrElse indexArroba < indexRuta) Then
           encontrado = True
           respondeStr = Uri.UriSchemeMailto + ":" + pUnaDireccionURI
           eraUnDireccionMailto = True
@@ -564,7 +565,7 @@ Namespace Util
       '  Tiene que comenzar por el etiqueta 'http'
       If encontrado = False Then
         Dim prima2aParte As String
-        prima2aParte = pUnaDireccionURI.Substring(0, Uri.UriSchemeHttp.Length + 1).ToLower
+        prima2aParte = ObtenerPrefijo(pUnaDireccionURI, Uri.UriSchemeHttp.Length + 1)
         If prima2aParte = Uri.UriSchemeHttp + ":" Then
           respondeStr = pUnaDireccionURI
         Else
@@ -585,6 +586,10 @@ Namespace Util
       End Try
 
       Return resultado
+    End Function
+
+    Private Shared Function ObtenerPrefijo(texto As String, longitud As Integer) As String
+      Return texto.Substring(0, Math.Min(longitud, texto.Length)).ToLower
     End Function
 
     ''' <summary>
