@@ -80,7 +80,8 @@ Partial Public Class WindowEntraUriDialog
                 ' A missing key gives 0, which is WindowState.Normal and Visibility.Visible.
                 ' WindowState is set after the bounds, so a stored Maximized still restores to the
                 ' stored size.
-                Me.WindowState = CType(ini.GetInt32(keyWindow, CADENA_WIN_WINDOW_STATE, 0), WindowState)
+                Dim estadoGuardado As WindowState = CType(ini.GetInt32(keyWindow, CADENA_WIN_WINDOW_STATE, 0), WindowState)
+                Me.WindowState = If(estadoGuardado = WindowState.Minimized, WindowState.Normal, estadoGuardado)
                 Me.Visibility = CType(ini.GetInt32(keyWindow, CADENA_WIN_WINDOW_VISIBILITY, 0), Visibility)
 
             End Using
@@ -422,7 +423,9 @@ Partial Public Class WindowEntraUriDialog
     End Sub
 
     Private Sub SaveCommandBinding_Executed(sender As Object, e As Input.ExecutedRoutedEventArgs)
-        Me.ZToUnaUriVO.XMLSaveFileDialog()
+        Using unaVO As UnaUriVO = Me.ZToUnaUriVO()
+            unaVO.XMLSaveFileDialog()
+        End Using
         e.Handled = True
     End Sub
 
