@@ -107,7 +107,14 @@ Public Class WindowEspera : Inherits Window : Implements IDisposable
     End Sub
     '' ------------------------------------------------------------------------
 
+    Private esperaIniciada As Boolean
+
     Private Async Sub WindowEspera_Activated(sender As Object, e As EventArgs) Handles MyBase.Activated
+
+        If esperaIniciada Then
+            Return
+        End If
+        esperaIniciada = True
 
         ' Task.Run keeps the sleeping loop off the UI thread. The Await resumes on the UI thread,
         ' so Close is called from there.
@@ -148,8 +155,9 @@ Public Class WindowEspera : Inherits Window : Implements IDisposable
                 Me.Topmost = laConfig.GetBoolean(paramSeccionINI, CADENA_WIN_TOP_MOST, False)
 
                 ' The stored integers map onto the enums. The default 0 gives WindowState.Normal
-                ' and Visibility.Visible.
-                Me.WindowState = CType(laConfig.GetInt32(paramSeccionINI, CADENA_WIN_WINDOW_STATE, 0), WindowState)
+                ' and Visibility.Visible. A stored Minimized opens as Normal, so the wait window is seen.
+                Dim estadoGuardado As WindowState = CType(laConfig.GetInt32(paramSeccionINI, CADENA_WIN_WINDOW_STATE, 0), WindowState)
+                Me.WindowState = If(estadoGuardado = WindowState.Minimized, WindowState.Normal, estadoGuardado)
                 Me.Visibility = CType(laConfig.GetInt32(paramSeccionINI, CADENA_WIN_WINDOW_VISIBILITY, 0), Visibility)
 
             End Using
