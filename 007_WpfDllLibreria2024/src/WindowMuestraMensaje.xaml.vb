@@ -157,9 +157,10 @@ Public Class WindowMuestraMensaje
 
                 ' Size is applied before the state, so a window restored as maximized keeps the
                 ' saved normal size as the bounds it returns to.
-                Me.WindowState = CType(MyFicheroIniRecursos.GetInt32(localSeccion, CADENA_WIN_WINDOW_STATE, WindowState.Normal), WindowState)
-                ' Visibility is restored from the value saved at the last close.
-                Me.Visibility = CType(MyFicheroIniRecursos.GetInt32(localSeccion, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible), Visibility)
+                Dim localEstado As WindowState = CType(MyFicheroIniRecursos.GetInt32(localSeccion, CADENA_WIN_WINDOW_STATE, WindowState.Normal), WindowState)
+                If localEstado = WindowState.Minimized Then localEstado = WindowState.Normal
+                Me.WindowState = localEstado
+                ' Visibility is not restored here; the caller decides when to show the window.
             End Using
         Catch ex As Exception
             'guardamos log de error.
