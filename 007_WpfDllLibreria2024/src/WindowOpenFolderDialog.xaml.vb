@@ -195,7 +195,10 @@ Class WindowOpenFolderDialog
                 ' Integer values GuardarDatosVentanaEnIni writes. A window closed while maximized
                 ' or minimized reopens that way.
                 Me.WindowState = ObjetoIniFile.GetInt32(ClaveSeccion, CADENA_WIN_WINDOW_STATE, System.Windows.WindowState.Normal)
-                Me.Visibility = ObjetoIniFile.GetInt32(ClaveSeccion, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible)
+                Dim VisibilidadGuardada As System.Windows.Visibility = ObjetoIniFile.GetInt32(ClaveSeccion, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible)
+                If VisibilidadGuardada <> System.Windows.Visibility.Visible Then
+                    Me.Visibility = VisibilidadGuardada
+                End If
 
             End Using
 
@@ -579,9 +582,7 @@ Class WindowOpenFolderDialog
             Dim TVItemHijoAProcesar As TreeViewItem
 
             Dim TVItemPadreProcesado As TreeViewItem = TVItemPadreRaizAProcesar
-            ' A folder name with no match leaves TVItemPadreProcesado unchanged. The next name is
-            ' then searched under the same parent, and TVItemEncontrado reflects only the last
-            ' name.
+            ' A folder name with no match ends the walk, leaving TVItemEncontrado False.
             While EnumeradorCarpetas.MoveNext
                 'RecorrerAlProfundidad
                 'Aqui estoy en la carpetaPadre que equivale al ultimo carpeta expandida y seleccionada
@@ -605,6 +606,7 @@ Class WindowOpenFolderDialog
                         End If
                     End If
                 Next
+                If Not TVItemEncontrado Then Exit While
             End While
         End If
 
