@@ -141,7 +141,11 @@ Public Class Window_OpenFolderMasFileDialog
                 Me.WindowState = CType(iniFile.GetInt32(NombreSeccionMetodo, CADENA_WIN_WINDOW_STATE, CInt(WindowState.Normal)), WindowState)
                 ' Visibility is stored as its integer value and narrowed with CByte because
                 ' the Visibility enum is byte based.
-                Me.Visibility = CByte(iniFile.GetInt32(NombreSeccionMetodo, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible))
+                ' Visible is not applied here: the window is shown later by Show or ShowDialog.
+                Dim VisibilidadLeida As Windows.Visibility = CType(CByte(iniFile.GetInt32(NombreSeccionMetodo, CADENA_WIN_WINDOW_VISIBILITY, Windows.Visibility.Visible)), Windows.Visibility)
+                If VisibilidadLeida <> Windows.Visibility.Visible Then
+                    Me.Visibility = VisibilidadLeida
+                End If
 
             End Using
         Catch ex As Exception
