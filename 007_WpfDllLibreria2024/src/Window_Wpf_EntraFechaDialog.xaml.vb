@@ -259,7 +259,13 @@ Friend Class Window_Wpf_EntraFechaDialog
     Public Property ZDateTime As DateTime
 
         Get
-            Return DateTime.Parse(LocalTextBox.Text)
+            Dim locFechaLeida As DateTime
+            If DateTime.TryParseExact(LocalTextBox.Text, "yyyy-MM-dd 'T' HH:mm:ss", CultureInfo.InvariantCulture, DateTimeStyles.None, locFechaLeida) OrElse
+               DateTime.TryParse(LocalTextBox.Text, locFechaLeida) Then
+                Return locFechaLeida
+            End If
+            ' An empty or unreadable text is returned as DateTime.MinValue, the same no-value the setter accepts.
+            Return DateTime.MinValue
         End Get
 
         Set(value As DateTime)
@@ -308,6 +314,10 @@ Friend Class Window_Wpf_EntraFechaDialog
         ' Guard against re-entry while the text box is being written, so nested change
         ' notifications do not rebuild the text again.
         If LocalSemafaroEstoyEscribiendoTextoHora = True Then
+            Exit Sub
+        End If
+
+        If Not ControlCalendario.SelectedDate.HasValue Then
             Exit Sub
         End If
 
