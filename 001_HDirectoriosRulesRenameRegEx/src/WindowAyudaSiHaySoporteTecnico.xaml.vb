@@ -191,6 +191,7 @@ Partial Public Class WindowAyudaSiHaySoporteTecnico
                 ' The state is saved as its integer value, so a window closed maximized opens
                 ' maximized next time.
                 Dim estado As Integer = CInt(Me.WindowState)
+                If Me.WindowState = System.Windows.WindowState.Minimized Then estado = CInt(System.Windows.WindowState.Normal)
                 odaIni.WriteValue(nombreDeLaClase, CADENA_WIN_WINDOW_STATE, estado)
                 Dim visibilidad As Integer = CInt(Me.Visibility)
                 odaIni.WriteValue(nombreDeLaClase, CADENA_WIN_WINDOW_VISIBILITY, visibilidad)
