@@ -254,10 +254,10 @@ Partial Public Class MainWindowMenus
                 objIni.WriteValue(nombreSeccionIni, CADENA_SE_ESCRIBEN_FICHEROS_LOG, Me.MenuHerramientasGenerarLog.IsChecked)
                 '
                 ' Se guarda en el fichero de Ini, el Estado de la ventana, 'Maximizada/Maximizada/Normal Y el estado Visible o No 
-                objIni.WriteValue(nombreSeccionIni, CADENA_WIN_WINDOW_STATE, CInt(Me.WindowState))
+                objIni.WriteValue(nombreSeccionIni, CADENA_WIN_WINDOW_STATE, CInt(If(Me.WindowState = WindowState.Minimized, WindowState.Normal, Me.WindowState)))
                 ' WindowState and Visibility are stored as their integer enum values. For
                 ' WindowState, Normal is 0, Minimized is 1 and Maximized is 2. A window closed
-                ' while minimized is stored as 1 and is restored to that state next time.
+                ' while minimized is stored as 0, so it opens Normal next time.
                 objIni.WriteValue(nombreSeccionIni, CADENA_WIN_WINDOW_VISIBILITY, CInt(Me.Visibility))
                 ' Flushed explicitly before the Using block disposes the INI object.
                 objIni.Flush()
