@@ -76,8 +76,7 @@ Partial Public Class WindowHerramientasOpcionesNoHayOpciones
                 Me.Topmost = iniFXml.GetBoolean(baseSectionName, CADENA_WIN_TOP_MOST, False)
 
                 ' The integers convert back to the enums: WindowState 0 Normal, 1 Minimized, 2
-                ' Maximized; Visibility 0 Visible, 1 Hidden, 2 Collapsed. A window closed
-                ' while minimized is therefore set minimized again here.
+                ' Maximized; Visibility 0 Visible, 1 Hidden, 2 Collapsed.
                 Me.WindowState = iniFXml.GetInt32(baseSectionName, CADENA_WIN_WINDOW_STATE, 0)
                 Me.Visibility = iniFXml.GetInt32(baseSectionName, CADENA_WIN_WINDOW_VISIBILITY, 0)
             End Using
@@ -164,6 +163,7 @@ Partial Public Class WindowHerramientasOpcionesNoHayOpciones
                 ' Stored as Integer so the read side gets them back with GetInt32; Maximized,
                 ' for example, is saved as 2.
                 Dim _varWindowState As Integer = Me.WindowState
+                If Me.WindowState = WindowState.Minimized Then _varWindowState = WindowState.Normal
                 iniFXml.WriteValue(baseSectionName, CADENA_WIN_WINDOW_STATE, _varWindowState)
                 Dim _varVisibility As Integer = Me.Visibility
                 iniFXml.WriteValue(baseSectionName, CADENA_WIN_WINDOW_VISIBILITY, _varVisibility)
