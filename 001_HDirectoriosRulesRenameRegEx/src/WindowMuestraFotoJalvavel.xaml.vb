@@ -167,6 +167,7 @@ Partial Public Class WindowMuestraFotoJalvavel
                 ' Stored as Integer so GetInt32 can read them back; Maximized, for example, is
                 ' saved as 2.
                 Dim _varWindowState As Integer = Me.WindowState
+                If Me.WindowState = WindowState.Minimized Then _varWindowState = WindowState.Normal
                 iniFXml.WriteValue(baseSectionName, CADENA_WIN_WINDOW_STATE, _varWindowState)
                 Dim _varVisibility As Integer = Me.Visibility
                 iniFXml.WriteValue(baseSectionName, CADENA_WIN_WINDOW_VISIBILITY, _varVisibility)
