@@ -157,6 +157,7 @@ Class Application
         ' Only the exact UnauthorizedAccessException type matches; derived types take the generic
         ' error path below. This case warns and shuts down without logging.
         If e.Exception.GetType.Equals(GetType(UnauthorizedAccessException)) = True Then
+            e.Handled = True
             VentanaNoHayPermisosDeEscritura()
             Exit Sub
         End If
