@@ -40,7 +40,7 @@ Namespace Tests
             ' WindowAyudaAcercaDe shows GetVersionFechaCompilacion; the date comes from the entry
             ' assembly's file (here the test host), not from the time the window opens.
             Dim fichero As String = Reflection.Assembly.GetEntryAssembly().Location
-            Dim fecha As Date = File.GetCreationTimeUtc(fichero)
+            Dim fecha As Date = File.GetCreationTime(fichero)
             Using info As New H_DirectoriosRulesRenameRegEx.Util.Menus.GetVersionInfo("Acerca de")
                 Assert.Equal(Path.GetFileNameWithoutExtension(fichero), info.NombreEnsamblado)
                 Assert.Equal($"Instalada: {fecha.Year:0000}/{fecha.Month:00}/{fecha.Day:00} T {fecha.Hour:00}:{fecha.Minute:00} ", info.FechaCompilacion)

@@ -89,10 +89,10 @@ Namespace Util.Menus
             ' "Instalada".
             DateLastCompile = DateTime.Now
 
-            ' When the file exists, its creation time replaces the fallback. That time is UTC,
-            ' while the fallback is local time.
+            ' When the file exists, its creation time replaces the fallback. That time is local,
+            ' the same as the fallback.
             If File.Exists(FileAssemblyInfo.FullName) = True Then
-                DateLastCompile = File.GetCreationTimeUtc(FileAssemblyInfo.FullName)
+                DateLastCompile = File.GetCreationTime(FileAssemblyInfo.FullName)
             End If
 
             ' Zero-padded fields with a trailing space. Hour 9 and minute 5 give "T 09:05 ".
