@@ -20,6 +20,10 @@ Namespace LayerModelo
 
         Private Const ESCRIBO_EL_INFORME_LOG As Boolean = True
         Private Log As ILogSencillo2020
+        ''' <summary>
+        ''' True while an AccionRenameDirectorios run is in progress.
+        ''' </summary>
+        Private campoEjecutandose As Boolean
         Private _SeEscribeElLog As Boolean = True
         Public Property SeEscribeElLog() As Boolean
             Get
@@ -129,6 +133,10 @@ Namespace LayerModelo
                 Return New ValidationResult(False, mensaje)
             End If
 
+            If campoEjecutandose Then
+                Return resultadoProceso
+            End If
+
             ' The report goes in the folder above the first item's old folder; the other items are
             ' not checked to share that parent.
             Dim resultRutaSeparada = Directorios.UtilDirectorios.RutaExtraerLaUltimaCarpeta(Me.ValorEntradaColeccionDirectoriosParaReemplazarNombre.Item(0).DirectorioViejoDI.FullName)
@@ -165,6 +173,7 @@ Namespace LayerModelo
             Me.IsBusy = True
             Me.Log.WriteEntry($"TaskStatus..: [{Me.TaskStatus.ToString}] ")
 
+            campoEjecutandose = True
             Try
                 Me.TaskStatus = System.Threading.Tasks.TaskStatus.Running
                 Me.IsBusy = True
@@ -328,6 +337,7 @@ Namespace LayerModelo
                 ' The counters are disposed only after ToInforme has been written to the log.
                 MyDiccionarioContadores.Dispose()
                 Me.SetResultadoValidacion = resultadoProceso
+                campoEjecutandose = False
             End Try
 
             Return resultadoProceso
