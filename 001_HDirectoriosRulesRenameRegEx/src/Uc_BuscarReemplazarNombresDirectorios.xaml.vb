@@ -878,7 +878,7 @@ Public Class Uc_BuscarReemplazarNombresDirectorios
                               mensaje = ObjRename.ResultadoValidacion.ErrorContent.ToString
                           End If
                           ControlTextBoxInformesDelProceso.ZTextoInformes = mensaje
-                          resultado = New ValidationResult(True, mensaje)
+                          resultado = New ValidationResult(ObjRename.ResultadoValidacion.IsValid, mensaje)
                           encontradoFinTarea = True
 
                       Case TaskStatus.Faulted
