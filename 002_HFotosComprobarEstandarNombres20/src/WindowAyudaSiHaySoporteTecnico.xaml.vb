@@ -235,6 +235,7 @@ Public Class WindowAyudaSiHaySoporteTecnico
 
                 ' Computar windowState a entero 
                 Dim contenidoInterger As Int32 = CInt(Me.WindowState)
+                If Me.WindowState = Windows.WindowState.Minimized Then contenidoInterger = CInt(Windows.WindowState.Normal)
                 ' Saved as an integer so that the GetInt32 read and the enum cast can take it
                 ' back.
                 Call iniFichero.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_STATE, contenidoInterger)
