@@ -160,6 +160,7 @@ Public Class WindowAyudaEsperaUnMomento
                 GestorIni.WriteValue(NombreSeccion, CADENA_WIN_TOP_MOST, Me.Topmost)
                 ' Stored as integers and cast back to the enums on read.
                 Dim valuewindowState As Integer = CInt(Me.WindowState)
+                If Me.WindowState = WindowState.Minimized Then valuewindowState = CInt(WindowState.Normal)
                 GestorIni.WriteValue(NombreSeccion, CADENA_WIN_WINDOW_STATE, valuewindowState)
                 Dim valueWindowVisibility As Integer = CInt(Me.Visibility)
                 GestorIni.WriteValue(NombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, valueWindowVisibility)
