@@ -279,9 +279,10 @@ Public Class WindowMuestraFotoJalvavel
                 'Valor Windows State
                 Dim miEstadoVentana As Integer
                 ' Stored as the enum's integer: 0 Normal, 1 Minimized, 2 Maximized. A window
-                ' closed while minimized or maximized reopens in that state, with RestoreBounds
-                ' kept as its normal size.
+                ' closed while maximized reopens in that state, with RestoreBounds kept as its
+                ' normal size; one closed while minimized is stored as Normal.
                 miEstadoVentana = CType(Me.WindowState, Integer)
+                If Me.WindowState = WindowState.Minimized Then miEstadoVentana = CType(WindowState.Normal, Integer)
                 iniFile.WriteValue(identificadorDeSeccion, CADENA_WIN_WINDOW_STATE, miEstadoVentana)
 
                 'Valor Visibilty
