@@ -119,8 +119,8 @@ Partial Public Class MainWindowMenus : Inherits Window
                 Me.Topmost = record.GetBoolean(claveIniWindow, CADENA_WIN_TOP_MOST, False)
                 MenuVentanaSiempreVisible.IsChecked = Me.Topmost
                 ' The stored integer maps straight onto WindowState: 0 Normal, 1 Minimized, 2
-                ' Maximized. A window closed while minimized therefore opens minimized next
-                ' time, because the save step writes whatever state is current.
+                ' Maximized. A window closed while minimized opens Normal next time, because the
+                ' save step writes Normal for it.
                 Me.WindowState = CType(record.GetInt32(claveIniWindow, CADENA_WIN_WINDOW_STATE, 0), WindowState)
                 ' Visibility has a byte underlying type, so the stored integer goes through
                 ' Byte. A stored value above 255 throws OverflowException, which the catch
@@ -230,6 +230,7 @@ Partial Public Class MainWindowMenus : Inherits Window
                 ' Stored as Int32 so the read side can use GetInt32; the cast back to
                 ' WindowState relies on these enum values.
                 Dim iWinState As Int32 = Me.WindowState
+                If Me.WindowState = WindowState.Minimized Then iWinState = WindowState.Normal
                 record.WriteValue(claveIniWindow, CADENA_WIN_WINDOW_STATE, iWinState)
 
                 ' Stored as Int32 although Visibility is byte-sized; the read side narrows it
