@@ -38,7 +38,7 @@ Namespace Tests
 
         <Fact>
         Public Sub AcercaDe_MuestraLaFechaDelFicheroDelEnsamblado()
-            Dim fecha As Date = File.GetCreationTimeUtc(Assembly.GetEntryAssembly.Location)
+            Dim fecha As Date = File.GetCreationTime(Assembly.GetEntryAssembly.Location)
             Using info As New H_FotosComprobarEstandarNombres2024.Util.Menus.GetVersionInfo("Acerca de")
                 Assert.EndsWith(String.Format(Globalization.CultureInfo.InvariantCulture, "Instalada: {0:yyyy/MM/dd} T {0:HH:mm} ", fecha), info.GetVersionFechaCompilacion)
             End Using

@@ -41,8 +41,8 @@ Public Class GetVersionInfo
         ' If the file is not found, the shown date is the current local time.
         Dim xFecha As Date = Date.Now
         If System.IO.File.Exists(infoEnsamblado.FullName) = True Then
-            ' Creation time is read as UTC, while the fallback above is local time.
-            xFecha = System.IO.File.GetCreationTimeUtc(infoEnsamblado.FullName)
+            ' Creation time is read as local time, the same as the fallback above.
+            xFecha = System.IO.File.GetCreationTime(infoEnsamblado.FullName)
         End If
         ' Fields are zero-padded to four and two digits, and the trailing space is part of the
         ' text.
