@@ -315,9 +315,9 @@ Public Class WindowAyudaAcercaDe
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     Private Sub Window_MouseDown(sender As Object, e As Input.MouseButtonEventArgs)
-        ' With WindowStyle None there is no title bar, so pressing anywhere on the window drags
-        ' it.
-        Me.DragMove()
+        ' With WindowStyle None there is no title bar, so pressing the left button anywhere on
+        ' the window drags it.
+        If e.ChangedButton = Input.MouseButton.Left AndAlso e.LeftButton = Input.MouseButtonState.Pressed Then Me.DragMove()
     End Sub
 
     ''' <summary>
