@@ -166,7 +166,7 @@ Public Class WindowAyudaContenidos
 
                 MyBase.Topmost = lIni.GetBoolean(sNombreClaseEnCurso, CADENA_WIN_TOP_MOST, False)
                 ' The state is stored as the integer of the enum: 0 Normal, 1 Minimized, 2
-                ' Maximized. A window closed while minimized therefore reopens minimized.
+                ' Maximized. A window closed while minimized is saved as Normal, so it reopens normal.
                 MyBase.WindowState = lIni.GetInt32(sNombreClaseEnCurso, CADENA_WIN_WINDOW_STATE, System.Windows.WindowState.Normal)
                 ' A stored 0 maps to Visibility.Visible, which is also the default when the key is
                 ' missing.
@@ -297,6 +297,7 @@ Public Class WindowAyudaContenidos
                 ' The enum is written as an integer so that GetInt32 can read it back on the next
                 ' load.
                 Dim intWindowState As Integer = CInt(MyBase.WindowState)
+                If MyBase.WindowState = System.Windows.WindowState.Minimized Then intWindowState = CInt(System.Windows.WindowState.Normal)
                 lIni.WriteValue(sNombreClaseEnCurso, CADENA_WIN_WINDOW_STATE, intWindowState)
 
                 Dim intWindowVisibility As Integer = CInt(MyBase.Visibility)
