@@ -171,6 +171,7 @@ Public Class WindowAyudaLicencia
             End If
             iniFile.WriteValue(nombreSeccion, CADENA_WIN_TOP_MOST, Me.Topmost)
             Dim value1 As Integer = CInt(Me.WindowState)
+            If Me.WindowState = System.Windows.WindowState.Minimized Then value1 = CInt(System.Windows.WindowState.Normal)
             iniFile.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_STATE, CType(value1, Int32))
             '
             Dim value2 As Integer = CInt(Me.Visibility)
