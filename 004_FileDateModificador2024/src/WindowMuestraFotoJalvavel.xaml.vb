@@ -87,7 +87,7 @@ Public Class WindowMuestraFotoJalvavel
                 Me.Height = FicheroIni.GetDouble(Seccion, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
                 Me.Topmost = FicheroIni.GetBoolean(Seccion, CADENA_WIN_TOP_MOST, False)
                 ' The state is stored as an integer: 0 Normal, 1 Minimized, 2 Maximized. A window
-                ' closed while minimized reopens minimized.
+                ' closed while minimized is saved as Normal, so it reopens normal.
                 Me.WindowState = FicheroIni.GetInt32(Seccion, CADENA_WIN_WINDOW_STATE, Windows.WindowState.Normal)
 
                 Me.Visibility = CInt(FicheroIni.GetInt32(Seccion, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible))
@@ -184,6 +184,7 @@ Public Class WindowMuestraFotoJalvavel
                 FicheroIni.WriteValue(Seccion, CADENA_WIN_TOP_MOST, Me.Topmost)
                 '// Almacenamos el entero correspondiente al estado de ventana
                 Dim valorInt = CInt(Me.WindowState)
+                If Me.WindowState = System.Windows.WindowState.Minimized Then valorInt = CInt(System.Windows.WindowState.Normal)
                 FicheroIni.WriteValue(Seccion, CADENA_WIN_WINDOW_STATE, valorInt)
 
                 '// Añado Visibilidad
