@@ -73,9 +73,9 @@ Namespace Util.Menus
 
             '' Nos aseguramos que existe el fichero (*.EXE ó *.DLL)
             If File.Exists(miFileInfo.FullName) Then
-                ' The file's creation time, in UTC, stands in for the build date, with the label
-                ' "Instalada". The attribute below can replace it.
-                dato_FechaCompilacion = File.GetCreationTimeUtc(miFileInfo.FullName)
+                ' The file's creation time, in local time like the fallback, stands in for the build
+                ' date, with the label "Instalada". The attribute below can replace it.
+                dato_FechaCompilacion = File.GetCreationTime(miFileInfo.FullName)
             Else
                 dato_FechaCompilacion = Ahora
             End If
