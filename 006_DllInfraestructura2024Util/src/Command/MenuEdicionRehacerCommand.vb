@@ -34,8 +34,8 @@ Public NotInheritable Class MenuEdicionRehacerCommand
                 txt = TryCast(parameter, TextBox)
 
                 If txt IsNot Nothing Then
-                    ' With empty text nothing is redone, even when CanRedo is True.
-                    If txt.Text.Length > 0 Then
+                    ' With empty text the redo still runs when CanRedo is True.
+                    If txt.Text.Length > 0 OrElse txt.CanRedo Then
                         If txt.CanRedo Then
                             txt.Redo()
                         End If
