@@ -16,7 +16,7 @@ Public NotInheritable Class MenuEdicionCopiarTodoCommand
         ComandoNombre = System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.Name
         ComandoDescripcion = "Copiar TODO el contenido de un System.Windows.Controls.TextBox en el portapapeles"
         DispararEventosExecuterStartCompleted = False
-        KeyGesture = New KeyGesture(System.Windows.Input.Key.None, ModifierKeys.None, "Ctrl+Shift+C")
+        KeyGesture = New KeyGesture(System.Windows.Input.Key.C, ModifierKeys.Control Or ModifierKeys.Shift, "Ctrl+Shift+C")
         TextoParaInterfazUsuario = "Copiar Todo"
     End Sub
     ''' <summary>
