@@ -110,6 +110,7 @@ Public Class MenuArchivoSaveAsCommand
                 ' NO VAYAS AL INFIERNO, NO OLVIDES DEJAR VACIO EL CATCH 
                 'QUE EL DIOS DEL AMOR TE PERDONARÁ TODOS TUS PECADOS
                 '----------------------------------------------
+                System.Windows.MessageBox.Show(ex.Message, TextoParaInterfazUsuario, System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Error)
             Finally
                 '"Destruir" el TextBox
                 If Not IsNothing(pantallaText) Then
