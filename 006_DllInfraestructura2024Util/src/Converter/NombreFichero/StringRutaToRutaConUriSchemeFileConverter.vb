@@ -33,8 +33,8 @@ Namespace Converter.NombreFichero
 
             ' The prefix is added only when absent, and the test is case-sensitive. Only then are
             ' system separators turned into the alternate ones, so input already starting with the
-            ' scheme keeps its separators as given.
-            If sResultado.StartsWith(Uri.UriSchemeFile, StringComparison.CurrentCulture) = False Then
+            ' scheme and a colon keeps its separators as given.
+            If sResultado.StartsWith(Uri.UriSchemeFile & ":", StringComparison.CurrentCulture) = False Then
                 sResultado = Uri.UriSchemeFile & Uri.SchemeDelimiter & sResultado
                 sResultado = sResultado.Replace(System.IO.Path.DirectorySeparatorChar, System.IO.Path.AltDirectorySeparatorChar)
             End If
@@ -65,7 +65,7 @@ Namespace Converter.NombreFichero
             Dim sResultado As String = paramNombreFicheroString
 
             'Jugamos con el tema de que puede llegar en el paraMetro de entrada con file: y con barra de / o \
-            If sResultado.ToUpper(System.Globalization.CultureInfo.CurrentCulture).StartsWith(Uri.UriSchemeFile.ToUpper(System.Globalization.CultureInfo.CurrentCulture), StringComparison.CurrentCulture) Then
+            If sResultado.ToUpper(System.Globalization.CultureInfo.CurrentCulture).StartsWith((Uri.UriSchemeFile & ":").ToUpper(System.Globalization.CultureInfo.CurrentCulture), StringComparison.CurrentCulture) Then
                 sResultado = sResultado.Substring(Uri.UriSchemeFile.Length)
                 If sResultado.StartsWith(Uri.SchemeDelimiter, StringComparison.Ordinal) Then sResultado = sResultado.Substring(Uri.SchemeDelimiter.Length)
                 If sResultado.Length > 2 AndAlso sResultado.Chars(0) = "/"c AndAlso sResultado.Chars(2) = ":"c Then sResultado = sResultado.Substring(1)
@@ -83,9 +83,9 @@ Namespace Converter.NombreFichero
 
             'Controles previos
             If value Is Nothing Then
-                ' Null throws. Any later failure, such as a non-string or blank value, returns
-                ' Nothing to the binding.
-                Throw New ArgumentNullException("value", "El valor de entrada no debe de ser nulo")
+                ' A null source yields UnsetValue, so the binding uses its fallback value. Any
+                ' later failure, such as a non-string or blank value, returns Nothing.
+                Return System.Windows.DependencyProperty.UnsetValue
             End If
 
 
