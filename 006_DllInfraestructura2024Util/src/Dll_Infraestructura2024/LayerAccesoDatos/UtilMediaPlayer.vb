@@ -59,7 +59,7 @@ Public Class UtilMediaPlayer
 
 		Me.New()
 
-		ArgumentNullException.ThrowIfNull("paramNombreFicheroFI", "NameOf(paramNombreFicheroFI)")
+		ArgumentNullException.ThrowIfNull(paramNombreFicheroFI, NameOf(paramNombreFicheroFI))
 		Me.NombreCompletoFicheroFI = paramNombreFicheroFI
 
 	End Sub
