@@ -118,7 +118,7 @@ Namespace IO.Varios
             Dim aRuta As String 'Con solo la ruta del fichero
             Dim NombreFichero As String 'Con solo el nombre del fichero y extension
             Dim NombreFicheroSinExtension As String 'Coulumna (1 - copia)
-            Dim NombreExtension As String 'Solo la extension sin el punto
+            Dim NombreExtension As String 'Solo la extension con el punto, vacía si no tiene
 
             '1.- Control de errores.
             If campoNombreFicheroDestino.IsEmpty Then
@@ -143,7 +143,7 @@ Namespace IO.Varios
 
             NombreFichero = campoNombreFicheroDestino.Name
             NombreFicheroSinExtension = campoNombreFicheroDestino.GetFileNameWithoutExtension
-            NombreExtension = campoNombreFicheroDestino.ExtensionSinPunto
+            NombreExtension = campoNombreFicheroDestino.Extension
 
             'Intento
 
@@ -151,7 +151,7 @@ Namespace IO.Varios
             NombreFicheroSinExtension = String.Format("{0}{1}", NombreFicheroSinExtension, TEXTO_COPIA)
             ' The path is joined by plain concatenation, so Ruta must already end with a separator
             ' for the candidate to stay in the same folder.
-            aux = String.Format("{0}{1}.{2}", aRuta, NombreFicheroSinExtension, NombreExtension)
+            aux = String.Format("{0}{1}{2}", aRuta, NombreFicheroSinExtension, NombreExtension)
             FichTemp = New FileInfo(aux)
             ' Refresh makes Exists reflect the current state of the disk.
             FichTemp.Refresh()
@@ -174,7 +174,7 @@ Namespace IO.Varios
             If IndexCopyFirts = -1 Then 'NO la Contiene
                 'Añado "(2)" Que me he cansado de prebas
                 NombreFicheroSinExtension = String.Format("{0} (2)", NombreFicheroSinExtension)
-                aux = String.Format("{0}{1}.{2}", aRuta, NombreFicheroSinExtension, NombreExtension)
+                aux = String.Format("{0}{1}{2}", aRuta, NombreFicheroSinExtension, NombreExtension)
                 FichTemp = New FileInfo(aux)
                 FichTemp.Refresh()
 
@@ -230,7 +230,7 @@ Namespace IO.Varios
             ' used number afterwards, so the name is taken from FichTemp.
             Do
                 NombreFicheroSinExtension = String.Format("{0}{1}{2}", parteOriginalTexto, NumeroCopia, parteFinal)
-                aux = String.Format("{0}{1}.{2}", aRuta, NombreFicheroSinExtension, NombreExtension)
+                aux = String.Format("{0}{1}{2}", aRuta, NombreFicheroSinExtension, NombreExtension)
                 FichTemp = New FileInfo(aux)
                 FichTemp.Refresh()
                 NumeroCopia += 1
