@@ -70,9 +70,8 @@ Namespace Lanzar
                 Using lanzaWindowsNET As InternetProcessStartUrlCommnad = New InternetProcessStartUrlCommnad
                     lanzaWindowsNET.Execute(fileToFindFI.FullName)
 
-                    ' Valid is True whenever Execute returns without throwing. The message is the
-                    ' text of ErrorContent.
-                    Return New ValidationResult(True, lanzaWindowsNET.ResultadoOperacion.ErrorContent.ToString())
+                    ' Valid follows the command's result. The message is the text of ErrorContent.
+                    Return New ValidationResult(lanzaWindowsNET.ResultadoOperacion.IsValid, lanzaWindowsNET.ResultadoOperacion.ErrorContent.ToString())
                 End Using
 
 
