@@ -48,7 +48,7 @@ Namespace Lanzar
                     DirectCast(oCommand, DelegateCommand).Execute(lofile.FullName)
                     ' The result is read before the Using ends, since oCommand is disposed on
                     ' exit. On success the command's ErrorContent text is still returned.
-                    Return New ValidationResult(True, oCommand.ResultadoOperacion.ErrorContent.ToString())
+                    Return New ValidationResult(oCommand.ResultadoOperacion.IsValid, oCommand.ResultadoOperacion.ErrorContent.ToString())
                 End Using
             Catch ex As Exception
                 Dim msj As String
