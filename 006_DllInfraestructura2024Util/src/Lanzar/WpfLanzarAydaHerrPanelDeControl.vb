@@ -50,7 +50,7 @@ Namespace Lanzar
                     DirectCast(oCommand, DelegateCommand).Execute(lofile.FullName)
                     ' The result is built while oCommand is still alive, since End Using disposes
                     ' it. Success still carries ErrorContent text.
-                    Return New ValidationResult(True, oCommand.ResultadoOperacion.ErrorContent.ToString())
+                    Return New ValidationResult(oCommand.ResultadoOperacion.IsValid, oCommand.ResultadoOperacion.ErrorContent.ToString())
                 End Using
 
             Catch ex As Exception
