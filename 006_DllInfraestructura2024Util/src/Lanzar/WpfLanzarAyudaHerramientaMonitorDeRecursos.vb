@@ -47,7 +47,7 @@ Namespace Lanzar
                     DirectCast(oCommand, DelegateCommand).Execute(lofile.FullName)
                     ' ResultadoOperacion must be read here, before the Using disposes oCommand. A
                     ' True result still carries ErrorContent text.
-                    Return New ValidationResult(True, oCommand.ResultadoOperacion.ErrorContent.ToString())
+                    Return New ValidationResult(oCommand.ResultadoOperacion.IsValid, oCommand.ResultadoOperacion.ErrorContent.ToString())
                 End Using
             Catch ex As Exception
                 Dim msj As String
