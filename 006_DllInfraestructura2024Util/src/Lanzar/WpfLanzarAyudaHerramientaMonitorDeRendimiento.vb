@@ -47,7 +47,7 @@ Namespace Lanzar
                     DirectCast(oCommand, DelegateCommand).Execute(lofile.FullName)
                     ' The result is taken before oCommand is disposed at End Using. On success it
                     ' still holds the command's ErrorContent text.
-                    Return New ValidationResult(True, oCommand.ResultadoOperacion.ErrorContent.ToString())
+                    Return New ValidationResult(oCommand.ResultadoOperacion.IsValid, oCommand.ResultadoOperacion.ErrorContent.ToString())
                 End Using
             Catch ex As Exception
                 Dim msj As String
