@@ -47,7 +47,7 @@ Namespace Lanzar
                     DirectCast(oCommand, DelegateCommand).Execute(lofile.FullName)
                     ' The result is built before End Using disposes oCommand. Success still
                     ' carries the command's ErrorContent text.
-                    Return New ValidationResult(True, oCommand.ResultadoOperacion.ErrorContent.ToString())
+                    Return New ValidationResult(oCommand.ResultadoOperacion.IsValid, oCommand.ResultadoOperacion.ErrorContent.ToString())
                 End Using
             Catch ex As Exception
                 Dim msj As String
