@@ -98,10 +98,10 @@ Namespace Lanzar
                     Call _comandoInternetProcessStartUrl.Execute _
                     (lOficheroCalculadoraFI.FullName)
 
-                    ' The result is True whatever the command recorded. ErrorContent must not be
+                    ' The result follows what the command recorded. ErrorContent must not be
                     ' Nothing, or ToString throws inside the Try and is wrapped below.
                     Return New ValidationResult _
-                    (True, _comandoInternetProcessStartUrl.ResultadoOperacion.ErrorContent.ToString())
+                    (_comandoInternetProcessStartUrl.ResultadoOperacion.IsValid, _comandoInternetProcessStartUrl.ResultadoOperacion.ErrorContent.ToString())
 
                 End Using
 
