@@ -123,10 +123,10 @@ Namespace Lanzar
                             Call _comandoInternetProcessStartUrl.Execute _
                                 (mailToFinalString)
 
-                            ' Once the command has run, the result is True and carries the
-                            ' command's ErrorContent as text.
+                            ' Once the command has run, the result follows the command's and
+                            ' carries its ErrorContent as text.
                             resultado = New ValidationResult _
-                                        (True, _comandoInternetProcessStartUrl.ResultadoOperacion.ErrorContent.ToString())
+                                        (_comandoInternetProcessStartUrl.ResultadoOperacion.IsValid, _comandoInternetProcessStartUrl.ResultadoOperacion.ErrorContent.ToString())
 
                         End Using
 
