@@ -70,7 +70,7 @@ Public NotInheritable Class WpfSendCorreo
             ' Construccion del correo
             mailtoFinal = String.Format("{0}?subject={1}&body={2}",
                                         mailtoTo,
-                                        subject,
+                                        Uri.EscapeDataString(subject),
                                         Uri.EscapeDataString(textoConvertido))
             '
             Using vuelcaCorreo As New InternetProcessStartUrlCommnad()
