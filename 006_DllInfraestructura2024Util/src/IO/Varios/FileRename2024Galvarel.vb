@@ -27,9 +27,9 @@ Namespace IO.Varios
 
             Try
                 Me.ValorEntradaFicheroViejoFI.Refresh()
-                ' RenameFile takes only the new name, so the file stays in its directory and the
-                ' directory of ValorEntradaFicheroNuevoFI is not used.
-                Microsoft.VisualBasic.FileIO.FileSystem.RenameFile(Me.ValorEntradaFicheroViejoFI.FullName, Me.ValorEntradaFicheroNuevoFI.Name)
+                ' The new FileInfo's full path is passed, so the file ends at the same path that
+                ' validation checked for ValorEntradaFicheroNuevoFI.
+                Microsoft.VisualBasic.FileIO.FileSystem.MoveFile(Me.ValorEntradaFicheroViejoFI.FullName, Me.ValorEntradaFicheroNuevoFI.FullName)
 
                 aux = FileCopyRenameBase2024.ComponerMensajeParaErrorContent(True, Me.ValorEntradaFicheroViejoFI.FullName, Nothing, $"Ok. Nombre cambiado por: [{Me.ValorEntradaFicheroNuevoFI.Name}] ")
                 result = New ValidationResult(True, aux)
