@@ -103,7 +103,7 @@ Public Class WindowFuentesDialog
                 End If
 
                 objFicheroIni.WriteValue(SeccionIni, "Topmost", Me.Topmost)
-                objFicheroIni.WriteValue(SeccionIni, "WindowState", CInt(Me.WindowState).ToString)
+                objFicheroIni.WriteValue(SeccionIni, "WindowState", CInt(If(Me.WindowState = WindowState.Minimized, WindowState.Normal, Me.WindowState)).ToString)
                 objFicheroIni.Flush()
 
             End Using
