@@ -123,7 +123,7 @@ Public Class WindowMenuHerramientasContarPalabrasDialog
                 End If
 
                 archivoIni.WriteValue(nombreSeccionIni, NameOf(Me.Topmost), Me.Topmost)
-                archivoIni.WriteValue(nombreSeccionIni, NameOf(Me.WindowState), CInt(Me.WindowState).ToString())
+                archivoIni.WriteValue(nombreSeccionIni, NameOf(Me.WindowState), CInt(If(Me.WindowState = WindowState.Minimized, WindowState.Normal, Me.WindowState)).ToString())
                 archivoIni.Flush()
             End Using
 
