@@ -98,7 +98,7 @@ Partial Public Class WindowMenuHerramientasOpciones
                 LocalIniFile.WriteValue(lLocalNameSeccion, "Topmost", Me.Topmost)
                 ' Written as an integer to match the GetInt32 read; a type change here must also
                 ' change the read.
-                LocalIniFile.WriteValue(lLocalNameSeccion, "WindowState", CInt(Me.WindowState))
+                LocalIniFile.WriteValue(lLocalNameSeccion, "WindowState", CInt(If(Me.WindowState = Windows.WindowState.Minimized, Windows.WindowState.Normal, Me.WindowState)))
                 LocalIniFile.Flush()
             End Using
 
