@@ -144,7 +144,7 @@ Imports Dll_Infraestructura2024.Util.Ini
 					End If
 
 					LNewFileIni.WriteValue(ZZTAG, "Topmost", MyBase.Topmost)
-					LNewFileIni.WriteValue(ZZTAG, "WindowState", CInt(MyBase.WindowState).ToString())
+					LNewFileIni.WriteValue(ZZTAG, "WindowState", CInt(If(MyBase.WindowState = WindowState.Minimized, WindowState.Normal, MyBase.WindowState)).ToString())
 
 					LNewFileIni.Flush()
 
