@@ -49,13 +49,14 @@ Public NotInheritable Class WpfSendCorreo
             Dim mailtoTo As String = "mailto:falta@falta.falta"
             ' Every field is zero padded to a fixed width, so 7 becomes 07 and the subject always
             ' has the same length.
+            Dim ahora As DateTime = DateTime.Now
             Dim subject As String = String.Format("Texto enviado a las: {0,4:0000}/{1,2:00}/{2,2:00} {3,2:00}:{4,2:00}:{5,2:00} ",
-                                                 DateTime.Now.Year,
-                                                 DateTime.Now.Month,
-                                                 DateTime.Now.Day,
-                                                 DateTime.Now.Hour,
-                                                 DateTime.Now.Minute,
-                                                 DateTime.Now.Second)
+                                                 ahora.Year,
+                                                 ahora.Month,
+                                                 ahora.Day,
+                                                 ahora.Hour,
+                                                 ahora.Minute,
+                                                 ahora.Second)
             '
 
             Dim textoConvertido As String = Me.TextoQueSeEnviaPorCorreo
