@@ -308,13 +308,18 @@ Public Class UnIdiomaVO
             Mi_Salida.Write("{0}{1}{0},", Chr(34), Codigo_ISO_3166_ALPHA_3)
             Mi_Salida.Write("{0}{1}{0},", Chr(34), Codigo_ISO_3166_ALPHA_3_Terminologico)
             Mi_Salida.Write("{0}{1}{0},", Chr(34), Codigo_ISO_3166_ALPHA_2)
-            Mi_Salida.Write("{0}{1}{0},", Chr(34), Nombre_Ingles)
-            Mi_Salida.Write("{0}{1}{0},", Chr(34), Nombre_Frances)
+            Mi_Salida.Write("{0}{1}{0},", Chr(34), CampoCsv(Nombre_Ingles))
+            Mi_Salida.Write("{0}{1}{0},", Chr(34), CampoCsv(Nombre_Frances))
             Mi_Salida.WriteLine()
             Mi_Salida.Flush()
             mSalida = Mi_Salida.ToString
         End Using
         Return mSalida
+    End Function
+
+    ' Dobla las comillas internas; Nothing se escribe como cadena vacía.
+    Private Shared Function CampoCsv(paramValor As String) As String
+        Return If(paramValor, String.Empty).Replace("""", """""")
     End Function
 
 #End Region
