@@ -317,7 +317,10 @@ Public Class WindowMuestraMensaje
     ''' <param name="e"></param>
     Private Sub Window_MouseDown(sender As Object, e As MouseButtonEventArgs)
         'mover la ventana con el botón izquierdo del ratón
-        Me.DragMove()
+        ' DragMove throws unless the left button is down, so other buttons do not drag.
+        If e.ChangedButton = MouseButton.Left AndAlso e.LeftButton = MouseButtonState.Pressed Then
+            Me.DragMove()
+        End If
         ' The same handler is attached to both text boxes and the window. Marking the event
         ' handled keeps the window handler from running again for a click that began in a text
         ' box.
