@@ -76,6 +76,7 @@ Class WindowAyudaUc_Wpf_ListBox2020
                 ' Stored as the enum's integer: 0 Normal, 1 Minimized, 2 Maximized. Visibility is
                 ' 0 Visible, 1 Hidden, 2 Collapsed, and a missing key gives Normal and Visible.
                 Me.WindowState = dataIni.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_STATE, 0)
+                If Me.WindowState = WindowState.Minimized Then Me.WindowState = WindowState.Normal
                 Me.Visibility = CType(dataIni.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, 0), Visibility)
 
 
