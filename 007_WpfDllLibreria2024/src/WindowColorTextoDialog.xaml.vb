@@ -91,6 +91,7 @@ Partial Public Class WindowColorTextoDialog
                 ' WindowState and Visibility are stored as their Integer enum values. A
                 ' missing key gives 0, which is Normal and Visible.
                 Me.WindowState = CType(archivoIni.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_STATE, 0), WindowState)
+                If Me.WindowState = WindowState.Minimized Then Me.WindowState = WindowState.Normal
                 ' Visible is not applied here, so the caller decides how the window is shown.
                 Dim visibilidadGuardada As Visibility = CType(archivoIni.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, 0), Visibility)
                 If visibilidadGuardada <> System.Windows.Visibility.Visible Then Me.Visibility = visibilidadGuardada
