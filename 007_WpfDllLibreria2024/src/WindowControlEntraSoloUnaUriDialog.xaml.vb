@@ -96,8 +96,9 @@ Public Class WindowControlEntraSoloUnaUriDialog
                 Me.Topmost = IniFile.GetBoolean(NombreActualClase, CADENA_WIN_TOP_MOST, False)
 
                 ' The stored integer is cast without a range check. The default 0 is Normal. A
-                ' state saved as Minimized or Maximized is reapplied on the next open.
+                ' state saved as Maximized is reapplied on the next open; Minimized opens Normal.
                 Me.WindowState = CType(IniFile.GetInt32(NombreActualClase, CADENA_WIN_WINDOW_STATE, 0), System.Windows.WindowState)
+                If Me.WindowState = System.Windows.WindowState.Minimized Then Me.WindowState = System.Windows.WindowState.Normal
                 ' Visibility has Byte as its underlying type, so the stored integer is narrowed
                 ' first. A value above 255 throws OverflowException, which the Catch rethrows. The
                 ' default 0 is Visible.
