@@ -140,6 +140,7 @@ Public Class WindowMensajeNoHayPermisosDeEscritura
                 ' Leemos los valores de estado de la ventana 
                 ' ... del estado de visibilidad
                 Me.WindowState = CType(nuevaConfiguracionIni.GetInt32(iValorSector, CADENA_WIN_WINDOW_STATE, 0), WindowState)
+                If Me.WindowState = WindowState.Minimized Then Me.WindowState = WindowState.Normal
 
                 ' ... del estado de visualización: Si se ha ocultado la ventana o se muestra
                 Me.Visibility = CType(nuevaConfiguracionIni.GetInt32(iValorSector, CADENA_WIN_WINDOW_VISIBILITY, 0), Visibility)
