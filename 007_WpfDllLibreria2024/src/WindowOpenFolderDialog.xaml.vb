@@ -193,8 +193,9 @@ Class WindowOpenFolderDialog
                 Me.Topmost = ObjetoIniFile.GetBoolean(ClaveSeccion, CADENA_WIN_TOP_MOST, False)
                 ' The stored integers convert straight to WindowState and Visibility, matching the
                 ' Integer values GuardarDatosVentanaEnIni writes. A window closed while maximized
-                ' or minimized reopens that way.
+                ' reopens that way; one closed minimized reopens Normal.
                 Me.WindowState = ObjetoIniFile.GetInt32(ClaveSeccion, CADENA_WIN_WINDOW_STATE, System.Windows.WindowState.Normal)
+                If Me.WindowState = System.Windows.WindowState.Minimized Then Me.WindowState = System.Windows.WindowState.Normal
                 Dim VisibilidadGuardada As System.Windows.Visibility = ObjetoIniFile.GetInt32(ClaveSeccion, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible)
                 If VisibilidadGuardada <> System.Windows.Visibility.Visible Then
                     Me.Visibility = VisibilidadGuardada
