@@ -139,6 +139,7 @@ Public Class Window_OpenFolderMasFileDialog
                 Me.Height = iniFile.GetDouble(NombreSeccionMetodo, CADENA_WIN_HEIGHT, 450)
                 Me.Topmost = iniFile.GetBoolean(NombreSeccionMetodo, CADENA_WIN_TOP_MOST, False)
                 Me.WindowState = CType(iniFile.GetInt32(NombreSeccionMetodo, CADENA_WIN_WINDOW_STATE, CInt(WindowState.Normal)), WindowState)
+                If Me.WindowState = WindowState.Minimized Then Me.WindowState = WindowState.Normal
                 ' Visibility is stored as its integer value and narrowed with CByte because
                 ' the Visibility enum is byte based.
                 ' Visible is not applied here: the window is shown later by Show or ShowDialog.
