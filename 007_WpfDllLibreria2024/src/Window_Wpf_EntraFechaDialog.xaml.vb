@@ -96,6 +96,7 @@ Friend Class Window_Wpf_EntraFechaDialog
                 ' Stored integers are cast back to the enums; 0 gives Normal for WindowState and
                 ' Visible for Visibility.
                 Me.WindowState = locIniFileXml.GetInt32(locTitleName, CADENA_WIN_WINDOW_STATE, 0)
+                If Me.WindowState = WindowState.Minimized Then Me.WindowState = WindowState.Normal
                 Me.Visibility = locIniFileXml.GetInt32(locTitleName, CADENA_WIN_WINDOW_VISIBILITY, 0)
             End Using
 
