@@ -81,6 +81,7 @@ Partial Friend Class VentanaOpcionesDeBusquedaDialog
                 ' Stored as an integer and converted implicitly: 0 Normal, 1 Minimized, 2
                 ' Maximized; the default 0 opens the window in its normal state.
                 Me.WindowState = MiIni.GetInt32(NombreCortoDeEstaClase, CADENA_WIN_WINDOW_STATE, 0)
+                If Me.WindowState = Windows.WindowState.Minimized Then Me.WindowState = Windows.WindowState.Normal
                 ' Stored as an integer: 0 Visible, 1 Hidden, 2 Collapsed; the default 0 leaves the
                 ' window visible.
                 Me.Visibility = MiIni.GetInt32(NombreCortoDeEstaClase, CADENA_WIN_WINDOW_VISIBILITY, 0)
