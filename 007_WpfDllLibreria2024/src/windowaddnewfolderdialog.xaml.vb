@@ -98,6 +98,7 @@ Public Class WindowAddNewFolderDialog
 
                 '// WindowState - (0) Normal, (2) Maximizada, (1) Minimizada
                 Me.WindowState = CType(l_IniFile_01.GetInt32(l_entrada, CADENA_WIN_WINDOW_STATE, 0), WindowState)
+                If Me.WindowState = System.Windows.WindowState.Minimized Then Me.WindowState = System.Windows.WindowState.Normal
 
                 '// Visibility - (0) Visible, (1) Hidden, (2) Collapsed
                 Me.Visibility = CType(CByte(l_IniFile_01.GetInt32(l_entrada, CADENA_WIN_WINDOW_VISIBILITY, 0)), Visibility)
