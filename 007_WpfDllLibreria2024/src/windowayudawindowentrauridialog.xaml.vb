@@ -84,6 +84,7 @@ Public Class WindowAyudaWindowEntraUriDialog
                 ' Stored as the WPF enum integer: 0 Normal, 1 Minimized, 2 Maximized. The 0
                 ' fallback opens the window Normal.
                 Me.WindowState = CType(MiIniFileXML.GetInt32(ClaseNombre, CADENA_WIN_WINDOW_STATE, 0), WindowState)
+                If Me.WindowState = WindowState.Minimized Then Me.WindowState = WindowState.Normal
                 ' 0 is Visibility.Visible, 1 Hidden, 2 Collapsed.
                 Me.Visibility = CType(MiIniFileXML.GetInt32(ClaseNombre, CADENA_WIN_WINDOW_VISIBILITY, 0), Visibility)
 
