@@ -118,6 +118,7 @@ Public Class WindowMuestraBanderaEspaña
                 ' Integers are cast without a range check. 0 gives Normal and Visible, and a saved
                 ' Hidden (1) or Collapsed (2) is restored as it was.
                 Me.WindowState = DirectCast(IniWork.GetInt32(NombreClase, CADENA_WIN_WINDOW_STATE, 0), WindowState)
+                If Me.WindowState = WindowState.Minimized Then Me.WindowState = WindowState.Normal
                 Me.Visibility = CType(IniWork.GetInt32(NombreClase, CADENA_WIN_WINDOW_VISIBILITY, 0), Visibility)
             End Using
 
