@@ -117,6 +117,7 @@ Public Class WindowsVisorDeUnTextoDialog
                 ' WindowState is stored as its integer value (Normal 0, Minimized 1, Maximized 2).
                 ' A missing entry gives Normal.
                 Me.WindowState = iniXml.GetInt32(datos_clave_Entrada, CADENA_WIN_WINDOW_STATE, defaultValue:=Windows.WindowState.Normal)
+                If Me.WindowState = Windows.WindowState.Minimized Then Me.WindowState = Windows.WindowState.Normal
                 ' Visibility is stored as an integer (Visible 0, Hidden 1, Collapsed 2). A missing
                 ' entry gives Visible.
                 Me.Visibility = iniXml.GetInt32(datos_clave_Entrada, CADENA_WIN_WINDOW_VISIBILITY, defaultValue:=Visibility.Visible)
