@@ -125,6 +125,7 @@ Public Class WindowUnColorDialog
                 Topmost = myIniFile.GetBoolean(NombreDatosIni, CADENA_WIN_TOP_MOST, False)
                 '   Recuperamos el estado de la ventana Normal / Maximizada / Minimizada
                 WindowState = myIniFile.GetInt32(NombreDatosIni, CADENA_WIN_WINDOW_STATE, 0)
+                If WindowState = WindowState.Minimized Then WindowState = WindowState.Normal
                 ' The stored integers are converted implicitly to the enums. 0 is Normal for
                 ' WindowState and Visible for Visibility. Whatever value is stored here is applied
                 ' on the next load.
