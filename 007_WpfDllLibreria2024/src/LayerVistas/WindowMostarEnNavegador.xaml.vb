@@ -78,6 +78,7 @@ Class WindowMostarEnNavegador
                 ' The stored integers are converted implicitly to the enums, so they must keep the
                 ' numbering used when saving, for example 0 Normal, 1 Minimized and 2 Maximized.
                 Me.WindowState = Ini.GetInt32(Grupo, Me.CADENA_WIN_WINDOW_STATE, 0)
+                If Me.WindowState = Windows.WindowState.Minimized Then Me.WindowState = Windows.WindowState.Normal
                 Me.Visibility = Ini.GetInt32(Grupo, Me.CADENA_WIN_WINDOW_VISIBILITY, 0)
             End Using
         Catch ex As Exception
