@@ -120,6 +120,9 @@ Public Class LabelParpadeante : Inherits Label
             If paramQuienMeLLama = True Then
                 'Libere otros estados (objetos administrados).
                 If Me.sourceCancellationToken IsNot Nothing Then
+                    ' Cancelled first, so a running loop stops and a later stop does not cancel a
+                    ' disposed source.
+                    If Not Me.sourceCancellationToken.IsCancellationRequested Then Me.sourceCancellationToken.Cancel()
                     Me.sourceCancellationToken.Dispose()
                 End If
                 'Libere sus recursos no administrados propios y establezca los campos grandes en Nothing.
