@@ -154,11 +154,12 @@ Public Class WindowEspera : Inherits Window : Implements IDisposable
                 Me.Height = laConfig.GetDouble(paramSeccionINI, CADENA_WIN_HEIGHT, 450)
                 Me.Topmost = laConfig.GetBoolean(paramSeccionINI, CADENA_WIN_TOP_MOST, False)
 
-                ' The stored integers map onto the enums. The default 0 gives WindowState.Normal
-                ' and Visibility.Visible. A stored Minimized opens as Normal, so the wait window is seen.
+                ' The stored integer maps onto the enum. The default 0 gives WindowState.Normal.
+                ' A stored Minimized opens as Normal, so the wait window is seen.
                 Dim estadoGuardado As WindowState = CType(laConfig.GetInt32(paramSeccionINI, CADENA_WIN_WINDOW_STATE, 0), WindowState)
                 Me.WindowState = If(estadoGuardado = WindowState.Minimized, WindowState.Normal, estadoGuardado)
-                Me.Visibility = CType(laConfig.GetInt32(paramSeccionINI, CADENA_WIN_WINDOW_VISIBILITY, 0), Visibility)
+                ' Visibility is not restored: VentanaEsperaFacade hides the window before closing it, and
+                ' a stored Hidden would hide the next wait window right after Show.
 
             End Using
         Catch ex As Exception
