@@ -57,6 +57,14 @@ Namespace Tests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub IniFileXml_UnaClaveQueFaltaConDefectoVacioDevuelveTextoVacio()
+            Using ini As New IniFileXml(New FileInfo(Path.Combine(carpeta, "Vacio.IniXml")))
+                ini.WriteValue("Ventana", "Titulo", "Hola")
+                Assert.Equal(String.Empty, ini.GetString("Ventana", "Subtitulo", ""))
+            End Using
+        End Sub
+
         ' ---- Report logs (LogParaInformesBase2025) ----
 
         Private NotInheritable Class InformeDePrueba
@@ -162,6 +170,29 @@ Namespace Tests
             Assert.Equal("Calle Mayor 1", leida.Line1)
             Assert.Equal("Toledo", leida.Ciudad)
             Assert.Equal("45001", leida.CodigoPostal)
+        End Sub
+
+        <Fact>
+        Public Sub Xml_ConOtraCodificacionElTextoSeRecuperaIgual()
+            Dim fichero As New FileInfo(Path.Combine(carpeta, "DireccionLatin1.xml"))
+            Dim direccion As New FileSerializacionXml2021_Test.Direccion With {
+                .Nombre = "Peñalara", .Line1 = "Calle Mayor 1", .Ciudad = "Cádiz", .CodigoPostal = "11001"}
+
+            Using serializar As New FileSerializaXmlGalvarel2021(fichero)
+                serializar.Codificacion = Encoding.Latin1
+                serializar.ObjetoQueSeSerializa = direccion
+                serializar.ExecuteTrabajo()
+            End Using
+
+            Dim leida As FileSerializacionXml2021_Test.Direccion
+            Using deserializar As New FileDeserializaGalvarelXml2021(fichero, New FileSerializacionXml2021_Test.Direccion)
+                deserializar.Codificacion = Encoding.Latin1
+                deserializar.ExecuteTrabajo()
+                leida = CType(deserializar.ObjetoQueSeDeserializa, FileSerializacionXml2021_Test.Direccion)
+            End Using
+
+            Assert.Equal("Peñalara", leida.Nombre)
+            Assert.Equal("Cádiz", leida.Ciudad)
         End Sub
 
         ' ---- Loading and saving a text file ----
@@ -300,6 +331,13 @@ Namespace Tests
                 Assert.Equal(problema, ex.TipoProblema)
                 Assert.Equal(String.Empty, mime.MimeType)
             End Using
+        End Sub
+
+        <Theory>
+        <InlineData("foto.NEF")>
+        <InlineData("foto.dng")>
+        Public Sub IsImageRaw_LasExtensionesRawDeLaListaSonRaw(nombre As String)
+            Assert.True(IsImageRaw.IsRaw(New FileInfo(Path.Combine(carpeta, nombre))))
         End Sub
 
         ' ---- Counters and progress percentage ----

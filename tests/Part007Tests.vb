@@ -2,6 +2,7 @@ Imports System.IO
 Imports Xunit
 Imports Wpf_Dll_Libreria_2024
 Imports Wpf_Dll_Libreria_2024.Util.Ficheros.Busquedas
+Imports Wpf_Dll_Libreria_2024.LayerModelo
 
 Namespace Tests
 
@@ -136,6 +137,31 @@ Namespace Tests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub DirectorioStringValidationRule_UnDirectorioQueNoExisteSoloPasaSiLasOpcionesLoPermiten()
+            Dim opciones As OpcionesDeBusquedaVO = OpcionesDeBusquedaVO.CreateNew
+            opciones.PermitirDirectoriosQueNoExistenEnDisco = True
+            Using regla As New DirectorioStringValidationRule(opciones)
+                Dim resultado As ResultadoValidacionPersonalizada = regla.Validate(Path.Combine(carpeta, "no_existe"))
+                Assert.True(resultado.IsValid)
+                Assert.Equal(TipoProblemaValidacionE.None, resultado.TipoProblema)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub DirectorioStringValidationRule_UnDirectorioOcultoPermitidoSigueSiendoErroneoSiEstaVacio()
+            ' A name that starts with a dot is Hidden on Linux; on Windows the attribute is set.
+            Dim oculto As String = Path.Combine(carpeta, ".oculto")
+            Directory.CreateDirectory(oculto)
+            File.SetAttributes(oculto, File.GetAttributes(oculto) Or FileAttributes.Hidden)
+            Dim opciones As OpcionesDeBusquedaVO = OpcionesDeBusquedaVO.CreateNew
+            opciones.PermitirDirectoriosVacios = False
+            opciones.PermitirDirectoriosOcultos = True
+            Using regla As New DirectorioStringValidationRule(opciones, oculto)
+                Assert.False(regla.Validate().IsValid)
+            End Using
+        End Sub
+
         ' ---- File-name check (NombreFicheroStringValidationRule) ----
 
         <Fact>
@@ -181,6 +207,18 @@ Namespace Tests
                 Assert.False(resultado.IsValid)
                 Assert.Equal(TipoProblemaValidacionE.Exception, resultado.TipoProblema)
             End Using
+        End Sub
+
+        ' ---- Authors (UnAutorVO) ----
+
+        <Fact>
+        Public Sub UnAutorVO_UnAutorSinCompañiaNiComentariosDaSuEtiquetaMeta()
+            Dim autor As UnAutorVO = UnAutorVO.CreateNew()
+            autor.Nombre = "Ana"
+            autor.TipoDeAutor = EnumTipoAutor.Autor
+
+            Assert.StartsWith("<meta name=""author""", autor.ToMeta())
+            Assert.Contains("name=Ana", autor.ToListaDeValoresDublinCore())
         End Sub
 
     End Class

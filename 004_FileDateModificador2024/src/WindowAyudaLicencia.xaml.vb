@@ -171,6 +171,7 @@ Public Class WindowAyudaLicencia
             End If
             iniFile.WriteValue(nombreSeccion, CADENA_WIN_TOP_MOST, Me.Topmost)
             Dim value1 As Integer = CInt(Me.WindowState)
+            If Me.WindowState = System.Windows.WindowState.Minimized Then value1 = CInt(System.Windows.WindowState.Normal)
             iniFile.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_STATE, CType(value1, Int32))
             '
             Dim value2 As Integer = CInt(Me.Visibility)
@@ -229,10 +230,10 @@ Public Class WindowAyudaLicencia
    End Sub
 
    ''' <summary>
-   ''' The window has no title bar, so a mouse-down anywhere on it is how the user drags it.
+   ''' The window has no title bar, so a left-button mouse-down anywhere on it is how the user drags it.
    ''' </summary>
    Private Sub Window_MouseDown(sender As Object, e As Input.MouseButtonEventArgs)
-      Me.DragMove()
+      If e.ChangedButton = Input.MouseButton.Left AndAlso e.LeftButton = Input.MouseButtonState.Pressed Then Me.DragMove()
    End Sub
 
    ''' <summary>

@@ -157,9 +157,10 @@ Public Class WindowMuestraMensaje
 
                 ' Size is applied before the state, so a window restored as maximized keeps the
                 ' saved normal size as the bounds it returns to.
-                Me.WindowState = CType(MyFicheroIniRecursos.GetInt32(localSeccion, CADENA_WIN_WINDOW_STATE, WindowState.Normal), WindowState)
-                ' Visibility is restored from the value saved at the last close.
-                Me.Visibility = CType(MyFicheroIniRecursos.GetInt32(localSeccion, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible), Visibility)
+                Dim localEstado As WindowState = CType(MyFicheroIniRecursos.GetInt32(localSeccion, CADENA_WIN_WINDOW_STATE, WindowState.Normal), WindowState)
+                If localEstado = WindowState.Minimized Then localEstado = WindowState.Normal
+                Me.WindowState = localEstado
+                ' Visibility is not restored here; the caller decides when to show the window.
             End Using
         Catch ex As Exception
             'guardamos log de error.
@@ -316,7 +317,10 @@ Public Class WindowMuestraMensaje
     ''' <param name="e"></param>
     Private Sub Window_MouseDown(sender As Object, e As MouseButtonEventArgs)
         'mover la ventana con el botón izquierdo del ratón
-        Me.DragMove()
+        ' DragMove throws unless the left button is down, so other buttons do not drag.
+        If e.ChangedButton = MouseButton.Left AndAlso e.LeftButton = MouseButtonState.Pressed Then
+            Me.DragMove()
+        End If
         ' The same handler is attached to both text boxes and the window. Marking the event
         ' handled keeps the window handler from running again for a click that began in a text
         ' box.

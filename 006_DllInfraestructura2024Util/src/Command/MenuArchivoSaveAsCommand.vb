@@ -27,7 +27,7 @@ Public Class MenuArchivoSaveAsCommand
         ComandoNombre = System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.Name
         ComandoDescripcion = descripcionComando
         DispararEventosExecuterStartCompleted = False
-        KeyGesture = New KeyGesture(Key.None, ModifierKeys.None, "Ctrl+Shift+S")
+        KeyGesture = New KeyGesture(Key.S, ModifierKeys.Control Or ModifierKeys.Shift, "Ctrl+Shift+S")
         TextoParaInterfazUsuario = "Guardar como"
     End Sub
 
@@ -110,6 +110,7 @@ Public Class MenuArchivoSaveAsCommand
                 ' NO VAYAS AL INFIERNO, NO OLVIDES DEJAR VACIO EL CATCH 
                 'QUE EL DIOS DEL AMOR TE PERDONARÁ TODOS TUS PECADOS
                 '----------------------------------------------
+                System.Windows.MessageBox.Show(ex.Message, TextoParaInterfazUsuario, System.Windows.MessageBoxButton.OK, System.Windows.MessageBoxImage.Error)
             Finally
                 '"Destruir" el TextBox
                 If Not IsNothing(pantallaText) Then

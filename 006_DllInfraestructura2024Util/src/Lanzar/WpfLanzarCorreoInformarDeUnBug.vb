@@ -104,10 +104,10 @@ Namespace Lanzar
 
                 Dim mailToFinalString As String = String.Empty
 
-                ' Subject and body go into the mailto query as they are, with no escaping applied
-                ' here.
+                ' Subject and body are escaped before they go into the mailto query.
                 mailToFinalString =
-                    String.Format("{0}?subject={1}&body={2}", lMailToString, lSubject, lBody)
+                    String.Format("{0}?subject={1}&body={2}", lMailToString,
+                                  System.Uri.EscapeDataString(lSubject), System.Uri.EscapeDataString(lBody))
 
 
                 ' Connectivity is checked first, and the mail client is opened only when the
@@ -123,10 +123,10 @@ Namespace Lanzar
                             Call _comandoInternetProcessStartUrl.Execute _
                                 (mailToFinalString)
 
-                            ' Once the command has run, the result is True and carries the
-                            ' command's ErrorContent as text.
+                            ' Once the command has run, the result follows the command's and
+                            ' carries its ErrorContent as text.
                             resultado = New ValidationResult _
-                                        (True, _comandoInternetProcessStartUrl.ResultadoOperacion.ErrorContent.ToString())
+                                        (_comandoInternetProcessStartUrl.ResultadoOperacion.IsValid, _comandoInternetProcessStartUrl.ResultadoOperacion.ErrorContent.ToString())
 
                         End Using
 
