@@ -445,29 +445,7 @@ Public Class IniFile
 
 
             ' A value without any '#' holds no escapes and is returned as stored.
-            If Not ValorEncontrado.Contains("#"c) Then
-
-                localvalorRetorno = ValorEncontrado
-
-            Else
-
-                Dim caracterSeparador As Char = "#"c
-
-                ' Escaped codes land at odd indexes after the split: "a#8364#b" gives {"a",
-                ' "8364", "b"} and index 1 becomes "€"; "x#35#y" decodes to "x#y".
-                Dim valoresTrozos() As String = ValorEncontrado.Split(caracterSeparador)
-
-                Dim i As Integer
-
-                For i = 1 To valoresTrozos.GetUpperBound(0) Step 2
-                    Dim entero As Integer = Convert.ToInt32(valoresTrozos(i))
-                    Dim caracterConvertido As Char = Convert.ToChar(entero)
-                    valoresTrozos(i) = caracterConvertido
-                Next
-
-                localvalorRetorno = String.Join("", valoresTrozos)
-
-            End If
+            localvalorRetorno = DecodificarValor(ValorEncontrado)
 
         End If
         Return localvalorRetorno
@@ -489,10 +467,21 @@ Public Class IniFile
     Private Shared Function DecodificarValor(valor As String) As String
         If valor = CADENA_VACIA Then Return String.Empty
         If String.IsNullOrEmpty(valor) OrElse Not valor.Contains("#"c) Then Return valor
-        Dim valoresTrozos() As String = valor.Split("#"c)
-        For i As Integer = 1 To valoresTrozos.GetUpperBound(0) Step 2
-            valoresTrozos(i) = Convert.ToChar(Convert.ToInt32(valoresTrozos(i)))
+
+        Dim caracterSeparador As Char = "#"c
+
+        ' Escaped codes land at odd indexes after the split: "a#8364#b" gives {"a",
+        ' "8364", "b"} and index 1 becomes "€"; "x#35#y" decodes to "x#y".
+        Dim valoresTrozos() As String = valor.Split(caracterSeparador)
+
+        Dim i As Integer
+
+        For i = 1 To valoresTrozos.GetUpperBound(0) Step 2
+            Dim entero As Integer = Convert.ToInt32(valoresTrozos(i))
+            Dim caracterConvertido As Char = Convert.ToChar(entero)
+            valoresTrozos(i) = caracterConvertido
         Next
+
         Return String.Join("", valoresTrozos)
     End Function
 
