@@ -34,7 +34,7 @@ Public Class UC_BuscaFicherosTask
     Private semaforoEjecutar As Boolean = False
     Private semaforoCancelar As Boolean = False
     ''' <summary>
-    ''' Set to True when a run starts. Cleared by Cancel and by the Examinar button. While True,
+    ''' Set to True when a run starts. Cleared by Cancel, by the Examinar button and when the run ends. While True,
     ''' Ejecutar and Opciones are disabled and Cancel is enabled.
     ''' </summary>
     Private AccionEjecurtarEnPorceso As Boolean = False
@@ -285,8 +285,10 @@ Public Class UC_BuscaFicherosTask
     ''' <returns></returns>
     Public ReadOnly Property ZListaFicherosOfFileInfo As List(Of FileInfo)
         Get
-            ' Requires that a search has been started, because objBuscadorFicheros is Nothing
-            ' before the first run.
+            ' objBuscadorFicheros is Nothing before the first run, so an empty list is returned then.
+            If objBuscadorFicheros Is Nothing Then
+                Return New List(Of FileInfo)
+            End If
             Return objBuscadorFicheros.ListaFicherosOfFileInfo
         End Get
     End Property
@@ -716,7 +718,8 @@ Public Class UC_BuscaFicherosTask
         ' A cancelled CancellationTokenSource cannot be reset, so each run gets a new one. It must
         ' exist before the searcher is built, because the token passed to the searcher belongs to
         ' this run.
-        SourceCancellationToken = New CancellationTokenSource
+        Dim miSourceCancellationToken As New CancellationTokenSource
+        SourceCancellationToken = miSourceCancellationToken
         TokenCancellation = SourceCancellationToken.Token
 
         TextBoxInformes.Text = "[Búsqueda de ficheros] Iniciando el proceso....  Espera"
@@ -741,6 +744,7 @@ Public Class UC_BuscaFicherosTask
                                                           Me.Progress, Me.TokenCancellation) With {
                                                           .SeEscribeElLog = True
                                                           }
+        Dim miBuscadorFicheros = objBuscadorFicheros
 
         ''Lanzo la tareas búsqueda de ficheros. Si el proceso de 
         ''búsqueda es muy extensa entonces hay que advertir que 
@@ -751,9 +755,15 @@ Public Class UC_BuscaFicherosTask
                                                                                                   ' reaches the UI through the Progress instance, and
                                                                                                   ' the Await resumes on the UI thread, so the code
                                                                                                   ' below can touch controls.
-                                                                                                  objBuscadorFicheros.ExecuteTrabajo()
-                                                                                                  Return objBuscadorFicheros.ColeccionFicherosObservableFI
+                                                                                                  miBuscadorFicheros.ExecuteTrabajo()
+                                                                                                  Return miBuscadorFicheros.ColeccionFicherosObservableFI
                                                                                               End Function)
+
+        ' A newer run has replaced this one; only its own token source is released here.
+        If miBuscadorFicheros IsNot objBuscadorFicheros Then
+            miSourceCancellationToken.Dispose()
+            Exit Sub
+        End If
 
 
         ' The outcome is read from the searcher's TaskStatus, not from the awaited Task. If
@@ -804,7 +814,9 @@ Public Class UC_BuscaFicherosTask
 
         ' Disposed after each run. Later Cancel presses reach this disposed source, which the
         ' handler in AccionButtonCancelar absorbs.
-        Me.SourceCancellationToken.Dispose()
+        miSourceCancellationToken.Dispose()
+        AccionEjecurtarEnPorceso = False
+        CommandManager.InvalidateRequerySuggested()
         ' Raised for completed, faulted and cancelled runs alike. Read the searcher's state to
         ' tell them apart.
         Me.OnTaskCompletado()
@@ -894,7 +906,7 @@ Public Class UC_BuscaFicherosTask
                 IniFile.WriteValue(ClassName, "PermitirDirectoriosQueNoExistenEnDisco", Me.ObjOpcionesDeBusqueda.PermitirDirectoriosQueNoExistenEnDisco)
                 IniFile.WriteValue(ClassName, "PermitirFicherosVacios", Me.ObjOpcionesDeBusqueda.PermitirFicherosVacios)
                 IniFile.WriteValue(ClassName, "PermitirFicherosReadOnly", Me.ObjOpcionesDeBusqueda.PermitirFicherosReadOnly)
-                IniFile.WriteValue(ClassName, "PermitirFicherosOcultos ", Me.ObjOpcionesDeBusqueda.PermitirFicherosOcultos)
+                IniFile.WriteValue(ClassName, "PermitirFicherosOcultos", Me.ObjOpcionesDeBusqueda.PermitirFicherosOcultos)
                 IniFile.WriteValue(ClassName, "PermitirFicherosQueNoExistenEnDisco", Me.ObjOpcionesDeBusqueda.PermitirFicherosQueNoExistenEnDisco)
                 IniFile.WriteValue(ClassName, "TamañoMaximo", Me.ObjOpcionesDeBusqueda.TamañoMaximo)
                 IniFile.WriteValue(ClassName, "TamañoMinimo", Me.ObjOpcionesDeBusqueda.TamañoMinimo)
