@@ -194,7 +194,10 @@ Partial Public Class UC_OpenFolderMasFileAux2024
 
     Friend WriteOnly Property ZSetSelectedItem As String
         Set(value As String)
-            If Not String.IsNullOrWhiteSpace(value) Then
+            If String.IsNullOrWhiteSpace(value) Then
+                campoSelectedItem = String.Empty
+                TextBoxResultado.Text = String.Empty
+            Else
                 value = UtilDirectorios.RutaAñadirAlFinalElCaracterDirectorySeparatorChar(value)
                 If String.Equals(Me.campoSelectedItem, value) Then
                     'Ya seleccionado.
@@ -254,12 +257,14 @@ Partial Public Class UC_OpenFolderMasFileAux2024
         Try
             Dim nodoactual = DirectCast(DirectCast(sender, TreeView).SelectedItem, TreeViewItem)
             Me.ZSetSelectedItem = String.Empty
+            ListBoxListaFicheros.Items.Clear()
             If nodoactual Is Nothing Then
                 Exit Sub
             ElseIf TypeOf nodoactual.Tag Is DirectoryInfo Then
                 Dim folderinf As DirectoryInfo = DirectCast(nodoactual.Tag, DirectoryInfo)
                 Me.ZSetSelectedItem = folderinf.FullName
                 nodoactual.IsExpanded = True
+                Me.AuxCargarFicheros(folderinf)
 
                 Return
             ElseIf TypeOf nodoactual.Tag Is DriveInfo Then
@@ -267,10 +272,21 @@ Partial Public Class UC_OpenFolderMasFileAux2024
                 ' A drive name already ends with a separator.
                 Me.ZSetSelectedItem = driveinf.Name
                 nodoactual.IsExpanded = True
+                Me.AuxCargarFicheros(driveinf.RootDirectory)
                 Return
             End If
         Catch ex As Exception
             Me.ZSetSelectedItem = String.Empty
+        End Try
+    End Sub
+
+    Private Sub AuxCargarFicheros(ByVal paramDirectorio As DirectoryInfo)
+        ListBoxListaFicheros.Items.Clear()
+        Try
+            For Each Fichero As FileInfo In paramDirectorio.GetFiles()
+                ListBoxListaFicheros.Items.Add(Fichero.Name)
+            Next
+        Catch ex As Exception
         End Try
     End Sub
 
@@ -291,22 +307,26 @@ Partial Public Class UC_OpenFolderMasFileAux2024
             If TypeOf treeItem.Tag Is DirectoryInfo Then
                 DirectorioRaiz = TryCast(treeItem.Tag, DirectoryInfo)
             End If
-            ' Any error here leaves the node with no children, because the placeholder was
-            ' already cleared. GetDrives also lists drives that are not ready, and those fail
-            ' here.
+            ' An error here that leaves the node with no children puts the placeholder back, so
+            ' a later expand reads the folder again. GetDrives also lists drives that are not
+            ' ready, and those fail here.
             Try
                 For Each folder As DirectoryInfo In DirectorioRaiz.GetDirectories()
                     AddTreeItem(treeItem, folder)
                 Next
 
-                ' The file list changes only after the folders were read without error. A
-                ' failing folder leaves the previous list on screen.
+                ' The file list is filled only after the folders were read without error. A
+                ' failing folder leaves the list empty.
                 ListBoxListaFicheros.Items.Clear()
                 For Each Fichero As FileInfo In DirectorioRaiz.GetFiles()
                     ListBoxListaFicheros.Items.Add(Fichero.Name)
                 Next
 
             Catch ex As Exception
+                ListBoxListaFicheros.Items.Clear()
+                If treeItem.Items.Count = 0 Then
+                    treeItem.Items.Add(CampoNodoNothing)
+                End If
             End Try
         End If
     End Sub
@@ -318,10 +338,10 @@ Partial Public Class UC_OpenFolderMasFileAux2024
     End Sub
 
     Private Sub ListBoxListaFicheros_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles ListBoxListaFicheros.SelectionChanged
-        Dim filename = CStr(ListBoxListaFicheros.SelectedValue)
+        Dim filename = If(CStr(ListBoxListaFicheros.SelectedValue), String.Empty)
         ' ZSelectedItem ends with a separator, so "C:\Datos\" plus "a.txt" gives
-        ' "C:\Datos\a.txt". Clearing the list sets SelectedValue to Nothing, which CStr turns
-        ' into "", and the result is then the folder path itself.
+        ' "C:\Datos\a.txt". Clearing the list sets SelectedValue to Nothing, which is replaced
+        ' by "", and the result is then the folder path itself.
         Dim ruta As String = System.IO.Path.Combine(Me.ZSelectedItem, filename)
         ruta = UtilDirectorios.RutaNormalizaSeparadores(ruta)
         TextBoxResultado.Text = ruta
