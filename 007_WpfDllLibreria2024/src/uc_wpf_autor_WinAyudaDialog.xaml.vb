@@ -81,6 +81,7 @@ Friend Class Uc_Wpf_Autor_WinAyudaDialog
                 ' give False and 0, and 0 is WindowState.Normal.
                 Topmost = objIniFile.GetBoolean(SeccionIni, "Topmost", False)
                 WindowState = CType(objIniFile.GetInt32(SeccionIni, "WindowState", 0), WindowState)
+                If WindowState = WindowState.Minimized Then WindowState = WindowState.Normal
             End Using
 
         Catch ex As Exception
@@ -141,7 +142,7 @@ Friend Class Uc_Wpf_Autor_WinAyudaDialog
                 End If
 
                 objIniFile.WriteValue(SeccionIni, "Topmost", Me.Topmost)
-                objIniFile.WriteValue(SeccionIni, "WindowState", Me.WindowState.ToString())
+                objIniFile.WriteValue(SeccionIni, "WindowState", CInt(Me.WindowState).ToString())
 
                 objIniFile.Flush()
             End Using
