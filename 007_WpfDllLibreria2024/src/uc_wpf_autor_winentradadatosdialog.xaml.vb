@@ -74,6 +74,7 @@ Friend Class Uc_Wpf_Autor_WinEntradaDatosDialog
 
                 Me.Topmost = pCfg.GetBoolean(NombreSeccion, "Topmost", False)
                 Me.WindowState = CType(pCfg.GetInt32(NombreSeccion, "WindowState", 0), WindowState)
+                If Me.WindowState = Windows.WindowState.Minimized Then Me.WindowState = Windows.WindowState.Normal
 
             End Using
 
@@ -144,7 +145,7 @@ Friend Class Uc_Wpf_Autor_WinEntradaDatosDialog
                 End If
 
                 pCfg.WriteValue(NombreSeccion, "Topmost", Me.Topmost)
-                pCfg.WriteValue(NombreSeccion, "WindowState", Me.WindowState.ToString)
+                pCfg.WriteValue(NombreSeccion, "WindowState", CInt(Me.WindowState).ToString)
                 pCfg.Flush()
 
             End Using
