@@ -66,8 +66,7 @@ Public Class Uc_Wpf_EntraFecha2020
     End Sub
 
     Private Sub ButtonFechaAhora_Click(sender As Object, e As RoutedEventArgs)
-        ControlTxtBoxUnaLinea2019.ZText = String.Format(ZCadenaFormato, Date.Now.Year, Date.Now.Month, Date.Now.Day,
-                                         Date.Now.Hour, Date.Now.Minute, Date.Now.Second)
+        ControlTxtBoxUnaLinea2019.ZText = ZEscribeFechaToString(Date.Now)
     End Sub
 
     Private Sub ButtonAbreDialogo_Click(sender As Object, e As RoutedEventArgs)
