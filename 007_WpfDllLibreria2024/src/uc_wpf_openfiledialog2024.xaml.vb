@@ -31,7 +31,7 @@ Partial Public Class Uc_Wpf_OpenFileDialog2024
 
     Private Sub TextBoxEntraDirectorio_TextChanged(sender As Object, e As TextChangedEventArgs) Handles ControlLocalTextBox.TextChanged
 
-        RaiseEvent ZTextChanged(sender, e)
+        OnZTextChanged()
         ' Marking the inner TextChanged as handled stops it bubbling out of this control under the
         ' text box's own event.
         e.Handled = True
