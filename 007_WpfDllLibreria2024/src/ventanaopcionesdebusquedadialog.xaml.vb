@@ -327,8 +327,8 @@ Partial Friend Class VentanaOpcionesDeBusquedaDialog
         o.PermitirFicherosOcultos = Me.CheckBoxPermitirFicherosOcultos.IsChecked.Value
         o.PermitirFicherosQueNoExistenEnDisco = False ' Puede configurarglo el usuario
 
-        o.TamañoMaximo = Me.UCFiltroTamañoMinimo.ZValor
-        o.TamañoMinimo = Me.UCFiltroTamañoMaximo.ZValor
+        o.TamañoMinimo = Me.UCFiltroTamañoMinimo.ZValor
+        o.TamañoMaximo = Me.UCFiltroTamañoMaximo.ZValor
 
         Return o
     End Function
@@ -349,8 +349,8 @@ Partial Friend Class VentanaOpcionesDeBusquedaDialog
             Me.CheckBoxPermitirFicherosReadOnly.IsChecked = paramObjetoVentanaOpcionesDeBusquedaVO.PermitirFicherosReadOnly
             Me.CheckBoxPermitirFicherosOcultos.IsChecked = paramObjetoVentanaOpcionesDeBusquedaVO.PermitirFicherosOcultos
 
-            Me.UCFiltroTamañoMinimo.ZValor = paramObjetoVentanaOpcionesDeBusquedaVO.TamañoMaximo
-            Me.UCFiltroTamañoMaximo.ZValor = paramObjetoVentanaOpcionesDeBusquedaVO.TamañoMinimo
+            Me.UCFiltroTamañoMinimo.ZValor = paramObjetoVentanaOpcionesDeBusquedaVO.TamañoMinimo
+            Me.UCFiltroTamañoMaximo.ZValor = paramObjetoVentanaOpcionesDeBusquedaVO.TamañoMaximo
 
         End If
     End Sub
