@@ -101,7 +101,8 @@ Public Class WindowAddNewFolderDialog
                 If Me.WindowState = System.Windows.WindowState.Minimized Then Me.WindowState = System.Windows.WindowState.Normal
 
                 '// Visibility - (0) Visible, (1) Hidden, (2) Collapsed
-                Me.Visibility = CType(CByte(l_IniFile_01.GetInt32(l_entrada, CADENA_WIN_WINDOW_VISIBILITY, 0)), Visibility)
+                Dim l_visibility As Visibility = CType(CByte(l_IniFile_01.GetInt32(l_entrada, CADENA_WIN_WINDOW_VISIBILITY, 0)), Visibility)
+                If (l_visibility <> System.Windows.Visibility.Visible) Then Me.Visibility = l_visibility
 
             End Using
 
