@@ -86,7 +86,11 @@ Friend Class WindowAydaUriDialog
                 Me.WindowState = CType(MiIniFileXML.GetInt32(ClaseNombre, CADENA_WIN_WINDOW_STATE, 0), WindowState)
                 If Me.WindowState = WindowState.Minimized Then Me.WindowState = WindowState.Normal
                 ' 0 is Visibility.Visible, 1 Hidden, 2 Collapsed.
-                Me.Visibility = CType(MiIniFileXML.GetInt32(ClaseNombre, CADENA_WIN_WINDOW_VISIBILITY, 0), Visibility)
+                ' Visible is left to Show or ShowDialog, since assigning it here would already show the window.
+                Dim visibilidadGuardada As Visibility = CType(MiIniFileXML.GetInt32(ClaseNombre, CADENA_WIN_WINDOW_VISIBILITY, 0), Visibility)
+                If visibilidadGuardada <> Visibility.Visible Then
+                    Me.Visibility = visibilidadGuardada
+                End If
 
             End Using
 
