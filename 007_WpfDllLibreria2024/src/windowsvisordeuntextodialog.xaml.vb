@@ -119,8 +119,9 @@ Public Class WindowsVisorDeUnTextoDialog
                 Me.WindowState = iniXml.GetInt32(datos_clave_Entrada, CADENA_WIN_WINDOW_STATE, defaultValue:=Windows.WindowState.Normal)
                 If Me.WindowState = Windows.WindowState.Minimized Then Me.WindowState = Windows.WindowState.Normal
                 ' Visibility is stored as an integer (Visible 0, Hidden 1, Collapsed 2). A missing
-                ' entry gives Visible.
-                Me.Visibility = iniXml.GetInt32(datos_clave_Entrada, CADENA_WIN_WINDOW_VISIBILITY, defaultValue:=Visibility.Visible)
+                ' entry gives Visible; Visible is not applied here, since ShowDialog shows the window.
+                Dim visibilidadVentana As Integer = iniXml.GetInt32(datos_clave_Entrada, CADENA_WIN_WINDOW_VISIBILITY, defaultValue:=Windows.Visibility.Visible)
+                If visibilidadVentana <> Windows.Visibility.Visible Then Me.Visibility = visibilidadVentana
 
             End Using  '/ Cerrar automaticamente el archivo al acabar el proceso
 
