@@ -488,7 +488,8 @@ Public Class Uc_Wpf_TxtBoxMultiLinea2020
         Dim zTextoDataToInsert As String
         ' Year with four digits, and month, day, hour and minute with two, padded with zeros and
         ' wrapped in a single space on each side.
-        zTextoDataToInsert = $" {System.DateTime.Now.Year,4:0000}/{System.DateTime.Now.Month,2:00}/{System.DateTime.Now.Day,2:00} {System.DateTime.Now.Hour,2:00}:{System.DateTime.Now.Minute,2:00} "
+        Dim ahora As DateTime = System.DateTime.Now
+        zTextoDataToInsert = $" {ahora.Year,4:0000}/{ahora.Month,2:00}/{ahora.Day,2:00} {ahora.Hour,2:00}:{ahora.Minute,2:00} "
         ' The stamp goes through ZSelectedText rather than ZText, so the rest of the text is not
         ' rebuilt.
         Me.ControlLocalTextBox.ZSelectedText = zTextoDataToInsert
