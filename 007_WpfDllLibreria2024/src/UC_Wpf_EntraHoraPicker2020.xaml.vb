@@ -170,8 +170,9 @@ Friend Class UC_Wpf_EntraHoraPicker2020
     Public Property ZDateTime As DateTime
         Get
             ' The date part is always today; only the time comes from the fields.
-            Return New DateTime(DateTime.Now.Year, DateTime.Now.Month,
-                                DateTime.Now.Day, campoHora, campoMinuto,
+            Dim hoy As DateTime = DateTime.Today
+            Return New DateTime(hoy.Year, hoy.Month,
+                                hoy.Day, campoHora, campoMinuto,
                                 campoSegundo)
         End Get
         Set(value As DateTime)
