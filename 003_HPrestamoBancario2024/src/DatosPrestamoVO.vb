@@ -827,7 +827,7 @@ Public Class DatosPrestamoVO
 
             ' 2. Linea+Fecha Localhora actual
             TextoInformacion.Append(tab)
-            TextoInformacion.AppendFormat("  Realizado el {0} a las {1}", Date.Now.ToShortDateString, Date.Now.ToLongTimeString)
+            TextoInformacion.AppendFormat("  Realizado el {0:d} a las {0:T}", Date.Now)
             TextoInformacion.Append(vbCrLf)
             TextoInformacion.Append(vbCrLf)
             TextoInformacion.Append(vbCrLf)
