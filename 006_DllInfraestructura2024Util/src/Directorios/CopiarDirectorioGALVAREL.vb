@@ -605,7 +605,7 @@ Public Class CopiarDirectorioGALVAREL
 
             Me.CampoLog.WriteEntry("--------")
             Me.CampoLog.WriteEntry("Proceso [{0}]", System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name)
-            Me.CampoLog.WriteEntry("Ejecutado el [{0} a las {1} ]", DateTime.Now.ToLongDateString, DateTime.Now.ToLongTimeString)
+            Me.CampoLog.WriteEntry("Ejecutado el [{0:D} a las {0:T} ]", DateTime.Now)
             Me.CampoLog.WriteEntry("--------")
             Me.CampoLog.WriteEntry("Este proceso se encarga de copiar (recursivamente) un directorio")
             Me.CampoLog.WriteEntry("copiando unicamente un nivel o bien todo de forma recursiva")
