@@ -26,7 +26,7 @@ Public Class UnAutorVO_Test
 			oSW.WriteLine("Test de la clase : {0}", MethodBase.GetCurrentMethod().DeclaringType.Name)
 			' Date and time take the current culture's formats, so this line differs between
 			' machines.
-			oSW.WriteLine("Fecha del Test   : {0}T{1}", Now.ToShortDateString, Now.ToLongTimeString)
+			oSW.WriteLine("Fecha del Test   : {0:d}T{0:T}", Now)
 
 			oSW.Write("Instanciando la clase ... ")
 
