@@ -25,7 +25,7 @@ Public Class UnaUriVO_Test
             swMensaje.WriteLine("Test de la clase : {0}", MethodBase.GetCurrentMethod().DeclaringType.Name)
             ' The date and time use current culture formats, so the report text differs between
             ' machines.
-            swMensaje.WriteLine("Fecha del Test   : {0}T{1}", Now.ToShortDateString(), Now.ToLongTimeString)
+            swMensaje.WriteLine("Fecha del Test   : {0:d}T{0:T}", Now)
             swMensaje.Write("Instanciando la clase ... ")
             Dim MiObjeto As UnaUriVO
             MiObjeto = New UnaUriVO("Uri generada", "dirección salida", "DireccionLLegada", ETipoDireccion.Relativa)
