@@ -195,7 +195,7 @@ Namespace LayerModelo
                 End If
 
                 Dim hayAlgunNoCambiado = False
-                For Each itemDirectorioZZZ As LayerAccesoDatos.UnItemColeccionDirectorios In Me.ValorEntradaColeccionDirectoriosParaReemplazarNombre
+                For Each itemDirectorio As LayerAccesoDatos.UnItemColeccionDirectorios In Me.ValorEntradaColeccionDirectoriosParaReemplazarNombre
                     ' Cancelar stops the run before the next folder. The result is published before
                     ' the status the caller polls; Return inside the Try still runs Finally.
                     If TokenCancelacion.IsCancellationRequested Then
@@ -209,14 +209,14 @@ Namespace LayerModelo
 
                     ' Only items whose semaphore allows the change are renamed. The rest are
                     ' counted as rejected and mark the run as having unchanged folders.
-                    If itemDirectorioZZZ.SemaforoPuedoCambiarElNombre Then
+                    If itemDirectorio.SemaforoPuedoCambiarElNombre Then
                         MyDiccionarioContadores.SumarUnoTotalAceptados()
 
                         ' One rename object serves every item, so its inputs are overwritten here
                         ' and its result is read right after the await; the items must therefore
                         ' run one at a time.
-                        MyRename2024.ValorEntradaNombreDirectorioViejoFI = itemDirectorioZZZ.DirectorioViejoDI
-                        MyRename2024.ValorEntradaNombreDirectorioNuevoFI = itemDirectorioZZZ.DirectorioNuevoDI
+                        MyRename2024.ValorEntradaNombreDirectorioViejoFI = itemDirectorio.DirectorioViejoDI
+                        MyRename2024.ValorEntradaNombreDirectorioNuevoFI = itemDirectorio.DirectorioNuevoDI
 
                         ' The rename runs on a thread-pool thread, and awaiting it keeps the items
                         ' strictly in sequence.
@@ -233,7 +233,7 @@ Namespace LayerModelo
                             ' is logged and also sent as the progress Identificador.
                             If MyRename2024.ResultadoValidacion.ErrorContent Is Nothing OrElse
                                 String.IsNullOrWhiteSpace(MyRename2024.ResultadoValidacion.ErrorContent.ToString) Then
-                                msgError = $"Proceso [RenameDirectorios] - Ok - Rename fichero [{itemDirectorioZZZ.DirectorioViejoDI.FullName}] finalizado Ok "
+                                msgError = $"Proceso [RenameDirectorios] - Ok - Rename fichero [{itemDirectorio.DirectorioViejoDI.FullName}] finalizado Ok "
                             Else
                                 msgError = MyRename2024.ResultadoValidacion.ErrorContent.ToString
                             End If
@@ -245,7 +245,7 @@ Namespace LayerModelo
 
                             If MyRename2024.ResultadoValidacion.ErrorContent Is Nothing OrElse
                                 String.IsNullOrWhiteSpace(MyRename2024.ResultadoValidacion.ErrorContent.ToString) Then
-                                msgError = $"Proceso [RenameDirectorios] - ERROR - Rename fichero [{itemDirectorioZZZ.DirectorioViejoDI.FullName}]  Con un error no definido"
+                                msgError = $"Proceso [RenameDirectorios] - ERROR - Rename fichero [{itemDirectorio.DirectorioViejoDI.FullName}]  Con un error no definido"
                             Else
                                 msgError = MyRename2024.ResultadoValidacion.ErrorContent.ToString
                             End If
@@ -275,12 +275,12 @@ Namespace LayerModelo
                         ' the item's own validation text, or "Error sin definir" when that text is
                         ' empty.
                         Using sw As New StringWriter()
-                            sw.WriteLine("Proceso [RenameDirectorios] - ERROR - El fichero [{0}] no cumple las reglas de validacion y no se cambia de nombre", itemDirectorioZZZ.DirectorioViejoDI.FullName)
-                            If itemDirectorioZZZ.ResultadoValidacion.ErrorContent Is Nothing OrElse
-                                String.IsNullOrWhiteSpace(itemDirectorioZZZ.ResultadoValidacion.ErrorContent.ToString) Then
+                            sw.WriteLine("Proceso [RenameDirectorios] - ERROR - El fichero [{0}] no cumple las reglas de validacion y no se cambia de nombre", itemDirectorio.DirectorioViejoDI.FullName)
+                            If itemDirectorio.ResultadoValidacion.ErrorContent Is Nothing OrElse
+                                String.IsNullOrWhiteSpace(itemDirectorio.ResultadoValidacion.ErrorContent.ToString) Then
                                 sw.WriteLine($"Error sin definir")
                             Else
-                                sw.WriteLine(itemDirectorioZZZ.ResultadoValidacion.ErrorContent.ToString)
+                                sw.WriteLine(itemDirectorio.ResultadoValidacion.ErrorContent.ToString)
                             End If
 
                             sw.Flush()
