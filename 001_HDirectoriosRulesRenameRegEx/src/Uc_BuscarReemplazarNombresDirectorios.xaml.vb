@@ -951,14 +951,14 @@ Public Class Uc_BuscarReemplazarNombresDirectorios
 
             ' The three texts are read before ZClear because ZClear empties them. They are written
             ' back afterwards.
-            Dim direstaBuscar As String = ControlOpenFolder.ZText
-            Dim direstaAceptar As String = TextBoxTextoBuscar.ZText
-            Dim direstaIgnorar As String = TextBoxReemplazarPor.ZText
+            Dim rutaDirectorio As String = ControlOpenFolder.ZText
+            Dim textoBuscar As String = TextBoxTextoBuscar.ZText
+            Dim textoReemplazarPor As String = TextBoxReemplazarPor.ZText
             ZClear()
 
-            ControlOpenFolder.ZText = direstaBuscar
-            TextBoxTextoBuscar.ZText = direstaAceptar
-            TextBoxReemplazarPor.ZText = direstaIgnorar
+            ControlOpenFolder.ZText = rutaDirectorio
+            TextBoxTextoBuscar.ZText = textoBuscar
+            TextBoxReemplazarPor.ZText = textoReemplazarPor
 
             Me.AccionCargaDirectorios()
             ' Written last, so the reload and the restored texts do not overwrite it. Every path in
@@ -992,14 +992,14 @@ Public Class Uc_BuscarReemplazarNombresDirectorios
         valorCanExecuteBotonCancelar = False
 
         ' The texts are saved before ZClear and restored after it, as in AccionBotonEjecutar.
-        Dim direstaBuscar As String = ControlOpenFolder.ZText
-        Dim direstaAceptar As String = TextBoxTextoBuscar.ZText
-        Dim direstaIgnorar As String = TextBoxReemplazarPor.ZText
+        Dim rutaDirectorio As String = ControlOpenFolder.ZText
+        Dim textoBuscar As String = TextBoxTextoBuscar.ZText
+        Dim textoReemplazarPor As String = TextBoxReemplazarPor.ZText
         ZClear()
 
-        ControlOpenFolder.ZText = direstaBuscar
-        TextBoxTextoBuscar.ZText = direstaAceptar
-        TextBoxReemplazarPor.ZText = direstaIgnorar
+        ControlOpenFolder.ZText = rutaDirectorio
+        TextBoxTextoBuscar.ZText = textoBuscar
+        TextBoxReemplazarPor.ZText = textoReemplazarPor
 
         ControlTextBoxInformesDelProceso.ZActualizaDatosProcesoTerminado(Nothing)
         ControlTextBoxInformesDelProceso.ZText = "Boton Cancelar pulsado."
