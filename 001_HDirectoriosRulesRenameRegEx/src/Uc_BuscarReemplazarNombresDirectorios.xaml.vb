@@ -618,14 +618,14 @@ Public Class Uc_BuscarReemplazarNombresDirectorios
 
         ' The task is created cold and started explicitly. Wait blocks the UI thread until the
         ' work returns, so progress reports posted meanwhile appear only after that.
-        Dim tareaEnOtroHiloCamposFormularioIncorrectos As New Task(Of ValidationResult)(Function()
+        Dim tareaEnOtroHilo As New Task(Of ValidationResult)(Function()
                                                                                             ObjCambiarNombresDirectorios.ExecuteTrabajo()
                                                                                             Return ObjCambiarNombresDirectorios.ResultadoValidacion
                                                                                         End Function)
 
-        tareaEnOtroHiloCamposFormularioIncorrectos.Start()
-        tareaEnOtroHiloCamposFormularioIncorrectos.Wait()
-        resultado = tareaEnOtroHiloCamposFormularioIncorrectos.Result
+        tareaEnOtroHilo.Start()
+        tareaEnOtroHilo.Wait()
+        resultado = tareaEnOtroHilo.Result
 
         ' Empties the working set shown on the left before the result replaces it.
         ColeccionDirectoriosParaReemplazarNombre.Clear()
@@ -741,14 +741,14 @@ Public Class Uc_BuscarReemplazarNombresDirectorios
         objGalvarelTask.SeEscribeElLog = SeEscribenFicherosLog
 
         ' Same blocking pattern as the search: Start, then Wait on the UI thread.
-        Dim tareaEnOtroHiloCamposFormularioIncorrectos As New Task(Of ValidationResult)(Function()
+        Dim tareaEnOtroHilo As New Task(Of ValidationResult)(Function()
                                                                                             objGalvarelTask.ExecuteTrabajo()
                                                                                             Return objGalvarelTask.ResultadoValidacion
                                                                                         End Function)
 
-        tareaEnOtroHiloCamposFormularioIncorrectos.Start()
-        tareaEnOtroHiloCamposFormularioIncorrectos.Wait()
-        resultado = tareaEnOtroHiloCamposFormularioIncorrectos.Result
+        tareaEnOtroHilo.Start()
+        tareaEnOtroHilo.Wait()
+        resultado = tareaEnOtroHilo.Result
 
         Dim encontradoFinTarea As Boolean = False
         ControlTextBoxInformesDelProceso.ZTextoInformes = $"Proceso [Buscar Repetidos]  Esperando finalización"
