@@ -289,7 +289,7 @@ Public Class Uc_BuscarReemplazarNombresDirectorios
     ''' This mode fills both texts with the predefined search and replace patterns from
     ''' GlobalCodigosRegEx.
     ''' </summary>
-    Private Sub RadioButtonIndice_Checked(sender As Object, e As RoutedEventArgs) Handles RadioButtonFechasMasTexto.Checked
+    Private Sub RadioButtonFechasMasTexto_Checked(sender As Object, e As RoutedEventArgs) Handles RadioButtonFechasMasTexto.Checked
         If TextBoxTextoBuscar IsNot Nothing AndAlso TextBoxReemplazarPor IsNot Nothing Then
             TextBoxTextoBuscar.ZText = H_FotosComprobarEstandarNombres2024.LayerAccesoDatos.GlobalCodigosRegEx.PatronRegExBuscarDirectorioGuiones
             TextBoxReemplazarPor.ZText = H_FotosComprobarEstandarNombres2024.LayerAccesoDatos.GlobalCodigosRegEx.PatronRegExReemplazarPorDirectorio
