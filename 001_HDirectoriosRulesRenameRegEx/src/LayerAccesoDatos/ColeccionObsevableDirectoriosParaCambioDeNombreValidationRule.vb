@@ -359,7 +359,7 @@ Namespace LayerAccesoDatos
                         ''-----------------------------------
                         '' Procesarlos en paralello..Para mayor velocidad de proceso
                         Parallel.ForEach(Of UnItemColeccionDirectorios)(MiColeccion,
-                    Sub(indiceUno)
+                    Sub(itemUno)
 
                         'siguiente elemento analizado....
                         Contadores.SumarUnoTotalTratados()
@@ -377,13 +377,13 @@ Namespace LayerAccesoDatos
                             ' Item validations are serialized through semaforoEntrada, a lock
                             ' object created anew in each DoProcessing call, so within one call no
                             ' two items validate at the same time.
-                            indiceUno.Validate()
+                            itemUno.Validate()
                         End SyncLock
 
-                        If indiceUno.IsValid = False Then
+                        If itemUno.IsValid = False Then
                             ''  'Sacamos el primer error, y hasta que no arreglemos estamos
                             Contadores.SumarUnoTotalRechazados()
-                            laColeccionDeProblemas.Add(String.Format("[B{0:00}] PROBLEMA - [{1}] ", Contadores.GetValorTotalRechazados, indiceUno.ResultadoValidacion.ErrorContent.ToString))
+                            laColeccionDeProblemas.Add(String.Format("[B{0:00}] PROBLEMA - [{1}] ", Contadores.GetValorTotalRechazados, itemUno.ResultadoValidacion.ErrorContent.ToString))
                             bool_OK = False
 
                         Else
