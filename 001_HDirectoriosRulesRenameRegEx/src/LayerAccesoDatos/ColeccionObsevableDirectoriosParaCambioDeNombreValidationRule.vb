@@ -48,9 +48,7 @@ Namespace LayerAccesoDatos
 
             ' The constructor is Protected, so code outside this class and its subclasses can
             ' create instances only through this function.
-            Dim solicitudRealizada As New ColeccionObsevableDirectoriosParaCambioDeNombreValidationRule()
-
-            Return solicitudRealizada
+            Return New ColeccionObsevableDirectoriosParaCambioDeNombreValidationRule()
 
         End Function
 
