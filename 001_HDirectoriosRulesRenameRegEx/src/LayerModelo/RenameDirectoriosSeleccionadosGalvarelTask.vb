@@ -39,16 +39,12 @@ Namespace LayerModelo
         ''' que sea generico
         ''' </summary>
         Public Shared Shadows Function CreateNew() As RenameDirectoriosSeleccionadosGalvarelTask
-            Dim resultado = New RenameDirectoriosSeleccionadosGalvarelTask()
-
-            Return resultado
+            Return New RenameDirectoriosSeleccionadosGalvarelTask()
         End Function
         Public Shared Shadows Function Create(ByVal paramValorEntradaColeccionDirectoriosParaReemplazarNombre As LayerAccesoDatos.ColeccionDirectoriosParaReemplazarNombreCO) As RenameDirectoriosSeleccionadosGalvarelTask
-            Dim resultado = New RenameDirectoriosSeleccionadosGalvarelTask() With {
+            Return New RenameDirectoriosSeleccionadosGalvarelTask() With {
                                 .ValorEntradaColeccionDirectoriosParaReemplazarNombre = paramValorEntradaColeccionDirectoriosParaReemplazarNombre
                                 }
-
-            Return resultado
         End Function
         Protected Sub New()
             ValorEntradaColeccionDirectoriosParaReemplazarNombre() = Nothing
