@@ -99,16 +99,12 @@ Namespace LayerAccesoDatos
         Public Shared Function Create(paramDirectorioOriginalViejoFI As DirectoryInfo,
                                       paramDirectorioGeneradoNuevoFI As DirectoryInfo) As UnItemColeccionDirectorios
 
-            Dim SalidaNewClass As UnItemColeccionDirectorios
-
             ' Either argument may be Nothing here; the item keeps the "not executed" False result
             ' until Validate is called.
-            SalidaNewClass = New UnItemColeccionDirectorios() With {
+            Return New UnItemColeccionDirectorios() With {
                 .DirectorioViejoDI = paramDirectorioOriginalViejoFI,
                 .DirectorioNuevoDI = paramDirectorioGeneradoNuevoFI
             }
-
-            Return SalidaNewClass
 
         End Function
 
