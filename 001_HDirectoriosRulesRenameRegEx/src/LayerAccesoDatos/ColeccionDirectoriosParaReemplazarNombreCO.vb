@@ -155,7 +155,6 @@ Namespace LayerAccesoDatos
 
             Dim EncontrePath As Boolean
             Dim UnDirectorioViejoDI As DirectoryInfo
-            Dim ItemActualizar As UnItemColeccionDirectorios
 
             ' A Nothing item throws NullReferenceException here rather than being ignored.
             If paramItemDirectorioNuevo.DirectorioViejoDI IsNot Nothing AndAlso paramItemDirectorioNuevo.DirectorioViejoDI.FullName.Length <> 0 Then
