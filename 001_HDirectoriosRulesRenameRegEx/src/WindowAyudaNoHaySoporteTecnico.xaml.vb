@@ -100,10 +100,10 @@ Partial Public Class WindowAyudaNoHaySoporteTecnico
                 Me.Topmost = odaIni.GetBoolean(nombreDeLaClase, CADENA_WIN_TOP_MOST, 0)
                 ' Missing keys give 0, which is WindowState.Normal here and Visibility.Visible
                 ' below.
-                Me.WindowState = odaIni.GetInt32(nombreDeLaClase, CADENA_WIN_WINDOW_STATE, 0)
+                Me.WindowState = odaIni.GetInt32(nombreDeLaClase, CADENA_WIN_WINDOW_STATE, WindowState.Normal)
                 ' Visibility has Byte as its underlying type, hence the cast from the stored
                 ' integer.
-                Me.Visibility = CType(odaIni.GetInt32(nombreDeLaClase, CADENA_WIN_WINDOW_VISIBILITY, 0), Byte)
+                Me.Visibility = CType(odaIni.GetInt32(nombreDeLaClase, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible), Byte)
             End Using
 
         Catch ex As Exception

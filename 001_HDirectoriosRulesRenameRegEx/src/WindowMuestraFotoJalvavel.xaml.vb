@@ -84,8 +84,8 @@ Partial Public Class WindowMuestraFotoJalvavel
 
                 ' The integers convert back to the enums: WindowState 0 Normal, 1 Minimized, 2
                 ' Maximized; Visibility 0 Visible, 1 Hidden, 2 Collapsed.
-                Me.WindowState = iniFXml.GetInt32(baseSectionName, CADENA_WIN_WINDOW_STATE, 0)
-                Me.Visibility = iniFXml.GetInt32(baseSectionName, CADENA_WIN_WINDOW_VISIBILITY, 0)
+                Me.WindowState = iniFXml.GetInt32(baseSectionName, CADENA_WIN_WINDOW_STATE, WindowState.Normal)
+                Me.Visibility = iniFXml.GetInt32(baseSectionName, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible)
             End Using
         Catch ex As Exception
             Dim ErrorMessage As String
