@@ -289,7 +289,7 @@ Public Class Uc_BuscarReemplazarNombresDirectorios
     ''' This mode fills both texts with the predefined search and replace patterns from
     ''' GlobalCodigosRegEx.
     ''' </summary>
-    Private Sub RadioButtonIndice_Checked(sender As Object, e As RoutedEventArgs) Handles RadioButtonFechasMasTexto.Checked
+    Private Sub RadioButtonFechasMasTexto_Checked(sender As Object, e As RoutedEventArgs) Handles RadioButtonFechasMasTexto.Checked
         If TextBoxTextoBuscar IsNot Nothing AndAlso TextBoxReemplazarPor IsNot Nothing Then
             TextBoxTextoBuscar.ZText = H_FotosComprobarEstandarNombres2024.LayerAccesoDatos.GlobalCodigosRegEx.PatronRegExBuscarDirectorioGuiones
             TextBoxReemplazarPor.ZText = H_FotosComprobarEstandarNombres2024.LayerAccesoDatos.GlobalCodigosRegEx.PatronRegExReemplazarPorDirectorio
@@ -618,14 +618,14 @@ Public Class Uc_BuscarReemplazarNombresDirectorios
 
         ' The task is created cold and started explicitly. Wait blocks the UI thread until the
         ' work returns, so progress reports posted meanwhile appear only after that.
-        Dim tareaEnOtroHiloCamposFormularioIncorrectos As New Task(Of ValidationResult)(Function()
+        Dim tareaEnOtroHilo As New Task(Of ValidationResult)(Function()
                                                                                             ObjCambiarNombresDirectorios.ExecuteTrabajo()
                                                                                             Return ObjCambiarNombresDirectorios.ResultadoValidacion
                                                                                         End Function)
 
-        tareaEnOtroHiloCamposFormularioIncorrectos.Start()
-        tareaEnOtroHiloCamposFormularioIncorrectos.Wait()
-        resultado = tareaEnOtroHiloCamposFormularioIncorrectos.Result
+        tareaEnOtroHilo.Start()
+        tareaEnOtroHilo.Wait()
+        resultado = tareaEnOtroHilo.Result
 
         ' Empties the working set shown on the left before the result replaces it.
         ColeccionDirectoriosParaReemplazarNombre.Clear()
@@ -741,14 +741,14 @@ Public Class Uc_BuscarReemplazarNombresDirectorios
         objGalvarelTask.SeEscribeElLog = SeEscribenFicherosLog
 
         ' Same blocking pattern as the search: Start, then Wait on the UI thread.
-        Dim tareaEnOtroHiloCamposFormularioIncorrectos As New Task(Of ValidationResult)(Function()
+        Dim tareaEnOtroHilo As New Task(Of ValidationResult)(Function()
                                                                                             objGalvarelTask.ExecuteTrabajo()
                                                                                             Return objGalvarelTask.ResultadoValidacion
                                                                                         End Function)
 
-        tareaEnOtroHiloCamposFormularioIncorrectos.Start()
-        tareaEnOtroHiloCamposFormularioIncorrectos.Wait()
-        resultado = tareaEnOtroHiloCamposFormularioIncorrectos.Result
+        tareaEnOtroHilo.Start()
+        tareaEnOtroHilo.Wait()
+        resultado = tareaEnOtroHilo.Result
 
         Dim encontradoFinTarea As Boolean = False
         ControlTextBoxInformesDelProceso.ZTextoInformes = $"Proceso [Buscar Repetidos]  Esperando finalización"
@@ -951,14 +951,14 @@ Public Class Uc_BuscarReemplazarNombresDirectorios
 
             ' The three texts are read before ZClear because ZClear empties them. They are written
             ' back afterwards.
-            Dim direstaBuscar As String = ControlOpenFolder.ZText
-            Dim direstaAceptar As String = TextBoxTextoBuscar.ZText
-            Dim direstaIgnorar As String = TextBoxReemplazarPor.ZText
+            Dim rutaDirectorio As String = ControlOpenFolder.ZText
+            Dim textoBuscar As String = TextBoxTextoBuscar.ZText
+            Dim textoReemplazarPor As String = TextBoxReemplazarPor.ZText
             ZClear()
 
-            ControlOpenFolder.ZText = direstaBuscar
-            TextBoxTextoBuscar.ZText = direstaAceptar
-            TextBoxReemplazarPor.ZText = direstaIgnorar
+            ControlOpenFolder.ZText = rutaDirectorio
+            TextBoxTextoBuscar.ZText = textoBuscar
+            TextBoxReemplazarPor.ZText = textoReemplazarPor
 
             Me.AccionCargaDirectorios()
             ' Written last, so the reload and the restored texts do not overwrite it. Every path in
@@ -992,14 +992,14 @@ Public Class Uc_BuscarReemplazarNombresDirectorios
         valorCanExecuteBotonCancelar = False
 
         ' The texts are saved before ZClear and restored after it, as in AccionBotonEjecutar.
-        Dim direstaBuscar As String = ControlOpenFolder.ZText
-        Dim direstaAceptar As String = TextBoxTextoBuscar.ZText
-        Dim direstaIgnorar As String = TextBoxReemplazarPor.ZText
+        Dim rutaDirectorio As String = ControlOpenFolder.ZText
+        Dim textoBuscar As String = TextBoxTextoBuscar.ZText
+        Dim textoReemplazarPor As String = TextBoxReemplazarPor.ZText
         ZClear()
 
-        ControlOpenFolder.ZText = direstaBuscar
-        TextBoxTextoBuscar.ZText = direstaAceptar
-        TextBoxReemplazarPor.ZText = direstaIgnorar
+        ControlOpenFolder.ZText = rutaDirectorio
+        TextBoxTextoBuscar.ZText = textoBuscar
+        TextBoxReemplazarPor.ZText = textoReemplazarPor
 
         ControlTextBoxInformesDelProceso.ZActualizaDatosProcesoTerminado(Nothing)
         ControlTextBoxInformesDelProceso.ZText = "Boton Cancelar pulsado."
