@@ -466,17 +466,17 @@ Public Class FotosComprobarEstandarNombresGalvarel
         ' Only the files directly in this folder; subfolders are reached through the recursion. A
         ' folder that cannot be read throws here, and the exception reaches the Catch in
         ' HacerElTrabajo, which sets Faulted.
-        Dim ds As FileInfo() = paramDirectorioDI.GetFiles
+        Dim ficheros As FileInfo() = paramDirectorioDI.GetFiles
         Dim TextoEXT As String = "LandavelLog"
 
         ' 20 files or fewer are checked one by one; 21 or more go to Parallel.ForEach.
-        If ds.Length <= 20 Then
+        If ficheros.Length <= 20 Then
 
             'proceso secuencial
 
             'Cuando tiene pocos ficheros
             Me.textoMensajeParaProcentajeEventIdentificador = String.Empty
-            For Each FI In ds
+            For Each FI In ficheros
 
                 textoMensajeParaProcentajeEventIdentificador = String.Empty
 
@@ -543,7 +543,7 @@ Public Class FotosComprobarEstandarNombresGalvarel
 
             ' The body runs on thread pool threads. The message and the name test are the body's
             ' own variables; the counters and the log are shared and safe from several threads.
-            Dim hilosTPL As ParallelLoopResult = Parallel.ForEach(ds, Sub(FI)
+            Dim hilosTPL As ParallelLoopResult = Parallel.ForEach(ficheros, Sub(FI)
 
                                                     Dim textoMensajeTPL As String = String.Empty
 
