@@ -13,8 +13,7 @@ Public Class StatusBarTextoCopyrightGALVAREL
     End Sub
 
     Public Shared Function CreateNew() As StatusBarTextoCopyrightGALVAREL
-        Dim nuevoComando As New StatusBarTextoCopyrightGALVAREL()
-        Return nuevoComando
+        Return New StatusBarTextoCopyrightGALVAREL()
     End Function
 
     ''' <summary>
