@@ -435,7 +435,7 @@ Public Class DatosPrestamoVO
         Dim InteresPeriodicoEnTantoporUno As Decimal '  Tipo de interés periódico
         Dim Numerador As Decimal
         Dim Denominador As Decimal
-        Dim NumeroTotalDeAños As Decimal ' Número total de pagos del préstamo
+        Dim NumeroTotalDePagos As Decimal ' Número total de pagos del préstamo
         Dim ImporteCuotaPeriodica As Decimal
 
         Dim auxResultadoAplicacionFormula As Decimal = 0
@@ -497,11 +497,11 @@ Public Class DatosPrestamoVO
             'Tomamos los datos del objeto comun del interfaz de la vista-modelo(Datos del prestamo)
             '
             '---------------------------------
-            NumeroTotalDeAños = Me.NumeroTotalDeCuotas
-            ' NumeroTotalDeAños holds the number of payments, the same rounded row count as the
+            NumeroTotalDePagos = Me.NumeroTotalDeCuotas
+            ' NumeroTotalDePagos holds the number of payments, the same rounded row count as the
             ' table: 360 months paid monthly gives 360, paid quarterly gives 120, and 25 months
             ' quarterly gives 8.
-            If (NumeroTotalDeAños = Decimal.Zero) Then
+            If (NumeroTotalDePagos = Decimal.Zero) Then
                 Me.campoImporteDeCadaCuota = 0
                 Exit Try
                 ' ###########################################
@@ -525,12 +525,12 @@ Public Class DatosPrestamoVO
 
                 ' ---------------------------------
                 ' Calculamos la "anualidad" la cantidad a pagar a cada intervalo
-                Numerador = Decimal.Multiply(Decimal.Multiply(Me.CapitalPrestado, InteresPeriodicoEnTantoporUno), CDec((1 + InteresPeriodicoEnTantoporUno) ^ NumeroTotalDeAños))
+                Numerador = Decimal.Multiply(Decimal.Multiply(Me.CapitalPrestado, InteresPeriodicoEnTantoporUno), CDec((1 + InteresPeriodicoEnTantoporUno) ^ NumeroTotalDePagos))
                 ' The periodic rate above is months per period × annual percent / 1200: 3 % paid
                 ' monthly gives 0.0025, paid quarterly 0.0075. The ^ operator works in Double and
                 ' CDec converts back. Example: 100,000 at 0.0025 over 360 payments gives
                 ' (1.0025)^360 ≈ 2.4568, numerator ≈ 614.20, denominator ≈ 1.4568, cuota ≈ 421.60.
-                Denominador = CDec((1 + InteresPeriodicoEnTantoporUno) ^ NumeroTotalDeAños) - 1
+                Denominador = CDec((1 + InteresPeriodicoEnTantoporUno) ^ NumeroTotalDePagos) - 1
                 auxResultadoAplicacionFormula = Decimal.Divide(Numerador, Denominador)
 
             End If
