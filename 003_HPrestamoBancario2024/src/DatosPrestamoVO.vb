@@ -1695,7 +1695,7 @@ Public Class DatosPrestamoVO
             Dim NumerosPagoAnuales As Integer
             Dim TIN As Decimal
             Dim Decf As Decimal
-            Dim Dectin As Decimal
+            Dim DecBasePotencia As Decimal
 
             ' Comprobamos que el total de intereses pagados sea positivo
             If (Decimal.Compare(Me.TotalInteresesPagados, Decimal.Zero) <= 0) Then
@@ -1715,11 +1715,11 @@ Public Class DatosPrestamoVO
             ' -----------------------------------------------
             Decf = Decimal.Divide(Me.InteresAnual, 100)
             ' Decf is the annual rate per unit. With 8 % paid monthly: 1 + 0.08 / 12 = 1.0066667.
-            Dectin = Decimal.One + Decimal.Divide(Decf, NumerosPagoAnuales)
+            DecBasePotencia = Decimal.One + Decimal.Divide(Decf, NumerosPagoAnuales)
             ' Math.Pow works in Double: 1.0066667^12 − 1 ≈ 0.0830, giving 8.30. Only InteresAnual
             ' and the payment frequency enter; gastos do not. The value is computed on each read,
             ' so no PropertyChanged fires for it when its inputs change.
-            TIN = Decimal.Multiply(New Decimal(Math.Pow(Convert.ToDouble(Dectin), CDbl(NumerosPagoAnuales)) - 1), 100)
+            TIN = Decimal.Multiply(New Decimal(Math.Pow(Convert.ToDouble(DecBasePotencia), CDbl(NumerosPagoAnuales)) - 1), 100)
 
             Return RedondearConDosDecimales(TIN)
 
