@@ -1694,7 +1694,7 @@ Public Class DatosPrestamoVO
         Get
             Dim NumerosPagoAnuales As Integer
             Dim TIN As Decimal
-            Dim Decf As Decimal
+            Dim DecTin As Decimal
             Dim DecBasePotencia As Decimal
 
             ' Comprobamos que el total de intereses pagados sea positivo
@@ -1713,9 +1713,9 @@ Public Class DatosPrestamoVO
             ' ----------------------------------------------
             NumerosPagoAnuales = Me.NumeroPagosHechosEnUnAño
             ' -----------------------------------------------
-            Decf = Decimal.Divide(Me.InteresAnual, 100)
-            ' Decf is the annual rate per unit. With 8 % paid monthly: 1 + 0.08 / 12 = 1.0066667.
-            DecBasePotencia = Decimal.One + Decimal.Divide(Decf, NumerosPagoAnuales)
+            DecTin = Decimal.Divide(Me.InteresAnual, 100)
+            ' DecTin is the annual rate per unit. With 8 % paid monthly: 1 + 0.08 / 12 = 1.0066667.
+            DecBasePotencia = Decimal.One + Decimal.Divide(DecTin, NumerosPagoAnuales)
             ' Math.Pow works in Double: 1.0066667^12 − 1 ≈ 0.0830, giving 8.30. Only InteresAnual
             ' and the payment frequency enter; gastos do not. The value is computed on each read,
             ' so no PropertyChanged fires for it when its inputs change.
