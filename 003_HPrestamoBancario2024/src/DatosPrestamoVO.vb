@@ -1693,7 +1693,7 @@ Public Class DatosPrestamoVO
     Public ReadOnly Property TAE As Decimal
         Get
             Dim NumerosPagoAnuales As Integer
-            Dim TIN As Decimal
+            Dim DecTae As Decimal
             Dim DecTin As Decimal
             Dim DecBasePotencia As Decimal
 
@@ -1719,9 +1719,9 @@ Public Class DatosPrestamoVO
             ' Math.Pow works in Double: 1.0066667^12 − 1 ≈ 0.0830, giving 8.30. Only InteresAnual
             ' and the payment frequency enter; gastos do not. The value is computed on each read,
             ' so no PropertyChanged fires for it when its inputs change.
-            TIN = Decimal.Multiply(New Decimal(Math.Pow(Convert.ToDouble(DecBasePotencia), CDbl(NumerosPagoAnuales)) - 1), 100)
+            DecTae = Decimal.Multiply(New Decimal(Math.Pow(Convert.ToDouble(DecBasePotencia), CDbl(NumerosPagoAnuales)) - 1), 100)
 
-            Return RedondearConDosDecimales(TIN)
+            Return RedondearConDosDecimales(DecTae)
 
         End Get
     End Property
