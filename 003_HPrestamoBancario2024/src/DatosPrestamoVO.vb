@@ -1410,33 +1410,33 @@ Public Class DatosPrestamoVO
             ' Months in one payment period. For every case, Periodicidad ×
             ' NumeroPagosHechosEnUnAño = 12. This Select, the one in NumeroPagosHechosEnUnAño and
             ' the one in IncrementarFecha must list the same enum members.
-            Dim intAuxNumeroDivisiones As Integer
+            Dim intAuxMesesPorPeriodo As Integer
 
             Select Case FormaPagoPrestamo
 
                 Case PeriodicidadPagoPrestamoEnum.Anual
 
-                    intAuxNumeroDivisiones = 12 \ 1
+                    intAuxMesesPorPeriodo = 12 \ 1
 
                 Case PeriodicidadPagoPrestamoEnum.Semestral
 
-                    intAuxNumeroDivisiones = 12 \ 2
+                    intAuxMesesPorPeriodo = 12 \ 2
 
                 Case PeriodicidadPagoPrestamoEnum.Cuatrimestral
 
-                    intAuxNumeroDivisiones = 12 \ 3
+                    intAuxMesesPorPeriodo = 12 \ 3
 
                 Case PeriodicidadPagoPrestamoEnum.Trimestral
 
-                    intAuxNumeroDivisiones = 12 \ 4
+                    intAuxMesesPorPeriodo = 12 \ 4
 
                 Case PeriodicidadPagoPrestamoEnum.Bimensual
 
-                    intAuxNumeroDivisiones = 12 \ 6
+                    intAuxMesesPorPeriodo = 12 \ 6
 
                 Case PeriodicidadPagoPrestamoEnum.Mensual
 
-                    intAuxNumeroDivisiones = 12 \ 12
+                    intAuxMesesPorPeriodo = 12 \ 12
 
                 Case Else
 
@@ -1444,7 +1444,7 @@ Public Class DatosPrestamoVO
 
             End Select
 
-            Return intAuxNumeroDivisiones
+            Return intAuxMesesPorPeriodo
 
         End Get
 
