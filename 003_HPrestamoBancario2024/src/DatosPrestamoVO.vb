@@ -1504,7 +1504,6 @@ Public Class DatosPrestamoVO
     ''' </summary>
     Public ReadOnly Property NumeroTotalDeCuotas As Integer
         Get
-            Dim intCeldasCantidadDeVeces As Integer
             Dim intPeriodicidad As Integer
 
             ' Rows = months ÷ months per period, rounded half away from zero. 25 months quarterly
@@ -1514,10 +1513,8 @@ Public Class DatosPrestamoVO
 
             ' Calculamos las divisiones
             ' Divida la cantidad en bruto entre el numero de meses de cada periodo.
-            intCeldasCantidadDeVeces = CInt(Math.Round((Me.DuracionPrestamoMeses / intPeriodicidad), 0,
+            Return CInt(Math.Round((Me.DuracionPrestamoMeses / intPeriodicidad), 0,
                                                       MidpointRounding.AwayFromZero))
-
-            Return intCeldasCantidadDeVeces
         End Get
     End Property
 
