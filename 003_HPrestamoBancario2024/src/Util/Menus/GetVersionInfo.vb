@@ -101,7 +101,7 @@ Public Class GetVersionInfo
         If Attribute.IsDefined(ensamblado, GetType(FechaCompilacionAttribute)) Then
             Dim attr As Attribute = Attribute.GetCustomAttribute(ensamblado, GetType(FechaCompilacionAttribute))
             If (attr IsNot Nothing And TypeOf attr Is FechaCompilacionAttribute) Then
-                date1 = CType(CType(attr, FechaCompilacionAttribute).FechaDeCompilacion, Date)
+                date1 = CType(attr, FechaCompilacionAttribute).FechaDeCompilacion
                 Me._FechaCompilacion = String.Format("Compilada: {0:0000}/{1:00}/{2:00} T {3:00}:{4:00} ", date1.Year, date1.Month, date1.Day, date1.Hour, date1.Minute)
             End If
         End If
