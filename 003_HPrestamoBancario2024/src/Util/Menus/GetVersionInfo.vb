@@ -88,21 +88,21 @@ Public Class GetVersionInfo
         End If
 
         ' Variable para controlar el el nombre final de la fecha.
-        Dim date1 As Date = System.DateTime.Now
+        Dim fechaEnsamblado As Date = System.DateTime.Now
         ' The creation time is read in local time, the same as the fallback from Now.
         If (File.Exists(fi.FullName)) Then
-            date1 = File.GetCreationTime(fi.FullName)
+            fechaEnsamblado = File.GetCreationTime(fi.FullName)
         End If
         ' The format is yyyy/MM/dd T HH:mm, with each part zero padded and a trailing space.
-        Me._FechaCompilacion = String.Format("Instalada: {0:0000}/{1:00}/{2:00} T {3:00}:{4:00} ", date1.Year, date1.Month, date1.Day, date1.Hour, date1.Minute)
+        Me._FechaCompilacion = String.Format("Instalada: {0:0000}/{1:00}/{2:00} T {3:00}:{4:00} ", fechaEnsamblado.Year, fechaEnsamblado.Month, fechaEnsamblado.Day, fechaEnsamblado.Hour, fechaEnsamblado.Minute)
 
         ' En este caso si lo tiene parametrizado y esetado informo de ello y saco esa fecha en lugar
         ' de la creación del ensamblado. 
         If Attribute.IsDefined(ensamblado, GetType(FechaCompilacionAttribute)) Then
             Dim attr As Attribute = Attribute.GetCustomAttribute(ensamblado, GetType(FechaCompilacionAttribute))
             If (attr IsNot Nothing And TypeOf attr Is FechaCompilacionAttribute) Then
-                date1 = CType(attr, FechaCompilacionAttribute).FechaDeCompilacion
-                Me._FechaCompilacion = String.Format("Compilada: {0:0000}/{1:00}/{2:00} T {3:00}:{4:00} ", date1.Year, date1.Month, date1.Day, date1.Hour, date1.Minute)
+                fechaEnsamblado = CType(attr, FechaCompilacionAttribute).FechaDeCompilacion
+                Me._FechaCompilacion = String.Format("Compilada: {0:0000}/{1:00}/{2:00} T {3:00}:{4:00} ", fechaEnsamblado.Year, fechaEnsamblado.Month, fechaEnsamblado.Day, fechaEnsamblado.Hour, fechaEnsamblado.Minute)
             End If
         End If
 
