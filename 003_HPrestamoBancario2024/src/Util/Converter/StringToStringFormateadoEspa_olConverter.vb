@@ -30,9 +30,9 @@ Public Class StringToStringFormateadoEspañolConverter
             ' Convert.ToDecimal returns 0 for Nothing, so a null input gives "0,00". An empty or
             ' non-numeric text throws FormatException. A period is read as a thousands separator,
             ' so "2.345" becomes 2345.
-            Dim parteEnteraDecimal As Decimal = System.Convert.ToDecimal(paramCadenaString, localNumberFormatInfoEspaña)
+            Dim numeroDecimal As Decimal = System.Convert.ToDecimal(paramCadenaString, localNumberFormatInfoEspaña)
             ' Rounds to two decimals with thousands grouping, so "1234,5" gives "1.234,50".
-            Return String.Format(localNumberFormatInfoEspaña, "{0:N2}", parteEnteraDecimal)
+            Return String.Format(localNumberFormatInfoEspaña, "{0:N2}", numeroDecimal)
         Catch ex As ArgumentNullException
             ' These catches only rethrow, so the caller sees the original exception.
             Throw
@@ -51,9 +51,9 @@ Public Class StringToStringFormateadoEspañolConverter
     ''' <exception cref="Exception">Errores en el formato Español</exception>
     Public Shared Function ConvertBackToStringInvariante(ByVal paramStringFormateadoEspañol As String) As String
         Dim localNumberFormatInfoEspaña As NumberFormatInfo = New CultureInfo("es-ES").NumberFormat
-        Dim parteEnteraDecimal As Decimal = System.Convert.ToDecimal(paramStringFormateadoEspañol, localNumberFormatInfoEspaña)
+        Dim numeroDecimal As Decimal = System.Convert.ToDecimal(paramStringFormateadoEspañol, localNumberFormatInfoEspaña)
         ' Gives the same number in invariant format, so "1.234,5" gives "1,234.50".
-        Return String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:N2}", parteEnteraDecimal)
+        Return String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:N2}", numeroDecimal)
     End Function
 
     ''' <summary>
