@@ -341,8 +341,8 @@ Friend NotInheritable Class WpfMenuAyuda
 #Region "  Método Privado Auxiliar "
 
     Private Shared Sub  AuxiliarMensajeBox(paramMensaje As String)
-        Const msgXZTitle As String = "Problema"
-        Dim msgYZBoxText As String
+        Const msgBoxTitle As String = "Problema"
+        Dim msgBoxText As String
         ' The message is laid out as "Descripción  : ", then the message, then "/Eof", each on its
         ' own line.
         Using sr As StringWriter = New StringWriter()
@@ -350,15 +350,15 @@ Friend NotInheritable Class WpfMenuAyuda
             sr.WriteLine(paramMensaje)
             sr.WriteLine("/Eof")
             sr.Flush()
-            msgYZBoxText = sr.ToString()
+            msgBoxText = sr.ToString()
         End Using
-        Dim msgXZButton As MessageBoxButton = MessageBoxButton.OK
-        Dim msgXZImage As MessageBoxImage = MessageBoxImage.Error
-        Dim msgXZResult As MessageBoxResult = MessageBoxResult.OK
-        Dim msgXZOptions As MessageBoxOptions = MessageBoxOptions.None
+        Dim msgBoxButton As MessageBoxButton = MessageBoxButton.OK
+        Dim msgBoxImage As MessageBoxImage = MessageBoxImage.Error
+        Dim msgBoxResult As MessageBoxResult = MessageBoxResult.OK
+        Dim msgBoxOptions As MessageBoxOptions = MessageBoxOptions.None
         ' The method is shared, so no owner window is passed. The box shows an error icon and only
         ' an OK button.
-        MessageBox.Show(msgYZBoxText, msgXZTitle, msgXZButton, msgXZImage, msgXZResult, msgXZOptions)
+        MessageBox.Show(msgBoxText, msgBoxTitle, msgBoxButton, msgBoxImage, msgBoxResult, msgBoxOptions)
     End Sub
 
 #End Region
