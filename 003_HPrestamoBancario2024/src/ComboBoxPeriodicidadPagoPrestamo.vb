@@ -47,8 +47,7 @@ Public Class ComboBoxPeriodicidadPagoPrestamo
         End Get
         Set(value As PeriodicidadPagoPrestamoEnum)
             SetValue(ZValorToCampoEnumeradoProperty, value)
-            Dim item As String = value.ToString
-            SelectedItem = item
+            SelectedItem = value.ToString
         End Set
     End Property
 
