@@ -435,7 +435,7 @@ Public Class DatosPrestamoVO
         Dim InteresPeriodicoEnTantoporUno As Decimal '  Tipo de interés periódico
         Dim Numerador As Decimal
         Dim Denominador As Decimal
-        Dim NumeroTotalDeAños As Decimal ' Número total de pagos del préstamo
+        Dim NumeroTotalDePagos As Decimal ' Número total de pagos del préstamo
         Dim ImporteCuotaPeriodica As Decimal
 
         Dim auxResultadoAplicacionFormula As Decimal = 0
@@ -497,11 +497,11 @@ Public Class DatosPrestamoVO
             'Tomamos los datos del objeto comun del interfaz de la vista-modelo(Datos del prestamo)
             '
             '---------------------------------
-            NumeroTotalDeAños = Me.NumeroTotalDeCuotas
-            ' NumeroTotalDeAños holds the number of payments, the same rounded row count as the
+            NumeroTotalDePagos = Me.NumeroTotalDeCuotas
+            ' NumeroTotalDePagos holds the number of payments, the same rounded row count as the
             ' table: 360 months paid monthly gives 360, paid quarterly gives 120, and 25 months
             ' quarterly gives 8.
-            If (NumeroTotalDeAños = Decimal.Zero) Then
+            If (NumeroTotalDePagos = Decimal.Zero) Then
                 Me.campoImporteDeCadaCuota = 0
                 Exit Try
                 ' ###########################################
@@ -525,12 +525,12 @@ Public Class DatosPrestamoVO
 
                 ' ---------------------------------
                 ' Calculamos la "anualidad" la cantidad a pagar a cada intervalo
-                Numerador = Decimal.Multiply(Decimal.Multiply(Me.CapitalPrestado, InteresPeriodicoEnTantoporUno), CDec((1 + InteresPeriodicoEnTantoporUno) ^ NumeroTotalDeAños))
+                Numerador = Decimal.Multiply(Decimal.Multiply(Me.CapitalPrestado, InteresPeriodicoEnTantoporUno), CDec((1 + InteresPeriodicoEnTantoporUno) ^ NumeroTotalDePagos))
                 ' The periodic rate above is months per period × annual percent / 1200: 3 % paid
                 ' monthly gives 0.0025, paid quarterly 0.0075. The ^ operator works in Double and
                 ' CDec converts back. Example: 100,000 at 0.0025 over 360 payments gives
                 ' (1.0025)^360 ≈ 2.4568, numerator ≈ 614.20, denominator ≈ 1.4568, cuota ≈ 421.60.
-                Denominador = CDec((1 + InteresPeriodicoEnTantoporUno) ^ NumeroTotalDeAños) - 1
+                Denominador = CDec((1 + InteresPeriodicoEnTantoporUno) ^ NumeroTotalDePagos) - 1
                 auxResultadoAplicacionFormula = Decimal.Divide(Numerador, Denominador)
 
             End If
@@ -1410,33 +1410,33 @@ Public Class DatosPrestamoVO
             ' Months in one payment period. For every case, Periodicidad ×
             ' NumeroPagosHechosEnUnAño = 12. This Select, the one in NumeroPagosHechosEnUnAño and
             ' the one in IncrementarFecha must list the same enum members.
-            Dim intAuxNumeroDivisiones As Integer
+            Dim intAuxMesesPorPeriodo As Integer
 
             Select Case FormaPagoPrestamo
 
                 Case PeriodicidadPagoPrestamoEnum.Anual
 
-                    intAuxNumeroDivisiones = 12 \ 1
+                    intAuxMesesPorPeriodo = 12 \ 1
 
                 Case PeriodicidadPagoPrestamoEnum.Semestral
 
-                    intAuxNumeroDivisiones = 12 \ 2
+                    intAuxMesesPorPeriodo = 12 \ 2
 
                 Case PeriodicidadPagoPrestamoEnum.Cuatrimestral
 
-                    intAuxNumeroDivisiones = 12 \ 3
+                    intAuxMesesPorPeriodo = 12 \ 3
 
                 Case PeriodicidadPagoPrestamoEnum.Trimestral
 
-                    intAuxNumeroDivisiones = 12 \ 4
+                    intAuxMesesPorPeriodo = 12 \ 4
 
                 Case PeriodicidadPagoPrestamoEnum.Bimensual
 
-                    intAuxNumeroDivisiones = 12 \ 6
+                    intAuxMesesPorPeriodo = 12 \ 6
 
                 Case PeriodicidadPagoPrestamoEnum.Mensual
 
-                    intAuxNumeroDivisiones = 12 \ 12
+                    intAuxMesesPorPeriodo = 12 \ 12
 
                 Case Else
 
@@ -1444,7 +1444,7 @@ Public Class DatosPrestamoVO
 
             End Select
 
-            Return intAuxNumeroDivisiones
+            Return intAuxMesesPorPeriodo
 
         End Get
 
@@ -1504,7 +1504,6 @@ Public Class DatosPrestamoVO
     ''' </summary>
     Public ReadOnly Property NumeroTotalDeCuotas As Integer
         Get
-            Dim intCeldasCantidadDeVeces As Integer
             Dim intPeriodicidad As Integer
 
             ' Rows = months ÷ months per period, rounded half away from zero. 25 months quarterly
@@ -1514,10 +1513,8 @@ Public Class DatosPrestamoVO
 
             ' Calculamos las divisiones
             ' Divida la cantidad en bruto entre el numero de meses de cada periodo.
-            intCeldasCantidadDeVeces = CInt(Math.Round((Me.DuracionPrestamoMeses / intPeriodicidad), 0,
+            Return CInt(Math.Round((Me.DuracionPrestamoMeses / intPeriodicidad), 0,
                                                       MidpointRounding.AwayFromZero))
-
-            Return intCeldasCantidadDeVeces
         End Get
     End Property
 
@@ -1693,9 +1690,9 @@ Public Class DatosPrestamoVO
     Public ReadOnly Property TAE As Decimal
         Get
             Dim NumerosPagoAnuales As Integer
-            Dim TIN As Decimal
-            Dim Decf As Decimal
-            Dim Dectin As Decimal
+            Dim DecTae As Decimal
+            Dim DecTin As Decimal
+            Dim DecBasePotencia As Decimal
 
             ' Comprobamos que el total de intereses pagados sea positivo
             If (Decimal.Compare(Me.TotalInteresesPagados, Decimal.Zero) <= 0) Then
@@ -1713,15 +1710,15 @@ Public Class DatosPrestamoVO
             ' ----------------------------------------------
             NumerosPagoAnuales = Me.NumeroPagosHechosEnUnAño
             ' -----------------------------------------------
-            Decf = Decimal.Divide(Me.InteresAnual, 100)
-            ' Decf is the annual rate per unit. With 8 % paid monthly: 1 + 0.08 / 12 = 1.0066667.
-            Dectin = Decimal.One + Decimal.Divide(Decf, NumerosPagoAnuales)
+            DecTin = Decimal.Divide(Me.InteresAnual, 100)
+            ' DecTin is the annual rate per unit. With 8 % paid monthly: 1 + 0.08 / 12 = 1.0066667.
+            DecBasePotencia = Decimal.One + Decimal.Divide(DecTin, NumerosPagoAnuales)
             ' Math.Pow works in Double: 1.0066667^12 − 1 ≈ 0.0830, giving 8.30. Only InteresAnual
             ' and the payment frequency enter; gastos do not. The value is computed on each read,
             ' so no PropertyChanged fires for it when its inputs change.
-            TIN = Decimal.Multiply(New Decimal(Math.Pow(Convert.ToDouble(Dectin), CDbl(NumerosPagoAnuales)) - 1), 100)
+            DecTae = Decimal.Multiply(New Decimal(Math.Pow(Convert.ToDouble(DecBasePotencia), CDbl(NumerosPagoAnuales)) - 1), 100)
 
-            Return RedondearConDosDecimales(TIN)
+            Return RedondearConDosDecimales(DecTae)
 
         End Get
     End Property
