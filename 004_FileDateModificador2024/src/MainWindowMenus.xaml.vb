@@ -84,27 +84,27 @@ Partial Public Class MainWindowMenus
             Dim Fichero As String = System.IO.Path.GetFileNameWithoutExtension(System.Reflection.MethodBase.GetCurrentMethod().Module.Name)
             Dim sección As String = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
 
-            Using abc As IIniFile = New IniFileXml(Fichero)
+            Using iniFichero As IIniFile = New IniFileXml(Fichero)
 
                 ' Only the stored Left decides whether both Left and Top are restored. A Left of 0
                 ' or less keeps the XAML position, as does a CenterScreen startup location.
-                If (abc.GetDouble(sección, CADENA_WIN_LEFT, VALOR_WIN_LEFT) > 0.0) AndAlso Me.WindowStartupLocation <> System.Windows.WindowStartupLocation.CenterScreen Then
-                    Me.Left = abc.GetDouble(sección, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
-                    Me.Top = abc.GetDouble(sección, CADENA_WIN_TOP, VALOR_WIN_TOP)
+                If (iniFichero.GetDouble(sección, CADENA_WIN_LEFT, VALOR_WIN_LEFT) > 0.0) AndAlso Me.WindowStartupLocation <> System.Windows.WindowStartupLocation.CenterScreen Then
+                    Me.Left = iniFichero.GetDouble(sección, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
+                    Me.Top = iniFichero.GetDouble(sección, CADENA_WIN_TOP, VALOR_WIN_TOP)
                 End If
 
                 ' Width and Height are always applied, so they replace the 702x429 in the XAML
                 ' even on the first run.
-                Me.Width = abc.GetDouble(sección, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
-                Me.Height = abc.GetDouble(sección, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
-                Me.Topmost = abc.GetBoolean(sección, CADENA_WIN_TOP_MOST, False)
+                Me.Width = iniFichero.GetDouble(sección, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
+                Me.Height = iniFichero.GetDouble(sección, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
+                Me.Topmost = iniFichero.GetBoolean(sección, CADENA_WIN_TOP_MOST, False)
                 MenuVentanaSiempreVisible.IsChecked = Me.Topmost
                 ' WindowState is stored as its integer value (Normal 0, Minimized 1, Maximized 2)
                 ' and is cast straight back to the enum.
-                Me.WindowState = CType(abc.GetInt32(sección, CADENA_WIN_WINDOW_STATE, CType(System.Windows.WindowState.Normal, Int32)), System.Windows.WindowState)
+                Me.WindowState = CType(iniFichero.GetInt32(sección, CADENA_WIN_WINDOW_STATE, CType(System.Windows.WindowState.Normal, Int32)), System.Windows.WindowState)
                 ' The XAML declares the window Hidden. This assignment, with Visible as its
                 ' default, decides whether the window appears when it is shown.
-                Me.Visibility = CType(abc.GetInt32(sección, CADENA_WIN_WINDOW_VISIBILITY, CType(System.Windows.Visibility.Visible, Int32)), System.Windows.Visibility)
+                Me.Visibility = CType(iniFichero.GetInt32(sección, CADENA_WIN_WINDOW_VISIBILITY, CType(System.Windows.Visibility.Visible, Int32)), System.Windows.Visibility)
             End Using
 
         Catch ex As Exception
@@ -156,16 +156,16 @@ Partial Public Class MainWindowMenus
             Dim Fichero As String = System.IO.Path.GetFileNameWithoutExtension(System.Reflection.MethodBase.GetCurrentMethod().Module.Name)
             Dim sección As String = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
 
-            Using abc As IIniFile = New IniFileXml(Fichero)
+            Using iniFichero As IIniFile = New IniFileXml(Fichero)
 
                 ' Left, Top, Width and Height hold the normal bounds only in the Normal state.
                 ' Otherwise RestoreBounds holds the size the window returns to.
                 If (Me.WindowState = WindowState.Normal) Then
 
-                    abc.WriteValue(sección, CADENA_WIN_LEFT, Me.Left)
-                    abc.WriteValue(sección, CADENA_WIN_TOP, Me.Top)
-                    abc.WriteValue(sección, CADENA_WIN_WIDTH, Me.Width)
-                    abc.WriteValue(sección, CADENA_WIN_HEIGHT, Me.Height)
+                    iniFichero.WriteValue(sección, CADENA_WIN_LEFT, Me.Left)
+                    iniFichero.WriteValue(sección, CADENA_WIN_TOP, Me.Top)
+                    iniFichero.WriteValue(sección, CADENA_WIN_WIDTH, Me.Width)
+                    iniFichero.WriteValue(sección, CADENA_WIN_HEIGHT, Me.Height)
 
                 Else
 
@@ -174,44 +174,44 @@ Partial Public Class MainWindowMenus
                     ' no infinity reaches the file. Each of the four coordinates is checked on its
                     ' own.
                     If Double.IsPositiveInfinity(Me.RestoreBounds.Left) OrElse Double.IsNegativeInfinity(Me.RestoreBounds.Left) Then
-                        abc.WriteValue(sección, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
+                        iniFichero.WriteValue(sección, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
                     Else
-                        abc.WriteValue(sección, CADENA_WIN_LEFT, Me.RestoreBounds.Left)
+                        iniFichero.WriteValue(sección, CADENA_WIN_LEFT, Me.RestoreBounds.Left)
                     End If
 
                     If Double.IsPositiveInfinity(Me.RestoreBounds.Top) OrElse Double.IsNegativeInfinity(Me.RestoreBounds.Top) Then
-                        abc.WriteValue(sección, CADENA_WIN_TOP, VALOR_WIN_TOP)
+                        iniFichero.WriteValue(sección, CADENA_WIN_TOP, VALOR_WIN_TOP)
                     Else
-                        abc.WriteValue(sección, CADENA_WIN_TOP, Me.RestoreBounds.Top)
+                        iniFichero.WriteValue(sección, CADENA_WIN_TOP, Me.RestoreBounds.Top)
                     End If
 
                     If Double.IsPositiveInfinity(Me.RestoreBounds.Width) OrElse Double.IsNegativeInfinity(Me.RestoreBounds.Width) Then
-                        abc.WriteValue(sección, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
+                        iniFichero.WriteValue(sección, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
                     Else
-                        abc.WriteValue(sección, CADENA_WIN_WIDTH, Me.RestoreBounds.Width)
+                        iniFichero.WriteValue(sección, CADENA_WIN_WIDTH, Me.RestoreBounds.Width)
                     End If
 
                     If Double.IsPositiveInfinity(Me.RestoreBounds.Height) OrElse Double.IsNegativeInfinity(Me.RestoreBounds.Height) Then
-                        abc.WriteValue(sección, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
+                        iniFichero.WriteValue(sección, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
                     Else
-                        abc.WriteValue(sección, CADENA_WIN_HEIGHT, Me.RestoreBounds.Height)
+                        iniFichero.WriteValue(sección, CADENA_WIN_HEIGHT, Me.RestoreBounds.Height)
                     End If
 
                 End If
 
-                abc.WriteValue(sección, CADENA_WIN_TOP_MOST, Me.Topmost)
+                iniFichero.WriteValue(sección, CADENA_WIN_TOP_MOST, Me.Topmost)
 
                 ' The enum is stored as an integer so that LeerDatosVentanaDeIni can read it with
                 ' GetInt32.
                 Dim vWinState As Integer = CInt(If(Me.WindowState = System.Windows.WindowState.Minimized, System.Windows.WindowState.Normal, Me.WindowState))
-                abc.WriteValue(sección, CADENA_WIN_WINDOW_STATE, vWinState)
+                iniFichero.WriteValue(sección, CADENA_WIN_WINDOW_STATE, vWinState)
 
                 ' Visibility is stored the same way (Visible 0, Hidden 1, Collapsed 2).
                 Dim vWinVisibility As Integer = Me.Visibility
-                abc.WriteValue(sección, CADENA_WIN_WINDOW_VISIBILITY, vWinVisibility)
+                iniFichero.WriteValue(sección, CADENA_WIN_WINDOW_VISIBILITY, vWinVisibility)
 
                 ' The values are flushed before the Using block ends.
-                abc.Flush()
+                iniFichero.Flush()
 
             End Using
 
