@@ -70,33 +70,33 @@ Partial Public Class WindowAyudaSiHaySoporteTecnico
             Dim nombreDeLaVentana As String = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
 
             'Util del Ini
-            Using IfIni As IIniFile = New IniFileXml(nombreDelProyecto)
+            Using iniFichero As IIniFile = New IniFileXml(nombreDelProyecto)
                 ' A stored Left of 0 or less skips restoring both Left and Top. A window last
                 ' closed at the left edge, or on a monitor left of the primary, then keeps the
                 ' position it would get with no stored values. A missing key yields 20, which
                 ' passes, so a first run opens at 20,20. Size, topmost, state and visibility are
                 ' restored whatever this test gives.
-                If IfIni.GetDouble(nombreDeLaVentana, CADENA_WIN_LEFT, VALOR_WIN_LEFT) > 0 Then
+                If iniFichero.GetDouble(nombreDeLaVentana, CADENA_WIN_LEFT, VALOR_WIN_LEFT) > 0 Then
                     'Si existe la clave=Left, en la sección=NombreVentana del archivo de ini existente.
                     '  (que tenga un valor lógico, ha existido una ejecución previa y
                     '   el sistema guardo sus valores predeterminados.)
                     If Me.WindowStartupLocation <> WindowStartupLocation.CenterScreen Then
                         'Posicionamiento de las ventanas excepto si es la principal
-                        Me.Left = IfIni.GetDouble(nombreDeLaVentana, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
+                        Me.Left = iniFichero.GetDouble(nombreDeLaVentana, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
                         ' Reached only when WindowStartupLocation is not CenterScreen. The XAML
                         ' sets Manual.
-                        Me.Top = IfIni.GetDouble(nombreDeLaVentana, CADENA_WIN_TOP, VALOR_WIN_TOP)
+                        Me.Top = iniFichero.GetDouble(nombreDeLaVentana, CADENA_WIN_TOP, VALOR_WIN_TOP)
                     End If
                 End If
                 'Recuperación resto de propiedades
-                Me.Width = IfIni.GetDouble(nombreDeLaVentana, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
-                Me.Height = IfIni.GetDouble(nombreDeLaVentana, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
-                Me.Topmost = IfIni.GetBoolean(nombreDeLaVentana, CADENA_WIN_TOP_MOST, False)
+                Me.Width = iniFichero.GetDouble(nombreDeLaVentana, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
+                Me.Height = iniFichero.GetDouble(nombreDeLaVentana, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
+                Me.Topmost = iniFichero.GetBoolean(nombreDeLaVentana, CADENA_WIN_TOP_MOST, False)
                 ' States are stored as the enum's integers: 0 Normal, 1 Minimized, 2 Maximized. A
                 ' window closed maximized reopens maximized.
-                Me.WindowState = IfIni.GetInt32(nombreDeLaVentana, CADENA_WIN_WINDOW_STATE, WindowState.Normal)
+                Me.WindowState = iniFichero.GetInt32(nombreDeLaVentana, CADENA_WIN_WINDOW_STATE, WindowState.Normal)
                 ' Visibility is stored as 0 Visible, 1 Hidden, 2 Collapsed.
-                Me.Visibility = CType(IfIni.GetInt32(nombreDeLaVentana, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible), Windows.Visibility)
+                Me.Visibility = CType(iniFichero.GetInt32(nombreDeLaVentana, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible), Windows.Visibility)
 
             End Using
 
@@ -150,16 +150,16 @@ Partial Public Class WindowAyudaSiHaySoporteTecnico
             Dim nombreDeLaVentana As String = System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.Name
 
             'Util del Ini
-            Using IfIni As IIniFile = New IniFileXml(nombreDelProyecto)
+            Using iniFichero As IIniFile = New IniFileXml(nombreDelProyecto)
 
                 ' Only in Normal state do Left, Top, Width and Height describe the restorable
                 ' window. Maximized or minimized they do not, so RestoreBounds is saved instead.
                 If Me.WindowState = WindowState.Normal Then
                     'La ventana está en estado normal, se puede salvar sus valores correctos
-                    IfIni.WriteValue(nombreDeLaVentana, CADENA_WIN_LEFT, Me.Left)
-                    IfIni.WriteValue(nombreDeLaVentana, CADENA_WIN_TOP, Me.Top)
-                    IfIni.WriteValue(nombreDeLaVentana, CADENA_WIN_WIDTH, Me.Width)
-                    IfIni.WriteValue(nombreDeLaVentana, CADENA_WIN_HEIGHT, Me.Height)
+                    iniFichero.WriteValue(nombreDeLaVentana, CADENA_WIN_LEFT, Me.Left)
+                    iniFichero.WriteValue(nombreDeLaVentana, CADENA_WIN_TOP, Me.Top)
+                    iniFichero.WriteValue(nombreDeLaVentana, CADENA_WIN_WIDTH, Me.Width)
+                    iniFichero.WriteValue(nombreDeLaVentana, CADENA_WIN_HEIGHT, Me.Height)
 
                 Else
                     'La ventana está actualmente maximizada o minimizada, salvamos los últimos valores que luego nos sirven.
@@ -168,36 +168,36 @@ Partial Public Class WindowAyudaSiHaySoporteTecnico
                         ' are +Infinity and its Width and Height are -Infinity, so each value
                         ' falls back to its default (20, 20, 350, 150) rather than storing an
                         ' infinity for the next read to apply.
-                        IfIni.WriteValue(nombreDeLaVentana, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
+                        iniFichero.WriteValue(nombreDeLaVentana, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
                     Else
-                        IfIni.WriteValue(nombreDeLaVentana, CADENA_WIN_LEFT, Me.RestoreBounds.Left)
+                        iniFichero.WriteValue(nombreDeLaVentana, CADENA_WIN_LEFT, Me.RestoreBounds.Left)
                     End If
                     If Double.IsPositiveInfinity(Me.RestoreBounds.Top) OrElse Double.IsNegativeInfinity(Me.RestoreBounds.Top) Then
-                        IfIni.WriteValue(nombreDeLaVentana, CADENA_WIN_TOP, VALOR_WIN_TOP)
+                        iniFichero.WriteValue(nombreDeLaVentana, CADENA_WIN_TOP, VALOR_WIN_TOP)
                     Else
-                        IfIni.WriteValue(nombreDeLaVentana, CADENA_WIN_TOP, Me.RestoreBounds.Top)
+                        iniFichero.WriteValue(nombreDeLaVentana, CADENA_WIN_TOP, Me.RestoreBounds.Top)
                     End If
                     If Double.IsPositiveInfinity(Me.RestoreBounds.Width) OrElse Double.IsNegativeInfinity(Me.RestoreBounds.Width) Then
-                        IfIni.WriteValue(nombreDeLaVentana, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
+                        iniFichero.WriteValue(nombreDeLaVentana, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
                     Else
-                        IfIni.WriteValue(nombreDeLaVentana, CADENA_WIN_WIDTH, Me.RestoreBounds.Width)
+                        iniFichero.WriteValue(nombreDeLaVentana, CADENA_WIN_WIDTH, Me.RestoreBounds.Width)
                     End If
                     If Double.IsPositiveInfinity(Me.RestoreBounds.Height) OrElse Double.IsNegativeInfinity(Me.RestoreBounds.Height) Then
-                        IfIni.WriteValue(nombreDeLaVentana, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
+                        iniFichero.WriteValue(nombreDeLaVentana, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
                     Else
-                        IfIni.WriteValue(nombreDeLaVentana, CADENA_WIN_HEIGHT, Me.RestoreBounds.Height)
+                        iniFichero.WriteValue(nombreDeLaVentana, CADENA_WIN_HEIGHT, Me.RestoreBounds.Height)
                     End If
                 End If
 
 
-                IfIni.WriteValue(nombreDeLaVentana, CADENA_WIN_TOP_MOST, Me.Topmost)
+                iniFichero.WriteValue(nombreDeLaVentana, CADENA_WIN_TOP_MOST, Me.Topmost)
                 ' Stored as integers so that GetInt32 can read them back.
                 Dim valEstadoVentana As Int32 = Me.WindowState
-                IfIni.WriteValue(nombreDeLaVentana, CADENA_WIN_WINDOW_STATE, valEstadoVentana)
+                iniFichero.WriteValue(nombreDeLaVentana, CADENA_WIN_WINDOW_STATE, valEstadoVentana)
                 Dim valVisibilidadVentana As Int32 = Me.Visibility
-                IfIni.WriteValue(nombreDeLaVentana, CADENA_WIN_WINDOW_VISIBILITY, valVisibilidadVentana)
+                iniFichero.WriteValue(nombreDeLaVentana, CADENA_WIN_WINDOW_VISIBILITY, valVisibilidadVentana)
                 ' Ahora forzamos el Flush del archivo
-                IfIni.Flush()
+                iniFichero.Flush()
 
             End Using
 
