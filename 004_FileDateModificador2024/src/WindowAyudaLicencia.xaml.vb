@@ -170,15 +170,15 @@ Public Class WindowAyudaLicencia
                End If
             End If
             iniFile.WriteValue(nombreSeccion, CADENA_WIN_TOP_MOST, Me.Topmost)
-            Dim value1 As Integer = CInt(Me.WindowState)
-            If Me.WindowState = System.Windows.WindowState.Minimized Then value1 = CInt(System.Windows.WindowState.Normal)
-            iniFile.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_STATE, CType(value1, Int32))
+            Dim intWindowState As Integer = CInt(Me.WindowState)
+            If Me.WindowState = System.Windows.WindowState.Minimized Then intWindowState = CInt(System.Windows.WindowState.Normal)
+            iniFile.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_STATE, CType(intWindowState, Int32))
             '
-            Dim value2 As Integer = CInt(Me.Visibility)
-            iniFile.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, CType(value2, Int32))
+            Dim intWindowVisibility As Integer = CInt(Me.Visibility)
+            iniFile.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, CType(intWindowVisibility, Int32))
             '
-            Dim value4 As Integer = CInt(Math.Round(sliderFontSize.Value, 0))
-            iniFile.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_TAMAÑOFUENTE, value4)
+            Dim intValorTamañoFuente As Integer = CInt(Math.Round(sliderFontSize.Value, 0))
+            iniFile.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_TAMAÑOFUENTE, intValorTamañoFuente)
             '
             iniFile.Flush()
          End Using
