@@ -172,10 +172,10 @@ Public Class WindowAyudaLicencia
             iniFile.WriteValue(nombreSeccion, CADENA_WIN_TOP_MOST, Me.Topmost)
             Dim intWindowState As Integer = CInt(Me.WindowState)
             If Me.WindowState = System.Windows.WindowState.Minimized Then intWindowState = CInt(System.Windows.WindowState.Normal)
-            iniFile.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_STATE, CType(intWindowState, Int32))
+            iniFile.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_STATE, intWindowState)
             '
             Dim intWindowVisibility As Integer = CInt(Me.Visibility)
-            iniFile.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, CType(intWindowVisibility, Int32))
+            iniFile.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, intWindowVisibility)
             '
             Dim intValorTamañoFuente As Integer = CInt(Math.Round(sliderFontSize.Value, 0))
             iniFile.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_TAMAÑOFUENTE, intValorTamañoFuente)
@@ -338,7 +338,7 @@ Public Class WindowAyudaLicencia
             ' settings errors, which are thrown again.
             If Not internetProcesoCommand.ResultadoOperacion.IsValid Then
                Using log As New LogAplicacion2020(Reflection.MethodBase.GetCurrentMethod.Module.Name)
-                  log.WriteEntryError((CType(internetProcesoCommand.ResultadoOperacion.ErrorContent, System.Object).ToString()), "D:\NET\Definitivos2024\H_Fotos\H_FotosFileDateModificador2024\03_Vistas_Layer\03_92_MenuAyudaVerde_ParaCopiarseEnGUI2024\WindowAyudaLicencia.xaml.vb")
+                  log.WriteEntryError(internetProcesoCommand.ResultadoOperacion.ErrorContent.ToString(), "D:\NET\Definitivos2024\H_Fotos\H_FotosFileDateModificador2024\03_Vistas_Layer\03_92_MenuAyudaVerde_ParaCopiarseEnGUI2024\WindowAyudaLicencia.xaml.vb")
                End Using
                Return
             End If
