@@ -170,7 +170,7 @@ Public Class WindowAyudaContenidos
                 MyBase.WindowState = lIni.GetInt32(sNombreClaseEnCurso, CADENA_WIN_WINDOW_STATE, System.Windows.WindowState.Normal)
                 ' A stored 0 maps to Visibility.Visible, which is also the default when the key is
                 ' missing.
-                MyBase.Visibility = CType(lIni.GetInt32(sNombreClaseEnCurso, CADENA_WIN_WINDOW_VISIBILITY, 0), System.Windows.Visibility)
+                MyBase.Visibility = CType(lIni.GetInt32(sNombreClaseEnCurso, CADENA_WIN_WINDOW_VISIBILITY, System.Windows.Visibility.Visible), System.Windows.Visibility)
 
                 '---- leer el tamaño de la fuente. Por defecto 10
                 Me.sliderFontSize.Value = lIni.GetInt32(sNombreClaseEnCurso, CADENA_WIN_WINDOW_TAMAÑOFUENTE, 10)

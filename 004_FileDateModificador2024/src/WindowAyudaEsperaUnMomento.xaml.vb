@@ -154,7 +154,7 @@ Public Class WindowAyudaEsperaUnMomento
                 ' closed while minimized reopens minimized.
                 MyBase.WindowState = lIni.GetInt32(sNombreClaseEnCurso, CADENA_WIN_WINDOW_STATE, System.Windows.WindowState.Normal)
                 ' A stored 0 maps to Visibility.Visible, the default when no key exists.
-                MyBase.Visibility = CType(lIni.GetInt32(sNombreClaseEnCurso, CADENA_WIN_WINDOW_VISIBILITY, 0), System.Windows.Visibility)
+                MyBase.Visibility = CType(lIni.GetInt32(sNombreClaseEnCurso, CADENA_WIN_WINDOW_VISIBILITY, System.Windows.Visibility.Visible), System.Windows.Visibility)
 
             End Using
 

@@ -88,9 +88,9 @@ Public Class WindowAyudaLicencia
             Me.Topmost = iniFile.GetBoolean(nombreSeccion, CADENA_WIN_TOP_MOST, False)
             ' The state is stored as its integer value by GuardarDatosVentanaEnIni; the default 0
             ' is WindowState.Normal.
-            Me.WindowState = CType(iniFile.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_STATE, 0), WindowState)
+            Me.WindowState = CType(iniFile.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_STATE, WindowState.Normal), WindowState)
             '
-            Me.Visibility = CType(iniFile.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, 0), Visibility)
+            Me.Visibility = CType(iniFile.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible), Visibility)
             '
             sliderFontSize.Value = iniFile.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_TAMAÑOFUENTE, 10)
             '
