@@ -186,8 +186,8 @@ Public Class WindowHerramientasOpcionesNoHayOpciones
                 FicheroIni.WriteValue(Seccion, CADENA_WIN_WINDOW_STATE, valorInt)
 
                 '// Añado Visibilidad
-                Dim valorByte As Integer = CInt(Me.Visibility)
-                FicheroIni.WriteValue(Seccion, CADENA_WIN_WINDOW_VISIBILITY, valorByte)
+                Dim valorVisibilidad As Integer = CInt(Me.Visibility)
+                FicheroIni.WriteValue(Seccion, CADENA_WIN_WINDOW_VISIBILITY, valorVisibilidad)
 
                 '// Persistimos en el disco duro
                 FicheroIni.Flush()
