@@ -182,8 +182,8 @@ Public Class WindowHerramientasOpcionesNoHayOpciones
                 ' final Flush.
                 FicheroIni.WriteValue(Seccion, CADENA_WIN_TOP_MOST, Me.Topmost)
                 '// Almacenamos el entero correspondiente al estado de ventana
-                Dim valorInt = CInt(Me.WindowState)
-                FicheroIni.WriteValue(Seccion, CADENA_WIN_WINDOW_STATE, valorInt)
+                Dim valorEstadoVentana = CInt(Me.WindowState)
+                FicheroIni.WriteValue(Seccion, CADENA_WIN_WINDOW_STATE, valorEstadoVentana)
 
                 '// Añado Visibilidad
                 Dim valorVisibilidad As Integer = CInt(Me.Visibility)

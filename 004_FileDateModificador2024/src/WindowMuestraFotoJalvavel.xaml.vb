@@ -183,9 +183,9 @@ Public Class WindowMuestraFotoJalvavel
                 ' final Flush.
                 FicheroIni.WriteValue(Seccion, CADENA_WIN_TOP_MOST, Me.Topmost)
                 '// Almacenamos el entero correspondiente al estado de ventana
-                Dim valorInt = CInt(Me.WindowState)
-                If Me.WindowState = System.Windows.WindowState.Minimized Then valorInt = CInt(System.Windows.WindowState.Normal)
-                FicheroIni.WriteValue(Seccion, CADENA_WIN_WINDOW_STATE, valorInt)
+                Dim valorEstadoVentana = CInt(Me.WindowState)
+                If Me.WindowState = System.Windows.WindowState.Minimized Then valorEstadoVentana = CInt(System.Windows.WindowState.Normal)
+                FicheroIni.WriteValue(Seccion, CADENA_WIN_WINDOW_STATE, valorEstadoVentana)
 
                 '// Añado Visibilidad
                 Dim valorVisibilidad As Integer = CInt(Me.Visibility)
