@@ -90,7 +90,7 @@ Public Class WindowHerramientasOpcionesNoHayOpciones
                 ' closed while minimized reopens minimized.
                 Me.WindowState = FicheroIni.GetInt32(Seccion, CADENA_WIN_WINDOW_STATE, Windows.WindowState.Normal)
 
-                Me.Visibility = CInt(FicheroIni.GetInt32(Seccion, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible))
+                Me.Visibility = FicheroIni.GetInt32(Seccion, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible)
             End Using
 
         Catch ex As Exception

@@ -90,7 +90,7 @@ Public Class WindowMuestraFotoJalvavel
                 ' closed while minimized is saved as Normal, so it reopens normal.
                 Me.WindowState = FicheroIni.GetInt32(Seccion, CADENA_WIN_WINDOW_STATE, Windows.WindowState.Normal)
 
-                Me.Visibility = CInt(FicheroIni.GetInt32(Seccion, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible))
+                Me.Visibility = FicheroIni.GetInt32(Seccion, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible)
 
             End Using
 
