@@ -165,7 +165,7 @@ Friend NotInheritable Class WpfMenuAyuda
     ''' </summary>
     Private Shared Sub AuxiliarMensajeBox(ByVal paramMensaje As String)
         Dim tmpLiteCaption As String = "Problema"
-        Dim tmpLiteStringWriter As String
+        Dim tmpLiteTexto As String
         Using tmpLiteMensaje As New StringWriter()
             With tmpLiteMensaje
                 .WriteLine("Descripción  : ")
@@ -173,10 +173,10 @@ Friend NotInheritable Class WpfMenuAyuda
                 .WriteLine("/Eof")
                 .Flush()
             End With
-            tmpLiteStringWriter = tmpLiteMensaje.ToString
+            tmpLiteTexto = tmpLiteMensaje.ToString
         End Using
         ' This method is Shared, so no owner window is available to pass to the box.
-        MessageBox.Show(tmpLiteStringWriter, tmpLiteCaption, MessageBoxButton.OK, MessageBoxImage.Error, MessageBoxResult.OK, MessageBoxOptions.None)
+        MessageBox.Show(tmpLiteTexto, tmpLiteCaption, MessageBoxButton.OK, MessageBoxImage.Error, MessageBoxResult.OK, MessageBoxOptions.None)
     End Sub
 
 #End Region ' Ayuda
