@@ -88,9 +88,9 @@ Public Class WindowAyudaLicencia
             Me.Topmost = iniFile.GetBoolean(nombreSeccion, CADENA_WIN_TOP_MOST, False)
             ' The state is stored as its integer value by GuardarDatosVentanaEnIni; the default 0
             ' is WindowState.Normal.
-            Me.WindowState = CType(iniFile.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_STATE, 0), WindowState)
+            Me.WindowState = CType(iniFile.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_STATE, WindowState.Normal), WindowState)
             '
-            Me.Visibility = CType(iniFile.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, 0), Visibility)
+            Me.Visibility = CType(iniFile.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible), Visibility)
             '
             sliderFontSize.Value = iniFile.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_TAMAÑOFUENTE, 10)
             '
@@ -170,15 +170,15 @@ Public Class WindowAyudaLicencia
                End If
             End If
             iniFile.WriteValue(nombreSeccion, CADENA_WIN_TOP_MOST, Me.Topmost)
-            Dim value1 As Integer = CInt(Me.WindowState)
-            If Me.WindowState = System.Windows.WindowState.Minimized Then value1 = CInt(System.Windows.WindowState.Normal)
-            iniFile.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_STATE, CType(value1, Int32))
+            Dim intWindowState As Integer = CInt(Me.WindowState)
+            If Me.WindowState = System.Windows.WindowState.Minimized Then intWindowState = CInt(System.Windows.WindowState.Normal)
+            iniFile.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_STATE, intWindowState)
             '
-            Dim value2 As Integer = CInt(Me.Visibility)
-            iniFile.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, CType(value2, Int32))
+            Dim intWindowVisibility As Integer = CInt(Me.Visibility)
+            iniFile.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, intWindowVisibility)
             '
-            Dim value4 As Integer = CInt(Math.Round(sliderFontSize.Value, 0))
-            iniFile.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_TAMAÑOFUENTE, value4)
+            Dim intValorTamañoFuente As Integer = CInt(Math.Round(sliderFontSize.Value, 0))
+            iniFile.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_TAMAÑOFUENTE, intValorTamañoFuente)
             '
             iniFile.Flush()
          End Using
@@ -338,7 +338,7 @@ Public Class WindowAyudaLicencia
             ' settings errors, which are thrown again.
             If Not internetProcesoCommand.ResultadoOperacion.IsValid Then
                Using log As New LogAplicacion2020(Reflection.MethodBase.GetCurrentMethod.Module.Name)
-                  log.WriteEntryError((CType(internetProcesoCommand.ResultadoOperacion.ErrorContent, System.Object).ToString()), "D:\NET\Definitivos2024\H_Fotos\H_FotosFileDateModificador2024\03_Vistas_Layer\03_92_MenuAyudaVerde_ParaCopiarseEnGUI2024\WindowAyudaLicencia.xaml.vb")
+                  log.WriteEntryError(internetProcesoCommand.ResultadoOperacion.ErrorContent.ToString(), "D:\NET\Definitivos2024\H_Fotos\H_FotosFileDateModificador2024\03_Vistas_Layer\03_92_MenuAyudaVerde_ParaCopiarseEnGUI2024\WindowAyudaLicencia.xaml.vb")
                End Using
                Return
             End If

@@ -90,7 +90,7 @@ Public Class WindowHerramientasOpcionesNoHayOpciones
                 ' closed while minimized reopens minimized.
                 Me.WindowState = FicheroIni.GetInt32(Seccion, CADENA_WIN_WINDOW_STATE, Windows.WindowState.Normal)
 
-                Me.Visibility = CInt(FicheroIni.GetInt32(Seccion, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible))
+                Me.Visibility = FicheroIni.GetInt32(Seccion, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible)
             End Using
 
         Catch ex As Exception
@@ -182,12 +182,12 @@ Public Class WindowHerramientasOpcionesNoHayOpciones
                 ' final Flush.
                 FicheroIni.WriteValue(Seccion, CADENA_WIN_TOP_MOST, Me.Topmost)
                 '// Almacenamos el entero correspondiente al estado de ventana
-                Dim valorInt = CInt(Me.WindowState)
-                FicheroIni.WriteValue(Seccion, CADENA_WIN_WINDOW_STATE, valorInt)
+                Dim valorEstadoVentana = CInt(Me.WindowState)
+                FicheroIni.WriteValue(Seccion, CADENA_WIN_WINDOW_STATE, valorEstadoVentana)
 
                 '// Añado Visibilidad
-                Dim valorByte As Integer = CInt(Me.Visibility)
-                FicheroIni.WriteValue(Seccion, CADENA_WIN_WINDOW_VISIBILITY, valorByte)
+                Dim valorVisibilidad As Integer = CInt(Me.Visibility)
+                FicheroIni.WriteValue(Seccion, CADENA_WIN_WINDOW_VISIBILITY, valorVisibilidad)
 
                 '// Persistimos en el disco duro
                 FicheroIni.Flush()

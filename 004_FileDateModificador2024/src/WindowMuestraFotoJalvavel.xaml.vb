@@ -90,7 +90,7 @@ Public Class WindowMuestraFotoJalvavel
                 ' closed while minimized is saved as Normal, so it reopens normal.
                 Me.WindowState = FicheroIni.GetInt32(Seccion, CADENA_WIN_WINDOW_STATE, Windows.WindowState.Normal)
 
-                Me.Visibility = CInt(FicheroIni.GetInt32(Seccion, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible))
+                Me.Visibility = FicheroIni.GetInt32(Seccion, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible)
 
             End Using
 
@@ -183,13 +183,13 @@ Public Class WindowMuestraFotoJalvavel
                 ' final Flush.
                 FicheroIni.WriteValue(Seccion, CADENA_WIN_TOP_MOST, Me.Topmost)
                 '// Almacenamos el entero correspondiente al estado de ventana
-                Dim valorInt = CInt(Me.WindowState)
-                If Me.WindowState = System.Windows.WindowState.Minimized Then valorInt = CInt(System.Windows.WindowState.Normal)
-                FicheroIni.WriteValue(Seccion, CADENA_WIN_WINDOW_STATE, valorInt)
+                Dim valorEstadoVentana = CInt(Me.WindowState)
+                If Me.WindowState = System.Windows.WindowState.Minimized Then valorEstadoVentana = CInt(System.Windows.WindowState.Normal)
+                FicheroIni.WriteValue(Seccion, CADENA_WIN_WINDOW_STATE, valorEstadoVentana)
 
                 '// Añado Visibilidad
-                Dim valorByte As Integer = CInt(Me.Visibility)
-                FicheroIni.WriteValue(Seccion, CADENA_WIN_WINDOW_VISIBILITY, valorByte)
+                Dim valorVisibilidad As Integer = CInt(Me.Visibility)
+                FicheroIni.WriteValue(Seccion, CADENA_WIN_WINDOW_VISIBILITY, valorVisibilidad)
 
                 '// Persistimos en el disco duro
                 FicheroIni.Flush()
