@@ -52,8 +52,7 @@ Public Class InformeLogCopiaDirectorios
     ''' Shadows the base factory, so CreateNew called through this type returns this class.
     ''' </summary>
     Public Shared Shadows Function CreateNew() As InformeLogCopiaDirectorios
-        Dim miLog = New InformeLogCopiaDirectorios()
-        Return miLog
+        Return New InformeLogCopiaDirectorios()
     End Function
 
     ''' <summary>
@@ -105,8 +104,7 @@ Public Class InformeLogErroresEnCopiaDirectorios
         MyBase.New
     End Sub
     Public Shared Shadows Function CreateNew() As InformeLogErroresEnCopiaDirectorios
-        Dim miLog = New InformeLogErroresEnCopiaDirectorios()
-        Return miLog
+        Return New InformeLogErroresEnCopiaDirectorios()
     End Function
 
     ''' <summary>
