@@ -524,13 +524,11 @@ Public Class TrabajoComprobacionCopiasDirectoriosTaskGALVAREL
                         esEncontradoItemYBorrado = False
                         esEncontradaYBorrada = False
 
-                        For Each itemFichero In miBuscadorFicherosOrigen.ColeccionFicherosObservableFI
+                        For Each itemFicheroOrigen In miBuscadorFicherosOrigen.ColeccionFicherosObservableFI
 
-                            Dim itemFicheroOrigen = itemFichero
                             esEncontradoItemYBorrado = True
 
-                            For Each itemCopiaFichero In miBuscadorFicherosDestino.ColeccionFicherosObservableFI
-                                Dim itemFicheroCopia = itemCopiaFichero
+                            For Each itemFicheroCopia In miBuscadorFicherosDestino.ColeccionFicherosObservableFI
                                 esEncontradoItemYBorrado = False
 
                                 ' Files are paired on their path relative to each start folder,
