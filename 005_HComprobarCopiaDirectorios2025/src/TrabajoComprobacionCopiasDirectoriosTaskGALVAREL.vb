@@ -356,10 +356,6 @@ Public Class TrabajoComprobacionCopiasDirectoriosTaskGALVAREL
                 ' keeps growing, so the maximum can drop to or below it.
                 Do
                     ' --------------------------------------------------------------------------
-                    ' version 2025 
-                    ' (11:56 10/04/2025)
-                    ' PROBLEMA: Bug  copia de directorio 
-                    ' 
                     ' --> 1.- Actualizamos el máximo del progreso 
                     valor100Por100 = miBuscadorDirectoriosOrigen.ColeccionDirectoriosObservableDI.Count * miBuscadorDirectoriosDestino.ColeccionDirectoriosObservableDI.Count
                     'Variables control flujo 
