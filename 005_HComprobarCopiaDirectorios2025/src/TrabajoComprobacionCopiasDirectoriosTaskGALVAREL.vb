@@ -356,10 +356,6 @@ Public Class TrabajoComprobacionCopiasDirectoriosTaskGALVAREL
                 ' keeps growing, so the maximum can drop to or below it.
                 Do
                     ' --------------------------------------------------------------------------
-                    ' version 2025 
-                    ' (11:56 10/04/2025)
-                    ' PROBLEMA: Bug  copia de directorio 
-                    ' 
                     ' --> 1.- Actualizamos el máximo del progreso 
                     valor100Por100 = miBuscadorDirectoriosOrigen.ColeccionDirectoriosObservableDI.Count * miBuscadorDirectoriosDestino.ColeccionDirectoriosObservableDI.Count
                     'Variables control flujo 
@@ -524,13 +520,11 @@ Public Class TrabajoComprobacionCopiasDirectoriosTaskGALVAREL
                         esEncontradoItemYBorrado = False
                         esEncontradaYBorrada = False
 
-                        For Each itemFichero In miBuscadorFicherosOrigen.ColeccionFicherosObservableFI
+                        For Each itemFicheroOrigen In miBuscadorFicherosOrigen.ColeccionFicherosObservableFI
 
-                            Dim itemFicheroOrigen = itemFichero
                             esEncontradoItemYBorrado = True
 
-                            For Each itemCopiaFichero In miBuscadorFicherosDestino.ColeccionFicherosObservableFI
-                                Dim itemFicheroCopia = itemCopiaFichero
+                            For Each itemFicheroCopia In miBuscadorFicherosDestino.ColeccionFicherosObservableFI
                                 esEncontradoItemYBorrado = False
 
                                 ' Files are paired on their path relative to each start folder,
