@@ -226,13 +226,13 @@ Public Class IniFile
                 sw.WriteLine("El nombre de la clase: [{0}]", MethodBase.GetCurrentMethod().DeclaringType.Name)
                 sw.WriteLine("Proceso INI, aquí se genera el nombre de fichero INI y ha dado un error")
                 sw.WriteLine("Parámetros.")
-                Dim user2 As String = "Problema - [Tiene un valor NULL]"
-                If Not String.IsNullOrWhiteSpace(nombreClase) Then user2 = nombreClase
-                sw.WriteLine("Parámetro nombre  [{0}]", user2)
+                Dim valorNombreClase As String = "Problema - [Tiene un valor NULL]"
+                If Not String.IsNullOrWhiteSpace(nombreClase) Then valorNombreClase = nombreClase
+                sw.WriteLine("Parámetro nombre  [{0}]", valorNombreClase)
 
-                Dim user3 As String = "Problema - [Tiene un valor NULL]"
-                If Not String.IsNullOrWhiteSpace(extension) Then user3 = extension
-                sw.WriteLine("Parámetro Extension [{0}]", user3)
+                Dim valorExtension As String = "Problema - [Tiene un valor NULL]"
+                If Not String.IsNullOrWhiteSpace(extension) Then valorExtension = extension
+                sw.WriteLine("Parámetro Extension [{0}]", valorExtension)
 
                 sw.WriteLine("Valores de trabajo.")
                 If localEnsambladoEnEjecucion Is Nothing Then sw.WriteLine("localEnsambladoEnEjecucion [Tiene un valor NULL]")
