@@ -166,9 +166,7 @@ Namespace Converter
 
                 ' CDec turns a null value into 0, which shows as "00". A value CDec cannot convert
                 ' ends in the catch, and WPF treats UnsetValue as no value produced.
-                Dim resultado As Object = ConvertirNumeroDecimalToCadenaHexadecimal(CDec(value))
-
-                Return resultado
+                Return ConvertirNumeroDecimalToCadenaHexadecimal(CDec(value))
 
             Catch ex As Exception
 
@@ -193,8 +191,7 @@ Namespace Converter
             Try
                 ' CStr on a null value gives Nothing, which converts to 0. An invalid string ends
                 ' in the catch, and UnsetValue leaves the source unchanged.
-                Dim resultado As Object = ConvertirCadenaHexadecimalToNumeroDecimal(CStr(value))
-                Return resultado
+                Return ConvertirCadenaHexadecimalToNumeroDecimal(CStr(value))
             Catch ex As Exception
 
                 Return DependencyProperty.UnsetValue

@@ -125,9 +125,7 @@ Namespace Converter
                 ' Recibe un String con el Valor del control que me interesa obtener
                 ' Leer el valor del Objeto asociado a el
                 ' Modificar el Objeto
-                Dim resultado As Object = Convert(CStr(value))
-
-                Return resultado
+                Return Convert(CStr(value))
 
             Catch ex As Exception
 
@@ -153,9 +151,7 @@ Namespace Converter
                 ' Recibe un Objeto Property  asociado con el valor numerico
                 ' Obtener el Texto
                 ' Modificar el objeto (Control)
-                Dim resultado As Object = ConvertBack(CInt(value))
-
-                Return resultado
+                Return ConvertBack(CInt(value))
 
             Catch ex As Exception
 

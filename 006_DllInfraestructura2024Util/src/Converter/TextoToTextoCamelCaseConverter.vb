@@ -309,8 +309,7 @@ Namespace Converter
             End If
 
             Try
-                Dim resultado = Convert(System.Convert.ToString(value))
-                Return resultado
+                Return Convert(System.Convert.ToString(value))
 
             Catch ex As Exception
 
@@ -337,8 +336,7 @@ Namespace Converter
             End If
 
             Try
-                Dim resultado = ConvertBack(System.Convert.ToString(value))
-                Return resultado
+                Return ConvertBack(System.Convert.ToString(value))
 
             Catch ex As Exception
 

@@ -21,9 +21,7 @@ Namespace Fechas
             ' Fields are used as they are, with no conversion for Kind. The year is padded to four
             ' digits and the rest to two, and seconds are truncated. Example: year 987 and hour 7
             ' give "0987" and "07". No fraction or offset is written.
-            Dim salidaIso8601 As String = String.Format("{0,4:0000}-{1,2:00}-{2,2:00}" & "T" & "{3,2:00}:{4,2:00}:{5,2:00}", paramUnaFecha.Year, paramUnaFecha.Month, paramUnaFecha.Day, paramUnaFecha.Hour, paramUnaFecha.Minute, paramUnaFecha.Second)
-
-            Return salidaIso8601
+            Return String.Format("{0,4:0000}-{1,2:00}-{2,2:00}" & "T" & "{3,2:00}:{4,2:00}:{5,2:00}", paramUnaFecha.Year, paramUnaFecha.Month, paramUnaFecha.Day, paramUnaFecha.Hour, paramUnaFecha.Minute, paramUnaFecha.Second)
 
         End Function
 
@@ -40,9 +38,7 @@ Namespace Fechas
 
             ' Precondition: the value must already be UTC. Nothing is converted; "Z" is only
             ' appended to the local-format text.
-            Dim salidaIso8601 As String = String.Format("{0}Z", FechaCompletaLocalFormatoExtendido(paramUnaFecha))
-
-            Return salidaIso8601
+            Return String.Format("{0}Z", FechaCompletaLocalFormatoExtendido(paramUnaFecha))
 
         End Function
 
@@ -76,9 +72,7 @@ Namespace Fechas
 
         Public Function FechaCompletaUtcFormatoBasico(paramUnaFecha As DateTime) As String
 
-            Dim salidaIso8601 As String = String.Format("{0}Z", FechaCompletaLocalFormatoBasico(paramUnaFecha))
-
-            Return salidaIso8601
+            Return String.Format("{0}Z", FechaCompletaLocalFormatoBasico(paramUnaFecha))
 
         End Function ' FechaCompletaUtcFormatoBasico
 

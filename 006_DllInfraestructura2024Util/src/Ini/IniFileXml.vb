@@ -573,9 +573,7 @@ Namespace Ini
 
             ' The DTD declares IdSeccion as an ID attribute, and ID values must be XML names,
             ' which EncodeName produces. Section "Se gundo" is stored as "Se_x0020_gundo".
-            Dim localResultado As String = System.Xml.XmlConvert.EncodeName(UnTexto)
-
-            Return localResultado
+            Return System.Xml.XmlConvert.EncodeName(UnTexto)
 
         End Function
 

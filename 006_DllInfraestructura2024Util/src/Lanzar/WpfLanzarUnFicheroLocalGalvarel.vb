@@ -51,9 +51,7 @@ Namespace Lanzar
 
         Public Shared Function CreateNew() As WpfLanzarUnFicheroLocalGalvarel
 
-            Dim resultado As WpfLanzarUnFicheroLocalGalvarel = New WpfLanzarUnFicheroLocalGalvarel()
-
-            Return resultado
+            Return New WpfLanzarUnFicheroLocalGalvarel()
         End Function
 
         ''' <summary>

@@ -213,8 +213,7 @@ Namespace Net
             Try
                 miString = Convert.ToString(value)
 
-                Dim oResultado = RealizarLaComprobación(miString)
-                Return oResultado
+                Return RealizarLaComprobación(miString)
 
                 'los bloqueos Try-Catch los realizamos aquí,
                 'pero no en el lugar de origen que nos llamó

@@ -50,9 +50,7 @@ Namespace NomFic
         End Sub
 
         Public Shared Function CreateNew() As FileRename2024Galvarel
-            Dim resultado As FileRename2024Galvarel = New FileRename2024Galvarel
-
-            Return resultado
+            Return New FileRename2024Galvarel
         End Function
 
         ''' <summary>

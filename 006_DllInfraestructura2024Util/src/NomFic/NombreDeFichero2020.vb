@@ -242,9 +242,7 @@ Namespace NomFic
                 ' name is required: with none, FileInfo receives an empty path and throws.
                 Dim ficheroBack As String = ChangeExtension(NombreCompletoFicheroString, "bak")
 
-                Dim campo As FileInfo = New FileInfo(ficheroBack)
-
-                Return campo
+                Return New FileInfo(ficheroBack)
 
             End Get
         End Property
@@ -768,9 +766,7 @@ Namespace NomFic
                 ' Path.ChangeExtension adds the dot when missing, so "bak" and ".bak" give the
                 ' same result. Nothing as the new extension removes the extension, and a Nothing
                 ' path returns Nothing.
-                Dim newStr As String = Path.ChangeExtension(paramRutaCompletaFichero, paramNuevaExtension)
-
-                Return newStr
+                Return Path.ChangeExtension(paramRutaCompletaFichero, paramNuevaExtension)
 
             Catch ex As Exception
 
@@ -829,9 +825,7 @@ Namespace NomFic
         Public Shared Function Empty() As NombreDeFichero2020
             ' Each call returns a new instance, so a caller can change it without affecting
             ' others.
-            Dim campo As NombreDeFichero2020 = NombreDeFichero2020.CreateNew
-
-            Return campo
+            Return NombreDeFichero2020.CreateNew
 
         End Function
 
@@ -1136,8 +1130,7 @@ Namespace NomFic
             ' Nothing gives an empty object and never reaches the copy constructor, which reads
             ' the source's NombreFicheroFileInfo directly.
             If paramNombreDeFichero2020 Is Nothing Then
-                Dim campoVacio As NombreDeFichero2020 = CreateNew()
-                Return campoVacio
+                Return CreateNew()
 
             Else
                 ' The copy constructor assigns through NombreFicheroFileInfo, so the new object
@@ -1160,9 +1153,7 @@ Namespace NomFic
             ' Cloning goes through the full name string, so the path is validated again. An empty
             ' source gives an empty clone because New(String) skips blank names. Event subscribers
             ' are not carried over to the clone.
-            Dim copia As NombreDeFichero2020 = New NombreDeFichero2020(Me.FullName) ' Instanciar un nuevo objeto usando el nombre de fichero
-
-            Return copia
+            Return New NombreDeFichero2020(Me.FullName) ' Instanciar un nuevo objeto usando el nombre de fichero
 
         End Function
 

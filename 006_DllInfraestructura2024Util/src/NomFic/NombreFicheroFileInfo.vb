@@ -111,9 +111,7 @@ Namespace NomFic
         End Sub
 
         Public Shared Function CreateNew() As NombreFicheroFileInfo
-            Dim resultado As NombreFicheroFileInfo = New NombreFicheroFileInfo()
-
-            Return resultado
+            Return New NombreFicheroFileInfo()
         End Function
 
         Public Shared Function Create(paramNombreFicheroFileInfo As System.IO.FileInfo) As NombreFicheroFileInfo

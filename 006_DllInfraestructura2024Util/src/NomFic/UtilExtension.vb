@@ -78,8 +78,7 @@ Public NotInheritable Class UtilExtension
         ' Path.ChangeExtension accepts the extension with or without its dot: "C:\a\b.txt" with
         ' "csv" gives "C:\a\b.csv". A Nothing extension removes the extension, and a Nothing file
         ' object throws NullReferenceException on FullName.
-        Dim vFicheroConExtensionCambiada As String = Path.ChangeExtension(paramNombreCompletoFichero.FullName, paramNuevaExtension)
-        Return vFicheroConExtensionCambiada
+        Return Path.ChangeExtension(paramNombreCompletoFichero.FullName, paramNuevaExtension)
     End Function
 
     ''' <summary>
@@ -91,8 +90,7 @@ Public NotInheritable Class UtilExtension
     ''' <remarks></remarks>
     Public Shared Function CambiarLaExtension(ByVal paramNombreCompletoFichero As String, ByVal paramNuevaExtension As String) As String
         ' Same rules as above. A Nothing path returns Nothing.
-        Dim vFicheroConExtensionCambiada As String = Path.ChangeExtension(paramNombreCompletoFichero, paramNuevaExtension)
-        Return vFicheroConExtensionCambiada
+        Return Path.ChangeExtension(paramNombreCompletoFichero, paramNuevaExtension)
     End Function
 End Class
 End Namespace

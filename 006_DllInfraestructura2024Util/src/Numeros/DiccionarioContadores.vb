@@ -259,8 +259,7 @@ Namespace Numeros
         ''' <returns>Retorna el valor del contador en el diccionario</returns>
         <Obsolete("Usar en su lugar [AddOrUpdate]")>
         Public Function SetValor(ByVal paramClave As String, ByVal paramNuevoValor As Integer) As Integer Implements IDiccionarioContadores.SetValor
-            Dim interno As Integer = Me.CampoConcurrentDictionary.AddOrUpdate(paramClave, paramNuevoValor, Function(key, oldValue) paramNuevoValor)
-            Return interno
+            Return Me.CampoConcurrentDictionary.AddOrUpdate(paramClave, paramNuevoValor, Function(key, oldValue) paramNuevoValor)
         End Function
 
         ''' <summary>

@@ -254,8 +254,7 @@ Public Class PorcentajeRealizado2021
     Public Function TiempoInvertidoToTimeSpan() As TimeSpan Implements IPorcentajeRealizadoTiemposTimeSpan.TiempoInvertidoToTimeSpan
         ' Without a stopwatch this call starts one, so the first call returns close to zero.
         If Me.objStopWatch Is Nothing Then StopWatchStart()
-        Dim tiempoDuracionTotal As TimeSpan = Me.objStopWatch.Elapsed
-        Return tiempoDuracionTotal
+        Return Me.objStopWatch.Elapsed
     End Function
     ''' <summary>
     ''' Calculo retornamos el tiempo que ha llevado el realizar unas determinadas tareas

@@ -136,8 +136,7 @@ Namespace IO.Json
         ''' </summary>
         ''' <returns></returns>
         Public Shared Function CreateNew() As SerializaJson2024GALVAREL
-            Dim Retorno As SerializaJson2024GALVAREL = New SerializaJson2024GALVAREL
-            Return Retorno
+            Return New SerializaJson2024GALVAREL
         End Function
 
         ''' <summary>

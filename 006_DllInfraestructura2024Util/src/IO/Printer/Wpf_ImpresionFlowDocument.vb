@@ -31,9 +31,8 @@ Namespace IO.Printer
     ''' Generar un nuevo objeto sin texto
     ''' </summary>
     Public Shared Function CreateNew() As Wpf_ImpresionFlowDocument
-      Dim objImprimir = New Wpf_ImpresionFlowDocument()
       'Devolución
-      Return objImprimir
+      Return New Wpf_ImpresionFlowDocument()
     End Function
 
 

@@ -113,8 +113,7 @@ Namespace IO.Soap
         ''' </summary>
         ''' <returns></returns>
         Public Shared Function CreateNew() As SerializaSoap2024GALVAREL
-            Dim Retorno As SerializaSoap2024GALVAREL = New SerializaSoap2024GALVAREL
-            Return Retorno
+            Return New SerializaSoap2024GALVAREL
         End Function
 
         ''' <summary>

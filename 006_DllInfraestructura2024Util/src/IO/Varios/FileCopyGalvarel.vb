@@ -32,8 +32,7 @@ Namespace IO.Varios
         Public Shared Function CreateNew() As FileCopy2024Galvarel
             ' The object comes back without files. Both file properties must be assigned before
             ' ExecuteTrabajo can pass CanExecute.
-            Dim obj As FileCopy2024Galvarel = New FileCopy2024Galvarel()
-            Return obj
+            Return New FileCopy2024Galvarel()
         End Function
 
         ''' <summary>

@@ -55,16 +55,14 @@ Namespace IO.Varios
         ''' Constructor. Crea un objeto válido con el la propiedades
         ''' </summary>
         Public Shared Function CreateNew() As FileDeleteGalvarel
-            Dim obj As FileDeleteGalvarel = New FileDeleteGalvarel()
-            Return obj
+            Return New FileDeleteGalvarel()
         End Function
 
         ''' <summary>
         ''' Constructor. Crea un objeto válido con el la propiedades
         ''' </summary>
         Public Shared Function Create(paramNombreFicheroOriginal As NombreDeFichero2020) As FileDeleteGalvarel
-            Dim obj As FileDeleteGalvarel = New FileDeleteGalvarel(paramNombreFicheroOriginal)
-            Return obj
+            Return New FileDeleteGalvarel(paramNombreFicheroOriginal)
         End Function
 
         ''' <summary>

@@ -37,14 +37,10 @@ Namespace IO.Varios
         End Sub
 
         Public Shared Function CreateNew() As FileRenameGalvarel2021
-            Dim resultado As FileRenameGalvarel2021 = New FileRenameGalvarel2021()
-
-            Return resultado
+            Return New FileRenameGalvarel2021()
         End Function
         Public Shared Function Create(paramNombreFicheroOriginal As NombreDeFichero2020, paramNuevoNombreDeFichero As NombreDeFichero2020) As FileRenameGalvarel2021
-            Dim resultado As FileRenameGalvarel2021 = New FileRenameGalvarel2021(paramNombreFicheroOriginal, paramNuevoNombreDeFichero)
-
-            Return resultado
+            Return New FileRenameGalvarel2021(paramNombreFicheroOriginal, paramNuevoNombreDeFichero)
         End Function
 
 #End Region
