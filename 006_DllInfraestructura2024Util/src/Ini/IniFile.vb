@@ -441,11 +441,9 @@ Public Class IniFile
         If Not String.IsNullOrEmpty(localvalorRetorno) AndAlso Not localvalorRetorno = valorPorDefecto AndAlso Not localvalorRetorno = CADENA_VACIA Then
 
             'Se ha encontrado un valor
-            Dim ValorEncontrado As String = localvalorRetorno
-
 
             ' A value without any '#' holds no escapes and is returned as stored.
-            localvalorRetorno = DecodificarValor(ValorEncontrado)
+            localvalorRetorno = DecodificarValor(localvalorRetorno)
 
         End If
         Return localvalorRetorno

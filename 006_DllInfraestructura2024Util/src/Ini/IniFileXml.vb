@@ -1189,8 +1189,7 @@ Namespace Ini
                 End If
 
                 ' Cogemos el siguiente y vamos a mirar.
-                Dim temp As XmlNode = localNodoMirado
-                localNodoMirado = CType(temp.NextSibling, XmlNode)
+                localNodoMirado = localNodoMirado.NextSibling
 
             End While
 
