@@ -113,14 +113,14 @@ Public Class FileCopyGalvarel2021
 
     Public Sub New(paramNombreFicheroOriginalString As String, paramNombreFicheroDestinoString As String,
                    paramAccionesSiExisteFicheroDestinoEnum As AccionesSiExisteFicheroDestinoE)
-        MyBase.New(CType(New NombreDeFichero2020(paramNombreFicheroDestinoString), NombreDeFichero2020))
+        MyBase.New(New NombreDeFichero2020(paramNombreFicheroDestinoString))
         Me.NombreFicheroOriginal = New NombreDeFichero2020(paramNombreFicheroOriginalString)
         Me.AccionesSiExisteFicheroDestino = paramAccionesSiExisteFicheroDestinoEnum
     End Sub
 
     Public Sub New(paramNombreFicheroOriginalFileInfo As System.IO.FileInfo, paramNombreFicheroDestinoFileInfo As System.IO.FileInfo,
                    paramAccionesSiExisteFicheroDestinoEnum As AccionesSiExisteFicheroDestinoE)
-        MyBase.New(CType(New NombreDeFichero2020(paramNombreFicheroDestinoFileInfo), NombreDeFichero2020))
+        MyBase.New(New NombreDeFichero2020(paramNombreFicheroDestinoFileInfo))
         Me.NombreFicheroOriginal = New NombreDeFichero2020(paramNombreFicheroOriginalFileInfo)
         Me.AccionesSiExisteFicheroDestino = paramAccionesSiExisteFicheroDestinoEnum
     End Sub
