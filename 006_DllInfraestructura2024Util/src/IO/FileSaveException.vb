@@ -58,7 +58,7 @@ Namespace IO
                     ' and shows the first 120, while a 40-character text shows all 40. Substring
                     ' never goes past Length.
                     Dim caracteresDelResumen As Integer = 120
-                    If paramTextoQueSeGrabaEnDisco.Length < 120 Then
+                    If paramTextoQueSeGrabaEnDisco.Length < caracteresDelResumen Then
                         caracteresDelResumen = paramTextoQueSeGrabaEnDisco.Length
                     End If
                     StringBuilderTempoInt.WriteLine("Recorte del texto que se graba en disco:")
