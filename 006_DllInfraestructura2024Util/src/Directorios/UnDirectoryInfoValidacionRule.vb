@@ -153,7 +153,7 @@ Public Class UnDirectoryInfoValidacionRule
         End If
         '---------------------------------------------------------------------------------------------
 
-        Dim z1 As Threading.Tasks.Task = New Threading.Tasks.Task(Sub()
+        Dim tareaValidacion As Threading.Tasks.Task = New Threading.Tasks.Task(Sub()
 
                                       Dim nombreUnidadDisco As String = String.Empty
 
@@ -746,9 +746,9 @@ Public Class UnDirectoryInfoValidacionRule
 
                                   End Sub)
 
-        z1.Start()
+        tareaValidacion.Start()
 
-        z1.Wait()
+        tareaValidacion.Wait()
 
         Return Me.ResultadoValidacion
 
