@@ -40,15 +40,15 @@ Namespace Converter
 
             ' Char.ConvertFromUtf32 returns a string, and each Char keeps its single character:
             ' CR, LF and U+0000.
-            Dim sTumba As Char = Char.ConvertFromUtf32(13)
-            Dim sCruz As Char = Char.ConvertFromUtf32(10)
+            Dim sRetornoCarro As Char = Char.ConvertFromUtf32(13)
+            Dim sSaltoLinea As Char = Char.ConvertFromUtf32(10)
             Dim sVacio As Char = Char.ConvertFromUtf32(0)
 
             Dim sResultado As String = paramTextoNormal
             ' Each CR and each LF becomes a U+0000 character rather than being removed, so the
             ' length is kept. ConvertBack has no rule that turns them back into line breaks.
-            sResultado = sResultado.Replace(sTumba, sVacio)
-            sResultado = sResultado.Replace(sCruz, sVacio)
+            sResultado = sResultado.Replace(sRetornoCarro, sVacio)
+            sResultado = sResultado.Replace(sSaltoLinea, sVacio)
 
             'Añadimos un '#' al # 
             'no se añade #35# ya no no hay #00# 19/04/2022
