@@ -161,8 +161,7 @@ Public Class CopiarDirectorioGALVAREL
     ''' </summary>
     Public Shared Function CreateNew() As CopiarDirectorioGALVAREL
 
-        Dim resultado As New CopiarDirectorioGALVAREL()
-        Return resultado
+        Return New CopiarDirectorioGALVAREL()
 
     End Function
     ''' <summary>

@@ -587,9 +587,7 @@ Namespace NomFic
 
             ' The parameterless constructor is Protected, so CreateNew and Empty are the public
             ' ways to get an empty object.
-            Dim campo As New NombreDeFichero2020
-
-            Return campo
+            Return New NombreDeFichero2020
 
         End Function
 
@@ -1135,8 +1133,7 @@ Namespace NomFic
             Else
                 ' The copy constructor assigns through NombreFicheroFileInfo, so the new object
                 ' gets its own FileInfo instance.
-                Dim campo As New NombreDeFichero2020(paramNombreDeFichero2020)
-                Return campo
+                Return New NombreDeFichero2020(paramNombreDeFichero2020)
 
             End If
 

@@ -188,8 +188,7 @@ Namespace NomFic
             End Sub
 
             Public Shared Function Create(paramExtension As String) As DatosDelFiltro
-                Dim nuevaIntancia As New DatosDelFiltro(paramExtension)
-                Return nuevaIntancia
+                Return New DatosDelFiltro(paramExtension)
             End Function
 
             ''' <summary>
@@ -197,8 +196,7 @@ Namespace NomFic
             ''' Nothing.
             ''' </summary>
             Public Shared Function CreateNew() As DatosDelFiltro
-                Dim nuevaIntancia As New DatosDelFiltro(String.Empty)
-                Return nuevaIntancia
+                Return New DatosDelFiltro(String.Empty)
             End Function
 
             ''' <summary>

@@ -46,9 +46,8 @@ Namespace NomFic
         End Sub
 
         Public Shared Function CreateNew() As NombreFicheroGeneradorGalvarel2021
-            Dim nuevaInstancia As New NombreFicheroGeneradorGalvarel2021
             ' NO hay nada que hacer
-            Return nuevaInstancia
+            Return New NombreFicheroGeneradorGalvarel2021
         End Function
 
         ''' <summary>

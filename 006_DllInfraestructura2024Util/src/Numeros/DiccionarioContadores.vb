@@ -56,8 +56,7 @@ Namespace Numeros
         Public Shared Function CreateNew() As DiccionarioContadores
             ' This is the only public way to get an empty instance, because the parameterless
             ' constructor is Protected.
-            Dim interno As New DiccionarioContadores()
-            Return interno
+            Return New DiccionarioContadores()
         End Function
 
         ''' <summary>

@@ -123,9 +123,7 @@ Namespace Global.Dll_Infraestructura2024.LayerAccesoDatos
 
             ' New is Protected, so from outside the class and its derived classes this factory is
             ' the only way to build one.
-            Dim yo As New ReproducirUnSonidoGALVAREL
-
-            Return yo
+            Return New ReproducirUnSonidoGALVAREL
 
         End Function
 

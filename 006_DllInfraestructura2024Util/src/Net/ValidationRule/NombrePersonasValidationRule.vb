@@ -191,8 +191,7 @@ Namespace Net.ValidationRule
                     mystringWriter.WriteLine("En teoría... el objeto [value] debe contener (en realidad) un objeto [String]")
                     mystringWriter.WriteLine("Problema: {0}", ex.Message)
                     mystringWriter.Flush()
-                    Dim respuesta As New ValidationResult(False, mystringWriter.ToString)
-                    Return respuesta
+                    Return New ValidationResult(False, mystringWriter.ToString)
                 End Using
 
             End Try

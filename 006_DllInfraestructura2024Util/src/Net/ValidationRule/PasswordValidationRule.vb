@@ -387,8 +387,7 @@ Namespace Net.ValidationRule
                     miPresentacionProblemas.Flush()
 
                     ' ErrorContent is the whole multi-line text, header included.
-                    Dim oValidationResult As New ValidationResult(False, miPresentacionProblemas.ToString)
-                    Return oValidationResult
+                    Return New ValidationResult(False, miPresentacionProblemas.ToString)
                 End Using
 
             Else
