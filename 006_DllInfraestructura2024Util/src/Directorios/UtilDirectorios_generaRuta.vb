@@ -477,12 +477,8 @@ Namespace Directorios
                 Throw New ArgumentNullException("paramUnaRuta", "(1)No se permiten  nombres de directorios vacíos o nulos")
             End If
 
-            Dim itemRutaModificadoString As String
-
             ' Only '/' is changed to '\'. Spacing, case and doubled separators are kept as given.
-            itemRutaModificadoString = paramUnaRuta.Replace(System.IO.Path.AltDirectorySeparatorChar, System.IO.Path.DirectorySeparatorChar)
-
-            Return itemRutaModificadoString
+            Return paramUnaRuta.Replace(System.IO.Path.AltDirectorySeparatorChar, System.IO.Path.DirectorySeparatorChar)
         End Function
 
 

@@ -162,12 +162,9 @@ Namespace Extension
                 Return String.Empty
             End If
 
-            Dim extensionConPuntoString As String
-
             ' Path.GetExtension includes the dot and takes only the last one: "a.tar.gz" gives
             ' ".gz". A name without a dot gives Empty.
-            extensionConPuntoString = System.IO.Path.GetExtension(paramNombreCompletoFichero)
-            Return extensionConPuntoString
+            Return System.IO.Path.GetExtension(paramNombreCompletoFichero)
         End Function
 
         'ExtensionSinPunto
@@ -182,12 +179,8 @@ Namespace Extension
 
             extensionConPuntoString = UtilExtension.ExtensionConPunto(paramNombreCompletoFichero)
 
-            Dim extensionSinPuntoString As String
-
             ' ".gz" becomes "gz". An Empty extension stays Empty.
-            extensionSinPuntoString = UtilExtension.ExtensionQuitarElPuntoInicial(extensionConPuntoString)
-
-            Return extensionSinPuntoString
+            Return UtilExtension.ExtensionQuitarElPuntoInicial(extensionConPuntoString)
         End Function
 
     End Class

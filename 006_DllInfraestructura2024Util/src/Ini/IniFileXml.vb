@@ -1441,13 +1441,9 @@ Namespace Ini
 
         Private Shared Function CrearDeclaracionDocumento(NodoDocumento As XmlDocument) As XmlDeclaration
 
-            Dim localResultado As XmlDeclaration
-
             ' The encoding named in the declaration comes from Encoding.Unicode, the same encoding
             ' SaveXmlIni writes with. Change the two together.
-            localResultado = NodoDocumento.CreateXmlDeclaration("1.0", Encoding.Unicode.EncodingName, "yes")
-
-            Return localResultado
+            Return NodoDocumento.CreateXmlDeclaration("1.0", Encoding.Unicode.EncodingName, "yes")
 
         End Function
 
@@ -1496,12 +1492,8 @@ Namespace Ini
 
             End Using
 
-            Dim localMCA As System.Xml.XmlComment
-
             '' Creamos el nodo para el comentario del documento
-            localMCA = NodoDocumento.CreateComment(local_ComentarioString.ToString)
-
-            Return localMCA
+            Return NodoDocumento.CreateComment(local_ComentarioString.ToString)
 
         End Function
 
@@ -1549,12 +1541,8 @@ Namespace Ini
 
             End Using
 
-            Dim localMCA As System.Xml.XmlDocumentType
-
             '' Creamos el nodo para la DTD
-            localMCA = NodoDocumento.CreateDocumentType(TEXTO_NODO_RAIZ, Nothing, Nothing, localDTD)
-
-            Return localMCA
+            Return NodoDocumento.CreateDocumentType(TEXTO_NODO_RAIZ, Nothing, Nothing, localDTD)
 
         End Function
 

@@ -258,11 +258,7 @@ Namespace NomFic
         ''' Same as the base helper, with the action fixed to "Rename Fichero".
         ''' </summary>
         Public Shared Function ComponerMensajeParaErrorContent(paramIsValid As Boolean, Optional paramNombreOriginalFicheroDirectorio As String = Nothing, Optional paramNombreDelError As String = Nothing, Optional paramTextoConLaDescripcionDelProblema As String = Nothing) As String
-            Dim auxMensaje As String
-
-            auxMensaje = ImplementacionValidationResult.ComponerMensajeParaErrorContent(paramIsValid, "Rename Fichero", paramNombreOriginalFicheroDirectorio, paramNombreDelError, paramTextoConLaDescripcionDelProblema)
-
-            Return auxMensaje
+            Return ImplementacionValidationResult.ComponerMensajeParaErrorContent(paramIsValid, "Rename Fichero", paramNombreOriginalFicheroDirectorio, paramNombreDelError, paramTextoConLaDescripcionDelProblema)
         End Function
 #End Region
 

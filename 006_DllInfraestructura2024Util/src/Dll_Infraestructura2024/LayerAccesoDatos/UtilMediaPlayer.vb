@@ -37,10 +37,7 @@ Public Class UtilMediaPlayer
 	''' </summary>
 	Public Shared Function CreateNew() As UtilMediaPlayer
 
-		Dim laInstancia As UtilMediaPlayer
-		laInstancia = New UtilMediaPlayer()
-
-		Return laInstancia
+		Return New UtilMediaPlayer()
 
 	End Function
 

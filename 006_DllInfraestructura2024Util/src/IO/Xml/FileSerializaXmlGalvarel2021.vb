@@ -58,9 +58,7 @@ Namespace IO.Xml
         Public Shared Function CreateNew() As FileSerializaXmlGalvarel2021
             ' Uses the protected constructor, which passes no file to the base. The file and
             ' ObjetoQueSeSerializa must be set before CanExecute can return True.
-            Dim retorno As FileSerializaXmlGalvarel2021
-            retorno = New FileSerializaXmlGalvarel2021
-            Return retorno
+            Return New FileSerializaXmlGalvarel2021
         End Function
 
         Public Sub New(ByVal paramNombreFicheroFileInfo As FileInfo)
