@@ -186,10 +186,10 @@ Public Class ImplementacionINotifyPropertyChanged
     If properties IsNot Nothing Then
       If properties(nombreDeLaPropiedadChanged) Is Nothing Then
         Dim nombreDeLaClase As String = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
-        Dim nombreDeLaclassModelPassword As String = TypeDescriptor.GetClassName(Me)
+        Dim nombreDeLaClaseDeLaInstancia As String = TypeDescriptor.GetClassName(Me)
         Dim listapropiedades As New List(Of String)
-        For Each IdPassword As String In properties
-          listapropiedades.Add(IdPassword)
+        For Each nombrePropiedad As String In properties
+          listapropiedades.Add(nombrePropiedad)
         Next
       End If
     End If
