@@ -276,11 +276,11 @@ Public Class FileCopyGalvarel2021
                 Me.ResultadoValidacion = ResultadoERROR(ex)
             Catch ex As System.IO.IOException
                 '''' ESTE ERROR (precisamente este) hay que intentarlo más de una vez
-                Dim strMWNoError As String = ComponerMensajeParaErrorContent(False, Me.NombreFicheroDestino.Name, "IOException",
+                Dim strMWError As String = ComponerMensajeParaErrorContent(False, Me.NombreFicheroDestino.Name, "IOException",
                                                                     "este error se debe a bloqueos por ficheros ocupados. Volver a intentarlo")
                 ' While retrying, the stored result is invalid; the next attempt's outcome
                 ' replaces it.
-                Me.ResultadoValidacion = New System.Windows.Controls.ValidationResult(False, strMWNoError)
+                Me.ResultadoValidacion = New System.Windows.Controls.ValidationResult(False, strMWError)
                 resultadoOk = False
             Catch ex As NotSupportedException
                 Me.ResultadoValidacion = ResultadoERROR(ex)
