@@ -129,7 +129,7 @@ Public Class PorcentajeRealizado2021
             ' Capped to the total only when the total is above 0, so set the total first when both
             ' change.
             If value > Me.Valor100Por100 Then
-                If Me.Valor100Por100 > 0 Then value = Me.Valor100Por100
+                If Me.Valor100Por100 > CERO_LONG Then value = Me.Valor100Por100
             End If
             Me._valorParcialNumero = value
         End Set
