@@ -56,8 +56,7 @@ Namespace Numeros
         Public Shared Function CreateNew() As DiccionarioContadores
             ' This is the only public way to get an empty instance, because the parameterless
             ' constructor is Protected.
-            Dim interno As New DiccionarioContadores()
-            Return interno
+            Return New DiccionarioContadores()
         End Function
 
         ''' <summary>
@@ -259,8 +258,7 @@ Namespace Numeros
         ''' <returns>Retorna el valor del contador en el diccionario</returns>
         <Obsolete("Usar en su lugar [AddOrUpdate]")>
         Public Function SetValor(ByVal paramClave As String, ByVal paramNuevoValor As Integer) As Integer Implements IDiccionarioContadores.SetValor
-            Dim interno As Integer = Me.CampoConcurrentDictionary.AddOrUpdate(paramClave, paramNuevoValor, Function(key, oldValue) paramNuevoValor)
-            Return interno
+            Return Me.CampoConcurrentDictionary.AddOrUpdate(paramClave, paramNuevoValor, Function(key, oldValue) paramNuevoValor)
         End Function
 
         ''' <summary>

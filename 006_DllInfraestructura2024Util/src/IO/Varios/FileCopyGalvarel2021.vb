@@ -113,14 +113,14 @@ Public Class FileCopyGalvarel2021
 
     Public Sub New(paramNombreFicheroOriginalString As String, paramNombreFicheroDestinoString As String,
                    paramAccionesSiExisteFicheroDestinoEnum As AccionesSiExisteFicheroDestinoE)
-        MyBase.New(CType(New NombreDeFichero2020(paramNombreFicheroDestinoString), NombreDeFichero2020))
+        MyBase.New(New NombreDeFichero2020(paramNombreFicheroDestinoString))
         Me.NombreFicheroOriginal = New NombreDeFichero2020(paramNombreFicheroOriginalString)
         Me.AccionesSiExisteFicheroDestino = paramAccionesSiExisteFicheroDestinoEnum
     End Sub
 
     Public Sub New(paramNombreFicheroOriginalFileInfo As System.IO.FileInfo, paramNombreFicheroDestinoFileInfo As System.IO.FileInfo,
                    paramAccionesSiExisteFicheroDestinoEnum As AccionesSiExisteFicheroDestinoE)
-        MyBase.New(CType(New NombreDeFichero2020(paramNombreFicheroDestinoFileInfo), NombreDeFichero2020))
+        MyBase.New(New NombreDeFichero2020(paramNombreFicheroDestinoFileInfo))
         Me.NombreFicheroOriginal = New NombreDeFichero2020(paramNombreFicheroOriginalFileInfo)
         Me.AccionesSiExisteFicheroDestino = paramAccionesSiExisteFicheroDestinoEnum
     End Sub
@@ -276,11 +276,11 @@ Public Class FileCopyGalvarel2021
                 Me.ResultadoValidacion = ResultadoERROR(ex)
             Catch ex As System.IO.IOException
                 '''' ESTE ERROR (precisamente este) hay que intentarlo más de una vez
-                Dim strMWNoError As String = ComponerMensajeParaErrorContent(False, Me.NombreFicheroDestino.Name, "IOException",
+                Dim strMWError As String = ComponerMensajeParaErrorContent(False, Me.NombreFicheroDestino.Name, "IOException",
                                                                     "este error se debe a bloqueos por ficheros ocupados. Volver a intentarlo")
                 ' While retrying, the stored result is invalid; the next attempt's outcome
                 ' replaces it.
-                Me.ResultadoValidacion = New System.Windows.Controls.ValidationResult(False, strMWNoError)
+                Me.ResultadoValidacion = New System.Windows.Controls.ValidationResult(False, strMWError)
                 resultadoOk = False
             Catch ex As NotSupportedException
                 Me.ResultadoValidacion = ResultadoERROR(ex)
