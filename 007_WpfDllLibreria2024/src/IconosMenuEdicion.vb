@@ -72,8 +72,7 @@ Public Class IconosMenuEdicion
         Dim bValue As Integer = Convert.ToInt32(b, 16)
 
         ' A new brush is made on every call, so no two layers share a brush instance.
-        Dim nuevoColor As Brush = New SolidColorBrush(Color.FromArgb(CByte(aValue), CByte(rValue), CByte(gValue), CByte(bValue)))
-        Return nuevoColor
+        Return New SolidColorBrush(Color.FromArgb(CByte(aValue), CByte(rValue), CByte(gValue), CByte(bValue)))
 
     End Function
 

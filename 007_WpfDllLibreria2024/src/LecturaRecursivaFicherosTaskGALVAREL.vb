@@ -48,8 +48,7 @@ Public Class LecturaRecursivaFicherosTaskGALVAREL
     End Sub
 
     Public Shared Function CreateNew() As LecturaRecursivaFicherosTaskGALVAREL
-        Dim NewFicheros As New LecturaRecursivaFicherosTaskGALVAREL
-        Return NewFicheros
+        Return New LecturaRecursivaFicherosTaskGALVAREL
     End Function
     ''' <summary>
     ''' Progress and token keep their defaults here, so this instance reports no progress and cannot
@@ -100,9 +99,7 @@ Public Class LecturaRecursivaFicherosTaskGALVAREL
     ''' </summary>
     Public ReadOnly Property ColeccionFicherosObservableFI As ObservableCollection(Of System.IO.FileInfo)
         Get
-            Dim laListaObserverCollection As ObservableCollection(Of System.IO.FileInfo)
-            laListaObserverCollection = campoObservableCollectionFicherosEncontradosFI
-            Return laListaObserverCollection
+            Return campoObservableCollectionFicherosEncontradosFI
         End Get
     End Property
 

@@ -125,11 +125,9 @@ Friend Class UnColor
 #Region "Declaracion de funciones generales"
 
     Public Overrides Function ToString() As String
-        Dim resultado As String
         ' Gives "[English] Spanish " with a trailing space. With Nothing names, the brackets
         ' are left empty.
-        resultado = String.Format("[{0}] {1} ", Me.NombreIngles, Me.NombreEspañol)
-        Return resultado
+        Return String.Format("[{0}] {1} ", Me.NombreIngles, Me.NombreEspañol)
     End Function
 
 #End Region

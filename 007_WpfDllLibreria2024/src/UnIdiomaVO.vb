@@ -101,9 +101,7 @@ Public Class UnIdiomaVO
     ''' All six fields come back empty, so two records made here compare equal.
     ''' </summary>
     Public Shared Function CreateNew() As UnIdiomaVO
-        Dim mNewRegistro As New UnIdiomaVO
-
-        Return mNewRegistro
+        Return New UnIdiomaVO
     End Function
 
     ''' <summary>
@@ -118,15 +116,13 @@ Public Class UnIdiomaVO
                                    ) As UnIdiomaVO
 
         ' Reglas de negocio del objeto..  si existen se aplican
-        Dim mNewRegistro As New UnIdiomaVO With {
+        Return New UnIdiomaVO With {
             .Codigo_ISO_3166_ALPHA_3 = paramID639_Alfa3Char,
             .Codigo_ISO_3166_ALPHA_3_Terminologico = paramID639_Alfa3Char_Term,
             .Codigo_ISO_3166_ALPHA_2 = paramID639_Alfa2Char,
             .Nombre_Ingles = paramNombreIngles,
             .Nombre_Frances = paramNombreFrances
             }
-
-        Return mNewRegistro
     End Function
 
     ''' <summary>
@@ -137,15 +133,13 @@ Public Class UnIdiomaVO
     Public Shared Function Create(paramUnIdiomaVo As UnIdiomaVO) As UnIdiomaVO
 
         ' Reglas de negocio del objeto..  si existen se aplican
-        Dim mNewRegistro As New UnIdiomaVO With {
+        Return New UnIdiomaVO With {
             .Codigo_ISO_3166_ALPHA_3 = paramUnIdiomaVo.Codigo_ISO_3166_ALPHA_3,
             .Codigo_ISO_3166_ALPHA_3_Terminologico = paramUnIdiomaVo.Codigo_ISO_3166_ALPHA_3_Terminologico,
             .Codigo_ISO_3166_ALPHA_2 = paramUnIdiomaVo.Codigo_ISO_3166_ALPHA_2,
             .Nombre_Ingles = paramUnIdiomaVo.Nombre_Ingles,
             .Nombre_Frances = paramUnIdiomaVo.Nombre_Frances
             }
-
-        Return mNewRegistro
     End Function
 
     Public Sub New(paramID639_Alfa3Char As String,

@@ -31,9 +31,7 @@ Public Class UnIdiomaVONothing
     End Sub
 
     Public Shared Shadows Function CreateNew() As UnIdiomaVONothing
-        Dim mNewRegistro As New UnIdiomaVONothing
-
-        Return mNewRegistro
+        Return New UnIdiomaVONothing
     End Function
 
     ''' <summary>
@@ -48,8 +46,7 @@ Public Class UnIdiomaVONothing
                                    ) As UnIdiomaVO
 
         ' Reglas de negocio del objeto..  si existen se aplican
-        Dim mNewRegistro As New UnIdiomaVONothing
-        Return mNewRegistro
+        Return New UnIdiomaVONothing
 
     End Function
 
@@ -57,9 +54,7 @@ Public Class UnIdiomaVONothing
     ''' The input string is never read, so any value, Nothing included, yields a placeholder.
     ''' </summary>
     Public Shared Shadows Function Parse(paramcadenaEntrada As String) As UnIdiomaVO
-        Dim mnewRegistro As New UnIdiomaVONothing
-
-        Return mnewRegistro
+        Return New UnIdiomaVONothing
     End Function
 
     ''' <summary>

@@ -34,8 +34,7 @@ Public Class UnPaisVo
 
 
     Public Shared Function CreateNew() As UnPaisVo
-        Dim miauxRetorno As UnPaisVo = New UnPaisVo()
-        Return miauxRetorno
+        Return New UnPaisVo()
 
     End Function
 

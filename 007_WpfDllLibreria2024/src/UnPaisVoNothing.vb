@@ -15,8 +15,7 @@ Public Class UnPaisVoNothing
 
     ' [REGLA-101-Create+New]
     Public Shared Shadows Function CreateNew() As UnPaisVoNothing
-        Dim miauxRetorno As UnPaisVoNothing = New UnPaisVoNothing()
-        Return miauxRetorno
+        Return New UnPaisVoNothing()
 
     End Function
 

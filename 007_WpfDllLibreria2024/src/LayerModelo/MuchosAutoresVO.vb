@@ -37,11 +37,7 @@ Namespace LayerModelo
         ''' This is the public way to get an empty list that uses the default UTF-16 encoding.
         ''' </summary>
         Public Shared Function CreateNew() As MuchosAutoresVO
-            Dim resultado As MuchosAutoresVO = Nothing
-
-            resultado = New MuchosAutoresVO()
-
-            Return resultado
+            Return New MuchosAutoresVO()
 
         End Function
 
@@ -115,11 +111,7 @@ Namespace LayerModelo
 #Region "Metodos de Negocio"
 
         Public Function ToMeta() As String
-            Dim resultado As String = String.Empty
-
-            resultado = Me.ToMeta(False)
-
-            Return resultado
+            Return Me.ToMeta(False)
 
         End Function
 
@@ -167,11 +159,7 @@ Namespace LayerModelo
         End Function
 
         Public Function ToMetaDublinCore() As String
-            Dim resultado As String = String.Empty
-
-            resultado = Me.ToMetaDublinCore(False)
-
-            Return resultado
+            Return Me.ToMetaDublinCore(False)
 
         End Function
 

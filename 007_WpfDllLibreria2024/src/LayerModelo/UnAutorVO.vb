@@ -184,10 +184,7 @@ Namespace LayerModelo
         'Para paso de parámetros utilizando "Named Parameters"
         Public Shared Function CreateNew() As UnAutorVO
 
-            Dim Miembro As UnAutorVO
-            Miembro = New UnAutorVO
-
-            Return Miembro
+            Return New UnAutorVO
         End Function
 
         'Para paso de parámetros utilizando "Named Parameters"
@@ -262,11 +259,9 @@ Namespace LayerModelo
         End Sub
 
         Public Shared Function Empty() As UnAutorVO
-            Dim ClaseVacia As UnAutorVO
             ' Each call returns a new instance, so a caller may modify the result without
             ' affecting others.
-            ClaseVacia = CreateNew()
-            Return ClaseVacia
+            Return CreateNew()
         End Function
 
         Public Function IsEmpty() As Boolean

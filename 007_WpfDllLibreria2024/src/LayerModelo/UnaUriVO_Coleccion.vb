@@ -41,10 +41,9 @@ Public Class UnaUriVO_Coleccion
     Public Shared Function CreateNew(ByVal paramUnaUriVo As UnaUriVO) As UnaUriVO_Coleccion
         ' The initializer calls Add directly, so the item goes in even when it is empty or
         ' Nothing. No IsEmpty or duplicate check runs here.
-        Dim objVo As New UnaUriVO_Coleccion From {
+        Return New UnaUriVO_Coleccion From {
             paramUnaUriVo
         }
-        Return objVo
 
     End Function
 

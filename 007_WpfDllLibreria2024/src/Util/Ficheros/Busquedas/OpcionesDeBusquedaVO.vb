@@ -43,9 +43,7 @@ Namespace Util.Ficheros.Busquedas
 
         Public Shared Function CreateNew() As OpcionesDeBusquedaVO
 
-            Dim LocalObj As OpcionesDeBusquedaVO
-            LocalObj = New OpcionesDeBusquedaVO
-            Return LocalObj
+            Return New OpcionesDeBusquedaVO
 
         End Function
 

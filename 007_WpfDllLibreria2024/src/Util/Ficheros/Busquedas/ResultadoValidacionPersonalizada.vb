@@ -31,9 +31,7 @@ Namespace Util.Ficheros.Busquedas
         End Sub
         Public Shared Function CreateNew() As ResultadoValidacionPersonalizada
 
-            Dim LocalObj As ResultadoValidacionPersonalizada
-            LocalObj = New ResultadoValidacionPersonalizada
-            Return LocalObj
+            Return New ResultadoValidacionPersonalizada
 
         End Function
 
