@@ -226,14 +226,14 @@ Public Class WindowEspera : Inherits Window : Implements IDisposable
                     OrElse Double.IsNegativeInfinity(Me.RestoreBounds.Left) Then
                         ' When the restore bound is infinite, fixed defaults are stored instead:
                         ' 20 for Left and Top, 700 by 400 for the size.
-                        laConfig.WriteValue(paramSeccionINI, CADENA_WIN_LEFT, 20)
+                        laConfig.WriteValue(paramSeccionINI, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
                     Else
                         laConfig.WriteValue(paramSeccionINI, CADENA_WIN_LEFT, Me.RestoreBounds.Left)
                     End If
 
                     If Double.IsPositiveInfinity(Me.RestoreBounds.Top) _
                     OrElse Double.IsNegativeInfinity(Me.RestoreBounds.Top) Then
-                        laConfig.WriteValue(paramSeccionINI, CADENA_WIN_TOP, 20)
+                        laConfig.WriteValue(paramSeccionINI, CADENA_WIN_TOP, VALOR_WIN_TOP)
                     Else
                         laConfig.WriteValue(paramSeccionINI, CADENA_WIN_TOP, Me.RestoreBounds.Top)
                     End If

@@ -201,22 +201,22 @@ Public Class Window_OpenFolderMasFileDialog
                     ' infinite. Each infinite value is replaced by 20 for position or 460 for
                     ' size, so the file never holds an infinity.
                     If Double.IsPositiveInfinity(Me.RestoreBounds.Left) OrElse Double.IsNegativeInfinity(Me.RestoreBounds.Left) Then
-                        iniFile.WriteValue(NombreSeccionMetodo, CADENA_WIN_LEFT, 20)
+                        iniFile.WriteValue(NombreSeccionMetodo, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
                     Else
                         iniFile.WriteValue(NombreSeccionMetodo, CADENA_WIN_LEFT, Me.RestoreBounds.Left)
                     End If
                     If Double.IsPositiveInfinity(Me.RestoreBounds.Top) OrElse Double.IsNegativeInfinity(Me.RestoreBounds.Top) Then
-                        iniFile.WriteValue(NombreSeccionMetodo, CADENA_WIN_TOP, 20)
+                        iniFile.WriteValue(NombreSeccionMetodo, CADENA_WIN_TOP, VALOR_WIN_TOP)
                     Else
                         iniFile.WriteValue(NombreSeccionMetodo, CADENA_WIN_TOP, Me.RestoreBounds.Top)
                     End If
                     If Double.IsPositiveInfinity(Me.RestoreBounds.Width) OrElse Double.IsNegativeInfinity(Me.RestoreBounds.Width) Then
-                        iniFile.WriteValue(NombreSeccionMetodo, CADENA_WIN_WIDTH, 460)
+                        iniFile.WriteValue(NombreSeccionMetodo, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
                     Else
                         iniFile.WriteValue(NombreSeccionMetodo, CADENA_WIN_WIDTH, Me.RestoreBounds.Width)
                     End If
                     If Double.IsPositiveInfinity(Me.RestoreBounds.Height) OrElse Double.IsNegativeInfinity(Me.RestoreBounds.Height) Then
-                        iniFile.WriteValue(NombreSeccionMetodo, CADENA_WIN_HEIGHT, 460)
+                        iniFile.WriteValue(NombreSeccionMetodo, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
                     Else
                         iniFile.WriteValue(NombreSeccionMetodo, CADENA_WIN_HEIGHT, Me.RestoreBounds.Height)
                     End If
