@@ -197,9 +197,9 @@ Friend Class UC_PideUnTamañoBytes
     Private Sub AccionOperacionCalculoValor()
         If radioButtonBytes IsNot Nothing Then
             Dim valorEnBytes As Long = CalculoValorEnBytes()
-            If valorEnBytes = 0L Then
+            If valorEnBytes = ZERO_LONG Then
                 radioButtonBytes.IsChecked = True
-                SetCampoValor = 0L
+                SetCampoValor = ZERO_LONG
             Else
                 SetCampoValor = valorEnBytes
             End If
@@ -211,7 +211,7 @@ Friend Class UC_PideUnTamañoBytes
     ''' stays 0.
     ''' </summary>
     Private Function CalculoValorMultilicador() As Long
-        Dim multiplicador As Long = 0L
+        Dim multiplicador As Long = ZERO_LONG
         If RadioButtonGigaBIsCheched Then
             multiplicador = 1073741824L
         End If
@@ -228,12 +228,12 @@ Friend Class UC_PideUnTamañoBytes
     End Function
 
     Private Function CalculoValorEnBytes() As Long
-        Dim valor As Long = 0L
+        Dim valor As Long = ZERO_LONG
         Dim multiplicador As Long = CalculoValorMultilicador()
-        If multiplicador > 0L AndAlso TextBoxTamaño IsNot Nothing Then
+        If multiplicador > ZERO_LONG AndAlso TextBoxTamaño IsNot Nothing Then
             Try
                 If String.IsNullOrWhiteSpace(TextBoxTamaño.Text) Then
-                    Return 0L
+                    Return ZERO_LONG
                 End If
                 ' Example: 5 with MB checked gives 5 * 1048576 = 5242880 bytes. Only whole
                 ' numbers parse; "1.5" throws FormatException and lands in the general catch.
@@ -241,11 +241,11 @@ Friend Class UC_PideUnTamañoBytes
                 TextBoxTamaño.ToolTip = String.Format("El valor que devolverá este control es de [{0}] Bytes", valor)
             Catch ex As OverflowException
                 TextBoxTamaño.Text = "0"
-                valor = 0L
+                valor = ZERO_LONG
                 TextBoxTamaño.ToolTip = "[OverflowException] - Error por desbordamiento "
             Catch ex As Exception
                 TextBoxTamaño.Text = "0"
-                valor = 0L
+                valor = ZERO_LONG
                 TextBoxTamaño.ToolTip = String.Format("[Exception] - {0} ", ex.Message)
             End Try
         End If
