@@ -1025,13 +1025,13 @@ Namespace LayerModelo
                     'Este campo tiene subcampos
                     If String.Equals(Nodo.Name, XML_Nodo_WebPersonal) Then
 
-                        Dim ManotasOrdenadoBuscarySubBuscadores As System.Xml.XmlNodeList
-                        ManotasOrdenadoBuscarySubBuscadores = Nodo.ChildNodes
+                        Dim SubNodos As System.Xml.XmlNodeList
+                        SubNodos = Nodo.ChildNodes
 
                         'Comprobar si sólo tiene un nodo texto
-                        For Each SubNodo As System.Xml.XmlNode In ManotasOrdenadoBuscarySubBuscadores
+                        For Each SubNodo As System.Xml.XmlNode In SubNodos
                             'Consulto el primer nodo tipo texto (que será el primero, pues no admite otro texto)
-                            If ManotasOrdenadoBuscarySubBuscadores.Count = 1 AndAlso SubNodo.NodeType = Xml.XmlNodeType.Text Then
+                            If SubNodos.Count = 1 AndAlso SubNodo.NodeType = Xml.XmlNodeType.Text Then
                                 Me.WebPersonal.ZUriGenerada = Nodo.InnerText
                                 Exit For
                             Else
@@ -1061,13 +1061,13 @@ Namespace LayerModelo
                     'Este campo tiene subcampos
                     If String.Equals(Nodo.Name, XML_Nodo_CorreoE) Then
 
-                        Dim ManotasOrdenadoBuscarySubBuscadores As System.Xml.XmlNodeList
-                        ManotasOrdenadoBuscarySubBuscadores = Nodo.ChildNodes
+                        Dim SubNodos As System.Xml.XmlNodeList
+                        SubNodos = Nodo.ChildNodes
 
                         'Comprobar si sólo tiene un nodo texto
-                        For Each SubNodo As System.Xml.XmlNode In ManotasOrdenadoBuscarySubBuscadores
+                        For Each SubNodo As System.Xml.XmlNode In SubNodos
                             'Consulto el primer nodo tipo texto (que será el primero, pues no admite otro texto)
-                            If ManotasOrdenadoBuscarySubBuscadores.Count = 1 AndAlso SubNodo.NodeType = Xml.XmlNodeType.Text Then
+                            If SubNodos.Count = 1 AndAlso SubNodo.NodeType = Xml.XmlNodeType.Text Then
                                 Me.CorreoE.ZUriGenerada = Nodo.InnerText
                                 Exit For
                             Else
