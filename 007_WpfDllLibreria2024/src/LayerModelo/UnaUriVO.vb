@@ -490,13 +490,13 @@ Public Class UnaUriVO
             Dim sXMLFolder As String = System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
             sXMLFolder = System.IO.Path.Combine(sXMLFolder, "evsatix")
             sXMLFolder = System.IO.Path.Combine(sXMLFolder, soloElNombreFicheroSinExtension)
-            Dim d As String = System.IO.Path.Combine(sXMLFolder, soloElNombreFicheroSinExtension & ".xml")
+            Dim rutaFicheroXml As String = System.IO.Path.Combine(sXMLFolder, soloElNombreFicheroSinExtension & ".xml")
             If IO.Directory.Exists(sXMLFolder) = False Then
                 IO.Directory.CreateDirectory(sXMLFolder)
             End If
             '
             '
-            Return d
+            Return rutaFicheroXml
             '
         Catch ex As Exception
             Using sw As New StringWriter()
