@@ -116,7 +116,7 @@ Public Class WindowControlEntraSoloUnaUriDialog
                 sw.WriteLine("Problemas durante el proceso de Lectura de datos de 'INI' ")
                 sw.WriteLine("----")
                 sw.WriteLine("Mensaje de error del sistema:")
-                Dim ExceptionObj As Exception = TryCast(ex, Exception)
+                Dim ExceptionObj As Exception = ex
                 If ExceptionObj Is Nothing Then
                     sw.WriteLine("Problema, el valor de la excepción recibida es Null")
                 Else
@@ -133,7 +133,7 @@ Public Class WindowControlEntraSoloUnaUriDialog
             End Using
             ' The text holds the local time and the module, class and method names. The original
             ' exception is kept as InnerException.
-            Throw New InvalidOperationException(MensajeError, TryCast(ex, Exception))
+            Throw New InvalidOperationException(MensajeError, ex)
         End Try
     End Sub
 
@@ -205,7 +205,7 @@ Public Class WindowControlEntraSoloUnaUriDialog
                 sw.WriteLine("Problemas durante el proceso de escritura de datos de 'INI' ")
                 sw.WriteLine("----")
                 sw.WriteLine("Mensaje de error del sistema:")
-                Dim exObj As Exception = TryCast(ex, Exception)
+                Dim exObj As Exception = ex
                 If exObj Is Nothing Then
                     sw.WriteLine("Problema, el valor de la excepción recibida es Null")
                 Else
@@ -220,7 +220,7 @@ Public Class WindowControlEntraSoloUnaUriDialog
                 sw.Flush()
                 MensajeError = sw.ToString
             End Using
-            Throw New InvalidOperationException(MensajeError, TryCast(ex, Exception))
+            Throw New InvalidOperationException(MensajeError, ex)
         End Try
     End Sub
 

@@ -42,7 +42,7 @@ Public Class UC_Wpf_ProgressBarConPorcentaje
     ''' </summary>
     Public Overloads Property Maximum() As Double
         Get
-            Return CType(ProgressBarBarra.Maximum, Double)
+            Return ProgressBarBarra.Maximum
         End Get
         Set(ByVal value As Double)
             ProgressBarBarra.Maximum = value
@@ -52,7 +52,7 @@ Public Class UC_Wpf_ProgressBarConPorcentaje
 
     Public Overloads Property Minimum() As Double
         Get
-            Return CType(ProgressBarBarra.Minimum, Double)
+            Return ProgressBarBarra.Minimum
         End Get
         Set(ByVal value As Double)
             ProgressBarBarra.Minimum = value
