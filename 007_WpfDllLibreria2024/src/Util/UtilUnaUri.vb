@@ -627,7 +627,7 @@ Namespace Util
         ' ** este método corrige y comprueba que la url es correcta
         ' sin saber si es relativa o absoluta
         resultado = UtilUnaUri.CorregirComprobarURI(paramUriLlegada)
-        ' Corregido respuesta de 'ErrorContent' antes de
+        ' Se pasa a String la respuesta de 'ErrorContent' antes de
         ' la comparativa puesto que devuelve un 'Object' y no el String 'VirtualPath'
         respondeStr = resultado.ErrorContent.ToString()
 
