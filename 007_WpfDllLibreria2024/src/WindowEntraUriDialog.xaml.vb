@@ -644,7 +644,7 @@ Partial Public Class WindowEntraUriDialog
                     ' Only an absolute address parses here. "C:\dir\a.txt" becomes a file URI,
                     ' while "dir\a.txt" throws UriFormatException, and that message becomes the
                     ' field's error text.
-                    Dim uri2 As Uri = New Uri(ZDireccionllegada)
+                    Dim uriLlegada As Uri = New Uri(ZDireccionllegada)
 
                 Catch ex As Exception
                     resultadoValidacion = False
@@ -665,7 +665,7 @@ Partial Public Class WindowEntraUriDialog
                     Else
                         Try
                             Me.UcTxtDireccionSalida.ZResetError()
-                            Dim uri1 As Uri = New Uri(ZDireccionSalida)
+                            Dim uriSalida As Uri = New Uri(ZDireccionSalida)
 
                         Catch ex As Exception
                             resultadoValidacion = False
