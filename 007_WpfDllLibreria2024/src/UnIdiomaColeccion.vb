@@ -690,7 +690,7 @@ Public Class UnIdiomaColeccion
                 ' contrast, both return UnIdiomaVONothing. The input is never trimmed, so "e",
                 ' "span" and " es " (four characters with the spaces) all land here.
                 Case Else
-                    Dim m As String
+                    Dim mensaje As String
                     Using sw As New StringWriter
                         sw.WriteLine("----")
                         ' Date.Now.ToString("F") gives local time in the full date and time
@@ -704,11 +704,11 @@ Public Class UnIdiomaColeccion
                         sw.WriteLine("Texto recibido: [{0}]", wrkCodigoParam)
                         sw.WriteLine("/ Eof")
                         sw.Flush()
-                        m = (sw.ToString)
+                        mensaje = (sw.ToString)
                     End Using
                     ' The second argument names the parameter, and ArgumentException reports
                     ' that name along with the multi-line text built above.
-                    Throw New ArgumentException(m, "paramCodigo_ISO_3166_ALPHA")
+                    Throw New ArgumentException(mensaje, "paramCodigo_ISO_3166_ALPHA")
             End Select
 
             ' hayElementoValido, not retornoObtenido, decides the result. retornoObtenido
