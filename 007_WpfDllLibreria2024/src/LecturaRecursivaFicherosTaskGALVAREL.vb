@@ -55,11 +55,10 @@ Public Class LecturaRecursivaFicherosTaskGALVAREL
     ''' be cancelled.
     ''' </summary>
     Public Shared Function Create(paramDirectorioInicialDeBusquedaDI As System.IO.DirectoryInfo, paramPermitirBusquedasRecursivasEnSubdirectorios As Boolean) As LecturaRecursivaFicherosTaskGALVAREL
-        Dim NewFicheros As New LecturaRecursivaFicherosTaskGALVAREL With {
+        Return New LecturaRecursivaFicherosTaskGALVAREL With {
             .DirectorioInicialDeBusquedaDI = paramDirectorioInicialDeBusquedaDI,
             .PermitirBusquedasRecursivasEnSubdirectorios = paramPermitirBusquedasRecursivasEnSubdirectorios
             }
-        Return NewFicheros
     End Function
 
     ''' <summary>

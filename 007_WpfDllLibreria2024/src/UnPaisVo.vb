@@ -50,7 +50,7 @@ Public Class UnPaisVo
                                   paramPrefijoTelefonicoInternacional As String,
                                   paramObservaciones As String) As UnPaisVo
 
-        Dim miauxRetorno As UnPaisVo = New UnPaisVo() With {
+        Return New UnPaisVo() With {
         .Codigo_ISO_3166_ALPHA_2 = paramCodigo_ISO_3166_ALPHA_2,
         .Codigo_ISO_3166_ALPHA_3 = paramCodigo_ISO_3166_ALPHA_3,
         .Codigo_Numerico = paramCodigo_Numerico,
@@ -63,7 +63,6 @@ Public Class UnPaisVo
         .Prefijo_Telefonico_Internacional = paramPrefijoTelefonicoInternacional,
         .Observaciones = paramObservaciones
         }
-        Return miauxRetorno
     End Function
 
 
@@ -73,7 +72,7 @@ Public Class UnPaisVo
     ''' </summary>
     Public Shared Function Create(paramUnObjetoPaisVo As UnPaisVo) As UnPaisVo
 
-        Dim miauxRetorno As UnPaisVo = New UnPaisVo() With {
+        Return New UnPaisVo() With {
         .Codigo_ISO_3166_ALPHA_2 = paramUnObjetoPaisVo.Codigo_ISO_3166_ALPHA_2,
         .Codigo_ISO_3166_ALPHA_3 = paramUnObjetoPaisVo.Codigo_ISO_3166_ALPHA_3,
         .Codigo_Numerico = paramUnObjetoPaisVo.Codigo_Numerico,
@@ -86,7 +85,6 @@ Public Class UnPaisVo
         .Prefijo_Telefonico_Internacional = paramUnObjetoPaisVo.Prefijo_Telefonico_Internacional,
         .Observaciones = paramUnObjetoPaisVo.Observaciones
         }
-        Return miauxRetorno
     End Function
 
     ''' <summary>

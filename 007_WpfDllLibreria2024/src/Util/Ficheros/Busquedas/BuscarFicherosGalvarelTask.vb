@@ -290,11 +290,10 @@ Namespace Util.Ficheros.Busquedas
                 '' ---------------------------------------------------------
 
 
-                Dim objBuscador As BuscarDirectoriosGalvarelTask = New BuscarDirectoriosGalvarelTask(OpcionesDeBusqueda,
+                Me.ObjBuscaDirectorios = New BuscarDirectoriosGalvarelTask(OpcionesDeBusqueda,
                                                                DirectorioInicialDeBusquedaDI,
                                                                MyBase.Progress,
                                                                MyBase.TokenCancelacion)
-                Me.ObjBuscaDirectorios = objBuscador
 
                 ' The directory searcher writes its own log only when this task does.
                 Me.ObjBuscaDirectorios.SeEscribeElLog = SeEscribeElLog
