@@ -422,13 +422,10 @@ Namespace LayerModelo
 
         Friend Function XMLGetNombreNodoRaiz() As String
 
-            Dim resultado As String = String.Empty
             ' DeclaringType of the running method is the class that declares it, not the runtime
             ' type of Me.
             Dim mimetodoInfo As System.Reflection.MethodBase = System.Reflection.MethodInfo.GetCurrentMethod()
-            resultado = mimetodoInfo.DeclaringType.Name
-
-            Return resultado
+            Return mimetodoInfo.DeclaringType.Name
 
         End Function
 
