@@ -184,10 +184,7 @@ Namespace LayerModelo
         'Para paso de parámetros utilizando "Named Parameters"
         Public Shared Function CreateNew() As UnAutorVO
 
-            Dim Miembro As UnAutorVO
-            Miembro = New UnAutorVO
-
-            Return Miembro
+            Return New UnAutorVO
         End Function
 
         'Para paso de parámetros utilizando "Named Parameters"
@@ -262,11 +259,9 @@ Namespace LayerModelo
         End Sub
 
         Public Shared Function Empty() As UnAutorVO
-            Dim ClaseVacia As UnAutorVO
             ' Each call returns a new instance, so a caller may modify the result without
             ' affecting others.
-            ClaseVacia = CreateNew()
-            Return ClaseVacia
+            Return CreateNew()
         End Function
 
         Public Function IsEmpty() As Boolean
@@ -1030,13 +1025,13 @@ Namespace LayerModelo
                     'Este campo tiene subcampos
                     If String.Equals(Nodo.Name, XML_Nodo_WebPersonal) Then
 
-                        Dim ManotasOrdenadoBuscarySubBuscadores As System.Xml.XmlNodeList
-                        ManotasOrdenadoBuscarySubBuscadores = Nodo.ChildNodes
+                        Dim SubNodos As System.Xml.XmlNodeList
+                        SubNodos = Nodo.ChildNodes
 
                         'Comprobar si sólo tiene un nodo texto
-                        For Each SubNodo As System.Xml.XmlNode In ManotasOrdenadoBuscarySubBuscadores
+                        For Each SubNodo As System.Xml.XmlNode In SubNodos
                             'Consulto el primer nodo tipo texto (que será el primero, pues no admite otro texto)
-                            If ManotasOrdenadoBuscarySubBuscadores.Count = 1 AndAlso SubNodo.NodeType = Xml.XmlNodeType.Text Then
+                            If SubNodos.Count = 1 AndAlso SubNodo.NodeType = Xml.XmlNodeType.Text Then
                                 Me.WebPersonal.ZUriGenerada = Nodo.InnerText
                                 Exit For
                             Else
@@ -1066,13 +1061,13 @@ Namespace LayerModelo
                     'Este campo tiene subcampos
                     If String.Equals(Nodo.Name, XML_Nodo_CorreoE) Then
 
-                        Dim ManotasOrdenadoBuscarySubBuscadores As System.Xml.XmlNodeList
-                        ManotasOrdenadoBuscarySubBuscadores = Nodo.ChildNodes
+                        Dim SubNodos As System.Xml.XmlNodeList
+                        SubNodos = Nodo.ChildNodes
 
                         'Comprobar si sólo tiene un nodo texto
-                        For Each SubNodo As System.Xml.XmlNode In ManotasOrdenadoBuscarySubBuscadores
+                        For Each SubNodo As System.Xml.XmlNode In SubNodos
                             'Consulto el primer nodo tipo texto (que será el primero, pues no admite otro texto)
-                            If ManotasOrdenadoBuscarySubBuscadores.Count = 1 AndAlso SubNodo.NodeType = Xml.XmlNodeType.Text Then
+                            If SubNodos.Count = 1 AndAlso SubNodo.NodeType = Xml.XmlNodeType.Text Then
                                 Me.CorreoE.ZUriGenerada = Nodo.InnerText
                                 Exit For
                             Else
