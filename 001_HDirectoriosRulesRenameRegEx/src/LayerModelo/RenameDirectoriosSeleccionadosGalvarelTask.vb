@@ -80,9 +80,10 @@ Namespace LayerModelo
 
         Public Sub ExecuteTrabajo() Implements ICommandSencilla.ExecuteTrabajo
             ' Nothing runs when the collection is null or empty, and this check may itself raise
-            ' CanExecuteChanged.
+            ' CanExecuteChanged. It waits for the renames, so ResultadoValidacion and TaskStatus hold
+            ' this run's outcome on return, and an exception reaches the caller.
             If CanExecute() Then
-                AccionRenameDirectorios()
+                AccionRenameDirectorios().GetAwaiter().GetResult()
             End If
         End Sub
 #End Region
@@ -215,8 +216,9 @@ Namespace LayerModelo
                         MyRename2024.ValorEntradaNombreDirectorioNuevoFI = itemDirectorio.DirectorioNuevoDI
 
                         ' The rename runs on a thread-pool thread, and awaiting it keeps the items
-                        ' strictly in sequence.
-                        Await System.Threading.Tasks.Task.Run(Sub() MyRename2024.ExecuteTrabajo())
+                        ' strictly in sequence. It resumes on the pool, not on the caller's thread,
+                        ' which ExecuteTrabajo keeps waiting.
+                        Await System.Threading.Tasks.Task.Run(Sub() MyRename2024.ExecuteTrabajo()).ConfigureAwait(False)
 
                         Dim msgError As String
                         ' The two keys "Aceptados-NombreCambiado" and
