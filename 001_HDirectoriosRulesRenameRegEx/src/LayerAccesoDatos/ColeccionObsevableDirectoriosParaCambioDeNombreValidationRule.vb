@@ -381,7 +381,10 @@ Namespace LayerAccesoDatos
                         If itemUno.IsValid = False Then
                             ''  'Sacamos el primer error, y hasta que no arreglemos estamos
                             Contadores.SumarUnoTotalRechazados()
-                            laColeccionDeProblemas.Add(String.Format("[B{0:00}] PROBLEMA - [{1}] ", Contadores.GetValorTotalRechazados, itemUno.ResultadoValidacion.ErrorContent.ToString))
+                            ' The list is shared by the parallel iterations, so each add takes the lock.
+                            SyncLock semaforoEntrada
+                                laColeccionDeProblemas.Add(String.Format("[B{0:00}] PROBLEMA - [{1}] ", Contadores.GetValorTotalRechazados, itemUno.ResultadoValidacion.ErrorContent.ToString))
+                            End SyncLock
                             bool_OK = False
 
                         Else
@@ -493,8 +496,10 @@ Namespace LayerAccesoDatos
                                     bool_OK = False
                                     itemUno.SemaforoPuedoCambiarElNombre = False
                                     itemDos.SemaforoPuedoCambiarElNombre = False
-                                    laColeccionDeProblemas.Add(String.Format("[C{0:00}] PROBLEMA: En la lista de directorios (Viejos) hay nombres duplicados", Contadores.GetValorTotalRechazados))
-                                    laColeccionDeProblemas.Add(String.Format("[C{0:00}] [{1}]  DUPLICADO  [{2}]", Contadores.GetValorTotalRechazados, itemUno.DirectorioNuevoDI.FullName, itemDos.DirectorioNuevoDI.FullName))
+                                    SyncLock semaforoEntrada
+                                        laColeccionDeProblemas.Add(String.Format("[C{0:00}] PROBLEMA: En la lista de directorios (Viejos) hay nombres duplicados", Contadores.GetValorTotalRechazados))
+                                        laColeccionDeProblemas.Add(String.Format("[C{0:00}] [{1}]  DUPLICADO  [{2}]", Contadores.GetValorTotalRechazados, itemUno.DirectorioNuevoDI.FullName, itemDos.DirectorioNuevoDI.FullName))
+                                    End SyncLock
                                     itemUno.SemaforoPuedoCambiarElNombre = False
                                     itemDos.SemaforoPuedoCambiarElNombre = False
                                 Else
@@ -597,8 +602,10 @@ Namespace LayerAccesoDatos
                                      '' EN CASO que encontremos una incidencia, marcaremos ambos como que no se pueden tratar
                                      If Dll_Infraestructura2024.Util.Directorios.UtilDirectorios.Equals(itemUno.DirectorioNuevoDI, itemDos.DirectorioNuevoDI) Then
                                          Contadores.SumarUnoTotalRechazados()
-                                         laColeccionDeProblemas.Add(String.Format("[D{0:00}] PROBLEMA: En la lista de directorios (nuevos) hay nombres duplicados", Contadores.GetValorTotalRechazados))
-                                         laColeccionDeProblemas.Add(String.Format("[D{0:00}] [{1}]  DUPLICADO  [{2}]", Contadores.GetValorTotalRechazados, itemUno.DirectorioNuevoDI.FullName, itemDos.DirectorioNuevoDI.FullName))
+                                         SyncLock semaforoEntrada
+                                             laColeccionDeProblemas.Add(String.Format("[D{0:00}] PROBLEMA: En la lista de directorios (nuevos) hay nombres duplicados", Contadores.GetValorTotalRechazados))
+                                             laColeccionDeProblemas.Add(String.Format("[D{0:00}] [{1}]  DUPLICADO  [{2}]", Contadores.GetValorTotalRechazados, itemUno.DirectorioNuevoDI.FullName, itemDos.DirectorioNuevoDI.FullName))
+                                         End SyncLock
                                          bool_OK = False
                                          itemUno.SemaforoPuedoCambiarElNombre = False
                                          itemDos.SemaforoPuedoCambiarElNombre = False
@@ -705,8 +712,10 @@ Namespace LayerAccesoDatos
                                      bool_OK = False
                                      itemUno.SemaforoPuedoCambiarElNombre = False
                                      itemDos.SemaforoPuedoCambiarElNombre = False
-                                     laColeccionDeProblemas.Add(String.Format("[E{0:00}] PROBLEMA: Hay directorios nuevos y viejos con el mismo nombre ", Contadores.GetValorTotalRechazados))
-                                     laColeccionDeProblemas.Add(String.Format("[E{0:00}] [{1}]  DUPLICADO  [{2}]", Contadores.GetValorTotalRechazados, itemUno.DirectorioNuevoDI.FullName, itemDos.DirectorioNuevoDI.FullName))
+                                     SyncLock semaforoEntrada
+                                         laColeccionDeProblemas.Add(String.Format("[E{0:00}] PROBLEMA: Hay directorios nuevos y viejos con el mismo nombre ", Contadores.GetValorTotalRechazados))
+                                         laColeccionDeProblemas.Add(String.Format("[E{0:00}] [{1}]  DUPLICADO  [{2}]", Contadores.GetValorTotalRechazados, itemUno.DirectorioNuevoDI.FullName, itemDos.DirectorioNuevoDI.FullName))
+                                     End SyncLock
                                  Else
                                      Contadores.SumarUnoTotalAceptados()
                                  End If
