@@ -204,7 +204,8 @@ Public Class BuscarColisionesDeNombresDirectoriosGalvarelTask
 
             Me.TaskStatus = Tasks.TaskStatus.Faulted
             Me.IsBusy = False
-            SetResultadoValidacion = New ValidationResult(False, ex.Message)
+            ' Kept in ValidacionGlobal, which Finally stores as the result.
+            ValidacionGlobal = New ValidationResult(False, ex.Message)
 
         Finally
 
