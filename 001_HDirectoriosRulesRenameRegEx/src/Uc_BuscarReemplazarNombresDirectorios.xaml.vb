@@ -302,7 +302,7 @@ Public Class Uc_BuscarReemplazarNombresDirectorios
     ''' <summary>
     ''' Rebuilds the working set from the originals and shows it on the left. The right list is
     ''' emptied because any earlier preview no longer applies. Dispatcher.Invoke lets this run from
-    ''' worker threads, as the duplicate check loop does.
+    ''' worker threads too.
     ''' </summary>
     Private Sub AccionMostrarDirectoriosOriginalesListView()
 
@@ -753,9 +753,9 @@ Public Class Uc_BuscarReemplazarNombresDirectorios
         Dim encontradoFinTarea As Boolean = False
         ControlTextBoxInformesDelProceso.ZTextoInformes = $"Proceso [Buscar Repetidos]  Esperando finalización"
 
-        ' The status loop runs on a pool thread. The function returns before the loop finishes, so
-        ' callers get the result read right after Wait.
-        Task.Run(
+        ' Wait has already returned, so the status is final. The loop runs on the UI thread, which
+        ' owns the rename flag and the working set, and the function returns the result it builds.
+        Me.Dispatcher.Invoke(
             Sub()
                 Do
                     Select Case objGalvarelTask.TaskStatus
