@@ -262,6 +262,9 @@ Namespace LayerAccesoDatos
             totalTareas += MiColeccion.Count * MiColeccion.Count
             totalTareas += MiColeccion.Count * MiColeccion.Count
 
+            ' Each run counts from zero, so a later call on the same instance does not carry the
+            ' rejections of an earlier one.
+            Contadores.Clear()
             ' This stores the computed total in Contadores under this key, replacing any earlier
             ' value for the same key.
             Contadores.AddOrUpdate("Validaciones. Total Calculado", totalTareas)
