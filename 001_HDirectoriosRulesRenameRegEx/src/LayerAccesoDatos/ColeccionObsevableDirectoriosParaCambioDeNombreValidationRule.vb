@@ -262,6 +262,9 @@ Namespace LayerAccesoDatos
             totalTareas += MiColeccion.Count * MiColeccion.Count
             totalTareas += MiColeccion.Count * MiColeccion.Count
 
+            ' Each run counts from zero, so a later call on the same instance does not carry the
+            ' rejections of an earlier one.
+            Contadores.Clear()
             ' This stores the computed total in Contadores under this key, replacing any earlier
             ' value for the same key.
             Contadores.AddOrUpdate("Validaciones. Total Calculado", totalTareas)
@@ -381,7 +384,10 @@ Namespace LayerAccesoDatos
                         If itemUno.IsValid = False Then
                             ''  'Sacamos el primer error, y hasta que no arreglemos estamos
                             Contadores.SumarUnoTotalRechazados()
-                            laColeccionDeProblemas.Add(String.Format("[B{0:00}] PROBLEMA - [{1}] ", Contadores.GetValorTotalRechazados, itemUno.ResultadoValidacion.ErrorContent.ToString))
+                            ' The list is shared by the parallel iterations, so each add takes the lock.
+                            SyncLock semaforoEntrada
+                                laColeccionDeProblemas.Add(String.Format("[B{0:00}] PROBLEMA - [{1}] ", Contadores.GetValorTotalRechazados, itemUno.ResultadoValidacion.ErrorContent.ToString))
+                            End SyncLock
                             bool_OK = False
 
                         Else
@@ -493,8 +499,10 @@ Namespace LayerAccesoDatos
                                     bool_OK = False
                                     itemUno.SemaforoPuedoCambiarElNombre = False
                                     itemDos.SemaforoPuedoCambiarElNombre = False
-                                    laColeccionDeProblemas.Add(String.Format("[C{0:00}] PROBLEMA: En la lista de directorios (Viejos) hay nombres duplicados", Contadores.GetValorTotalRechazados))
-                                    laColeccionDeProblemas.Add(String.Format("[C{0:00}] [{1}]  DUPLICADO  [{2}]", Contadores.GetValorTotalRechazados, itemUno.DirectorioNuevoDI.FullName, itemDos.DirectorioNuevoDI.FullName))
+                                    SyncLock semaforoEntrada
+                                        laColeccionDeProblemas.Add(String.Format("[C{0:00}] PROBLEMA: En la lista de directorios (Viejos) hay nombres duplicados", Contadores.GetValorTotalRechazados))
+                                        laColeccionDeProblemas.Add(String.Format("[C{0:00}] [{1}]  DUPLICADO  [{2}]", Contadores.GetValorTotalRechazados, itemUno.DirectorioNuevoDI.FullName, itemDos.DirectorioNuevoDI.FullName))
+                                    End SyncLock
                                     itemUno.SemaforoPuedoCambiarElNombre = False
                                     itemDos.SemaforoPuedoCambiarElNombre = False
                                 Else
@@ -597,8 +605,10 @@ Namespace LayerAccesoDatos
                                      '' EN CASO que encontremos una incidencia, marcaremos ambos como que no se pueden tratar
                                      If Dll_Infraestructura2024.Util.Directorios.UtilDirectorios.Equals(itemUno.DirectorioNuevoDI, itemDos.DirectorioNuevoDI) Then
                                          Contadores.SumarUnoTotalRechazados()
-                                         laColeccionDeProblemas.Add(String.Format("[D{0:00}] PROBLEMA: En la lista de directorios (nuevos) hay nombres duplicados", Contadores.GetValorTotalRechazados))
-                                         laColeccionDeProblemas.Add(String.Format("[D{0:00}] [{1}]  DUPLICADO  [{2}]", Contadores.GetValorTotalRechazados, itemUno.DirectorioNuevoDI.FullName, itemDos.DirectorioNuevoDI.FullName))
+                                         SyncLock semaforoEntrada
+                                             laColeccionDeProblemas.Add(String.Format("[D{0:00}] PROBLEMA: En la lista de directorios (nuevos) hay nombres duplicados", Contadores.GetValorTotalRechazados))
+                                             laColeccionDeProblemas.Add(String.Format("[D{0:00}] [{1}]  DUPLICADO  [{2}]", Contadores.GetValorTotalRechazados, itemUno.DirectorioNuevoDI.FullName, itemDos.DirectorioNuevoDI.FullName))
+                                         End SyncLock
                                          bool_OK = False
                                          itemUno.SemaforoPuedoCambiarElNombre = False
                                          itemDos.SemaforoPuedoCambiarElNombre = False
@@ -705,8 +715,10 @@ Namespace LayerAccesoDatos
                                      bool_OK = False
                                      itemUno.SemaforoPuedoCambiarElNombre = False
                                      itemDos.SemaforoPuedoCambiarElNombre = False
-                                     laColeccionDeProblemas.Add(String.Format("[E{0:00}] PROBLEMA: Hay directorios nuevos y viejos con el mismo nombre ", Contadores.GetValorTotalRechazados))
-                                     laColeccionDeProblemas.Add(String.Format("[E{0:00}] [{1}]  DUPLICADO  [{2}]", Contadores.GetValorTotalRechazados, itemUno.DirectorioNuevoDI.FullName, itemDos.DirectorioNuevoDI.FullName))
+                                     SyncLock semaforoEntrada
+                                         laColeccionDeProblemas.Add(String.Format("[E{0:00}] PROBLEMA: Hay directorios nuevos y viejos con el mismo nombre ", Contadores.GetValorTotalRechazados))
+                                         laColeccionDeProblemas.Add(String.Format("[E{0:00}] [{1}]  DUPLICADO  [{2}]", Contadores.GetValorTotalRechazados, itemUno.DirectorioNuevoDI.FullName, itemDos.DirectorioNuevoDI.FullName))
+                                     End SyncLock
                                  Else
                                      Contadores.SumarUnoTotalAceptados()
                                  End If
