@@ -47,6 +47,19 @@ Public Class Part003Tests
         Assert.False(String.IsNullOrWhiteSpace(vo.GastosDelPrestamoDescripcionString))
     End Sub
 
+    ' Rule: a price edited after the costs were estimated moves the borrowed capital with it, so
+    ' the loan is worked out on the new price plus the costs.
+    <Fact>
+    Public Sub PrecioDeLaVivienda_CambiadoTrasGenerarGastos_ActualizaCapital()
+        Dim vo As New DatosPrestamoVO()
+        vo.PrecioDeLaVivienda = 200000D
+        vo.GastosDelPrestamoGenerar()
+
+        vo.PrecioDeLaVivienda = 250000D
+
+        Assert.Equal(250000D + vo.GastosDelPrestamo, vo.CapitalPrestado)
+    End Sub
+
     ' Job 3: Calcular of the loan, with the sample data: 11,234.56 at 2.50 % over 120 monthly instalments.
     <Fact>
     Public Sub ExecuteTrabajo_PrestamoDeEjemplo_CuotaTotalesTimYTae()

@@ -1057,8 +1057,8 @@ Public Class DatosPrestamoVO
         ' Resetear los datos que proceden de módulos
         Me.PrecioDeLaVivienda = Decimal.Zero
 
-        ' Order matters here. Price and gastos are cleared first because a change to
-        ' GastosDelPrestamo recomputes CapitalPrestado. CapitalPrestado is then set to 0, which
+        ' Order matters here. Price and gastos are cleared first because a change to either
+        ' recomputes CapitalPrestado. CapitalPrestado is then set to 0, which
         ' holds because both inputs are 0.
         Me.GastosDelPrestamo = Decimal.Zero
         Me.CapitalPrestado = Decimal.Zero ' Se regenera automáticamente
@@ -1183,15 +1183,16 @@ Public Class DatosPrestamoVO
             ' convertimos e los redondeamos a 2 decimales
             value = RedondearConDosDecimales(value)
 
-            ' Notifies only on a real change after rounding. Unlike GastosDelPrestamo, a new price
-            ' does not update CapitalPrestado. That update comes from GastosDelPrestamoGenerar,
-            ' from a later change of GastosDelPrestamo, or from a read of CapitalPrestado while
-            ' its field is 0.
+            ' Notifies only on a real change after rounding. Like GastosDelPrestamo, a new price
+            ' updates CapitalPrestado to price + gastos.
             If Not (Decimal.Equals(value, Me.campoPrecioDeLaVivienda)) Then
 
                 Call Me.OnPropertyChanging(NameOf(PrecioDeLaVivienda))
                 Me.campoPrecioDeLaVivienda = value
                 Call Me.OnPropertyChanged(NameOf(PrecioDeLaVivienda))
+
+                ' actualizamos el capital total (capital+gastos)
+                Me.CapitalPrestado = Me.PrecioDeLaVivienda + Me.GastosDelPrestamo
 
             End If
 
