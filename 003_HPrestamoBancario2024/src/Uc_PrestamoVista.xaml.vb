@@ -247,8 +247,8 @@ Public Class Uc_PrestamoVista
             Me.AuxRecalcularNumeroDeCuotas()
 
 
-            ' Value throws InvalidOperationException when no date is selected.
-            campoObjEnlazado.FechaFormalizacionPrestamo = Me.DatePickerFechaFormalizacion.SelectedDate.Value
+            ' With no date selected, the VO keeps the date it already holds.
+            campoObjEnlazado.FechaFormalizacionPrestamo = Me.DatePickerFechaFormalizacion.SelectedDate.GetValueOrDefault(campoObjEnlazado.FechaFormalizacionPrestamo)
 
             'Zona de proceso
             'Calculos necesarios
