@@ -488,9 +488,9 @@ EventManager.RegisterRoutedEvent("ZBotonCancelarPulsado",
         ' Trabajo interno
         '   Accion del comando : CANCEL
         AccionButtonCancelar()
-        ' The buttons are re-enabled as soon as cancellation is requested. The background run may
-        ' still be finishing at this point.
-        Call AuxActivarElButonCancelar(False)
+        ' Only Cancelar is disabled here. The background run may still be finishing, so Ejecutar
+        ' and Terminar are re-enabled by the run itself once it has ended.
+        campoElBotonCancelarEstaActivado = False
         e.Handled = True
 
     End Sub
