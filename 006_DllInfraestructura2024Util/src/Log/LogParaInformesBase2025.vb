@@ -962,11 +962,10 @@ Public MustInherit Class LogParaInformesBase2025
 #Region "Guardo volcado de Log en disco"
 
     ''' <summary>
-    ''' Async Sub: the caller regains control at the first Await and cannot wait for the file or
-    ''' catch errors from the save. Calling it twice in a row can overlap two writes to the same
-    ''' file.
+    ''' The write runs on the caller's thread: Save returns once the file is written, and a failed
+    ''' write reaches the caller as FileSaveException.
     ''' </summary>
-    Public Async Sub Save() _
+    Public Sub Save() _
         Implements ILogParaInformes2025.Save
 
         ' With no entries, no file is created and no backup is made. ToString runs here and again
@@ -993,7 +992,7 @@ Public MustInherit Class LogParaInformesBase2025
             ' footer and counter summary.
             ManejadorFichero.ValorEntradaTextoQueSeGraba = Me.ToString
 
-            Await ManejadorFichero.ExecuteSaveFileAsync()
+            ManejadorFichero.ExecuteSaveFile()
 
         End Using 'ManejadorFichero 
     End Sub
@@ -1002,7 +1001,7 @@ Public MustInherit Class LogParaInformesBase2025
     ''' Same sequence as Save, but into the given file. The cached NombreDeFicheroLogUsadoFI is
     ''' neither used nor changed, and the backup name is not recorded.
     ''' </summary>
-    Public Async Sub Save(paramNombreFicheroFileInfo As System.IO.FileInfo) _
+    Public Sub Save(paramNombreFicheroFileInfo As System.IO.FileInfo) _
         Implements ILogParaInformes2025.Save
 
         ' Returns without doing anything when the log is blank or the file is Nothing. Both
@@ -1023,7 +1022,7 @@ Public MustInherit Class LogParaInformesBase2025
             End Using 'salvacopia as FileHacerCopiaDeSeguridadGalvarel
             ManejadorFichero.ValorEntradaTextoQueSeGraba = Me.ToString
 
-            Await ManejadorFichero.ExecuteSaveFileAsync()
+            ManejadorFichero.ExecuteSaveFile()
 
         End Using 'ManejadorFichero 
     End Sub
