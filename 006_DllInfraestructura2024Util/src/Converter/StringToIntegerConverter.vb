@@ -45,8 +45,8 @@ Namespace Converter
         End Function
 
         ''' <summary>
-        ''' Returns the absolute value as text: -42 gives "42" and 0 gives "0", so the sign is lost
-        ''' on a round trip.
+        ''' Returns the value as text with its sign: -42 gives "-42" and 0 gives "0", so a round
+        ''' trip keeps the value.
         ''' </summary>
         Public Shared Function ConvertBack(unNumeroInteger As Integer) As String
             Return ConvertirNumeroToTexto(unNumeroInteger)
@@ -84,17 +84,12 @@ Namespace Converter
         ''' Devuelve un valor string numerico del valor dado 
         ''' </summary>
         ''' <param name="unNumeroInteger">Recibe un número  Integer con signo </param>
-        ''' <returns>Devuelve un string con digitos numericos, sin signo </returns>
+        ''' <returns>Devuelve un string con digitos numericos, con signo si es negativo </returns>
         ''' 
         Private Shared Function ConvertirNumeroToTexto(unNumeroInteger As Integer) As String
 
             If unNumeroInteger = 0 Then
                 Return "0"
-            End If
-
-            ' si es el valor entero negativo lo convierte en positivo 
-            If unNumeroInteger < 0 Then
-                unNumeroInteger = -unNumeroInteger
             End If
 
             Dim resultado As String
