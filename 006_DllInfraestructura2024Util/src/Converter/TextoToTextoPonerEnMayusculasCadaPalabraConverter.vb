@@ -58,8 +58,8 @@ Namespace Converter
                 'sin ser una MAYÚSCULA 08/01/2022
                 Dim latchTerminadoUnaPalabra As Boolean = False
 
-                ' Each character is tested against three classes. Anything in none of them, such
-                ' as '+', '$', tabs or line breaks, is dropped from the result.
+                ' Each character is tested against three classes. Tabs and line breaks count as
+                ' separators, and anything in none of the classes, such as '+' or '$', is kept as is.
                 For Each caracterActual As Char In paramFraseDeEntrada
 
                     contador = contador + 1
@@ -79,7 +79,7 @@ Namespace Converter
                         elTextoQueFormateamos.Append(caracterActual)
                     End If
 
-                    If Char.IsSeparator(caracterActual) Then
+                    If Char.IsSeparator(caracterActual) OrElse Char.IsControl(caracterActual) Then
                         ' Separator - chars used to separate segments of text 08/01/2022
                         bandera = True
                         latchTerminadoUnaPalabra = False
@@ -103,6 +103,11 @@ Namespace Converter
                             elTextoQueFormateamos.Append(caracterActual)
                         End If
 
+                    End If
+
+                    If Not (Char.IsPunctuation(caracterActual) OrElse Char.IsSeparator(caracterActual) OrElse
+                            Char.IsControl(caracterActual) OrElse Char.IsLetterOrDigit(caracterActual)) Then
+                        elTextoQueFormateamos.Append(caracterActual)
                     End If
 
                 Next
