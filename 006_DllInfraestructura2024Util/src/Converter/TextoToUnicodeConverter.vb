@@ -99,8 +99,8 @@ Namespace Converter
             Dim textoDeEntradaUTF16 As String = paramTextoUnicode
 
 
-            ' Input starting with '#' is returned unchanged, and none of its markers are decoded.
-            If textoDeEntradaUTF16.StartsWith("#"c) Then
+            ' Input without any '#' holds no markers and is returned unchanged.
+            If Not textoDeEntradaUTF16.Contains("#"c) Then
                 sResultado = textoDeEntradaUTF16
             Else
                 Dim i As Integer
