@@ -296,10 +296,9 @@ Namespace Converter
         Public Function Convert(value As Object, targetType As Type,
             parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.Convert
 
-            ' Null is rejected outside the Try, so this exception reaches the binding instead of
-            ' becoming UnsetValue.
+            ' A null source, as before the data loads, gives empty text.
             If value Is Nothing Then
-                Throw New ArgumentNullException(NameOf(value), "El valor de entrada no debe de ser nulo")
+                Return String.Empty
             End If
 
             ' targetType must be exactly String; a target property typed Object, for example,

@@ -32,9 +32,7 @@ Namespace Converter
 
             'Manejo de errores previstos
             If String.IsNullOrWhiteSpace(paramFraseDeEntrada) Then
-                ' Null, empty or blank input gives an empty string rather than an error. Only a
-                ' null value raises an error in the binding path, and that happens in Convert
-                ' below.
+                ' Null, empty or blank input gives an empty string rather than an error.
                 Return String.Empty
             End If
 
@@ -194,15 +192,15 @@ Namespace Converter
         End Function
 
         ''' <summary>
-        ''' Null throws, and the target must be exactly String, so binding to an Object-typed
-        ''' property throws. Errors inside the conversion return UnsetValue, so the binding falls
-        ''' back.
+        ''' Null gives empty text, and the target must be exactly String, so binding to an
+        ''' Object-typed property throws. Errors inside the conversion return UnsetValue, so the
+        ''' binding falls back.
         ''' </summary>
         Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.Convert
 
             'Controles previos
             If value Is Nothing Then
-                Throw New ArgumentNullException("value", "El valor de entrada no debe de ser nulo")
+                Return String.Empty
             End If
 
             If targetType IsNot GetType(String) Then

@@ -34,8 +34,8 @@ Namespace Converter
         ''' <remarks></remarks>
         Public Shared Function Convert(paramTextoNormal As String) As String
 
-            ' Null, empty or blank text throws here. Through the binding Convert below, that ends
-            ' as UnsetValue.
+            ' Null, empty or blank text throws here. Through the binding Convert below, empty or
+            ' blank text ends as UnsetValue.
             ArgumentException.ThrowIfNullOrWhiteSpace(paramTextoNormal, NameOf(paramTextoNormal))
 
             ' Char.ConvertFromUtf32 returns a string, and each Char keeps its single character:
@@ -282,8 +282,8 @@ Namespace Converter
         End Function
 
         ''' <summary>
-        ''' Null throws and the target must be exactly String. Conversion errors, including blank
-        ''' text, return UnsetValue.
+        ''' Null gives empty text and the target must be exactly String. Conversion errors,
+        ''' including blank text, return UnsetValue.
         ''' </summary>
         Public Function Convert(value As Object,
                                 targetType As Type,
@@ -292,7 +292,7 @@ Namespace Converter
 
             'Controles previos
             If value Is Nothing Then
-                Throw New ArgumentNullException("value", "El valor de entrada no debe de ser nulo")
+                Return String.Empty
             End If
 
             If targetType IsNot GetType(String) Then
