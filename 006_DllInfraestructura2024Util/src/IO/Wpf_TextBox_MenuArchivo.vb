@@ -198,9 +198,10 @@ Namespace IO
     ''' <summary>
     ''' Generar un unevo objeto Wpf_TextBox_MenuArchivo
     ''' </summary>
-    Public Shared Function CreateNew() As Wpf_TextBox_MenuArchivo
+    ''' <param name="paramReferenciaTextBox">TextBox cuyo contenido se gestiona</param>
+    Public Shared Function CreateNew(paramReferenciaTextBox As TextBox) As Wpf_TextBox_MenuArchivo
       '.........................................................
-      Return New Wpf_TextBox_MenuArchivo
+      Return New Wpf_TextBox_MenuArchivo(paramReferenciaTextBox)
     End Function
 
     ''' <summary>
