@@ -223,10 +223,10 @@ Namespace IO
       '.................................................................................
       Using objProcedeLeerFicheroTextoDeEntrada = New NombreDeFicheroOpenFileDialog2021
         'Asignar valor a elegir en la ventana de diálogo
-        objProcedeLeerFicheroTextoDeEntrada.FullName = Me.ObjLector.ValorEntradaNombreFicheroFI.FullName
+        objProcedeLeerFicheroTextoDeEntrada.FullName = Me.ObjLector.ValorEntradaNombreFicheroFI?.FullName
 
-        ' The preselected name reads FullName of the reader's file, so that value must not be
-        ' Nothing. Only a True result loads anything.
+        ' The reader's file, if any, is preselected; before the first Open or Save there is none.
+        ' Only a True result loads anything.
         Select Case objProcedeLeerFicheroTextoDeEntrada.ShowDialog()
           Case True
             '...........................................................................
@@ -267,7 +267,7 @@ Namespace IO
       '.................................................................................
       Using objProcedeLeerFicheroTextoDeEntrada = New NombreDeFicheroOpenFileDialog2021
         'Asignar valor a elegir en la ventana de diálogo
-        objProcedeLeerFicheroTextoDeEntrada.FullName = Me.ObjLector.ValorEntradaNombreFicheroFI.FullName
+        objProcedeLeerFicheroTextoDeEntrada.FullName = Me.ObjLector.ValorEntradaNombreFicheroFI?.FullName
 
         Select Case objProcedeLeerFicheroTextoDeEntrada.ShowDialog()
           Case True
