@@ -362,7 +362,7 @@ Namespace IO
       Using wGrabar As New WpfShowFileDialog
         wGrabar.TituloCuadroDialogo = "Proporciona un nombre de fichero para guardar datos"
         wGrabar.FicheroSalidaValorPorDefecto = Me.NombreFicheroFI
-        objProcedeGrabarFichero = wGrabar.ShowOpenFileDialog
+        objProcedeGrabarFichero = wGrabar.ShowSaveFileDialog
       End Using
       If Not objProcedeGrabarFichero Is Nothing Then
         '...........................................................................
