@@ -32,9 +32,7 @@ Namespace Converter
 
             'Manejo de errores previstos
             If String.IsNullOrWhiteSpace(paramFraseDeEntrada) Then
-                ' Null, empty or blank input gives an empty string rather than an error. Only a
-                ' null value raises an error in the binding path, and that happens in Convert
-                ' below.
+                ' Null, empty or blank input gives an empty string rather than an error.
                 Return String.Empty
             End If
 
@@ -58,8 +56,8 @@ Namespace Converter
                 'sin ser una MAYÚSCULA 08/01/2022
                 Dim latchTerminadoUnaPalabra As Boolean = False
 
-                ' Each character is tested against three classes. Anything in none of them, such
-                ' as '+', '$', tabs or line breaks, is dropped from the result.
+                ' Each character is tested against three classes. Tabs and line breaks count as
+                ' separators, and anything in none of the classes, such as '+' or '$', is kept as is.
                 For Each caracterActual As Char In paramFraseDeEntrada
 
                     contador = contador + 1
@@ -79,7 +77,7 @@ Namespace Converter
                         elTextoQueFormateamos.Append(caracterActual)
                     End If
 
-                    If Char.IsSeparator(caracterActual) Then
+                    If Char.IsSeparator(caracterActual) OrElse Char.IsControl(caracterActual) Then
                         ' Separator - chars used to separate segments of text 08/01/2022
                         bandera = True
                         latchTerminadoUnaPalabra = False
@@ -103,6 +101,11 @@ Namespace Converter
                             elTextoQueFormateamos.Append(caracterActual)
                         End If
 
+                    End If
+
+                    If Not (Char.IsPunctuation(caracterActual) OrElse Char.IsSeparator(caracterActual) OrElse
+                            Char.IsControl(caracterActual) OrElse Char.IsLetterOrDigit(caracterActual)) Then
+                        elTextoQueFormateamos.Append(caracterActual)
                     End If
 
                 Next
@@ -189,15 +192,15 @@ Namespace Converter
         End Function
 
         ''' <summary>
-        ''' Null throws, and the target must be exactly String, so binding to an Object-typed
-        ''' property throws. Errors inside the conversion return UnsetValue, so the binding falls
-        ''' back.
+        ''' Null gives empty text, and the target must be exactly String, so binding to an
+        ''' Object-typed property throws. Errors inside the conversion return UnsetValue, so the
+        ''' binding falls back.
         ''' </summary>
         Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.Convert
 
             'Controles previos
             If value Is Nothing Then
-                Throw New ArgumentNullException("value", "El valor de entrada no debe de ser nulo")
+                Return String.Empty
             End If
 
             If targetType IsNot GetType(String) Then

@@ -198,9 +198,10 @@ Namespace IO
     ''' <summary>
     ''' Generar un unevo objeto Wpf_TextBox_MenuArchivo
     ''' </summary>
-    Public Shared Function CreateNew() As Wpf_TextBox_MenuArchivo
+    ''' <param name="paramReferenciaTextBox">TextBox cuyo contenido se gestiona</param>
+    Public Shared Function CreateNew(paramReferenciaTextBox As TextBox) As Wpf_TextBox_MenuArchivo
       '.........................................................
-      Return New Wpf_TextBox_MenuArchivo
+      Return New Wpf_TextBox_MenuArchivo(paramReferenciaTextBox)
     End Function
 
     ''' <summary>
@@ -222,10 +223,10 @@ Namespace IO
       '.................................................................................
       Using objProcedeLeerFicheroTextoDeEntrada = New NombreDeFicheroOpenFileDialog2021
         'Asignar valor a elegir en la ventana de diálogo
-        objProcedeLeerFicheroTextoDeEntrada.FullName = Me.ObjLector.ValorEntradaNombreFicheroFI.FullName
+        objProcedeLeerFicheroTextoDeEntrada.FullName = Me.ObjLector.ValorEntradaNombreFicheroFI?.FullName
 
-        ' The preselected name reads FullName of the reader's file, so that value must not be
-        ' Nothing. Only a True result loads anything.
+        ' The reader's file, if any, is preselected; before the first Open or Save there is none.
+        ' Only a True result loads anything.
         Select Case objProcedeLeerFicheroTextoDeEntrada.ShowDialog()
           Case True
             '...........................................................................
@@ -266,7 +267,7 @@ Namespace IO
       '.................................................................................
       Using objProcedeLeerFicheroTextoDeEntrada = New NombreDeFicheroOpenFileDialog2021
         'Asignar valor a elegir en la ventana de diálogo
-        objProcedeLeerFicheroTextoDeEntrada.FullName = Me.ObjLector.ValorEntradaNombreFicheroFI.FullName
+        objProcedeLeerFicheroTextoDeEntrada.FullName = Me.ObjLector.ValorEntradaNombreFicheroFI?.FullName
 
         Select Case objProcedeLeerFicheroTextoDeEntrada.ShowDialog()
           Case True
@@ -361,7 +362,7 @@ Namespace IO
       Using wGrabar As New WpfShowFileDialog
         wGrabar.TituloCuadroDialogo = "Proporciona un nombre de fichero para guardar datos"
         wGrabar.FicheroSalidaValorPorDefecto = Me.NombreFicheroFI
-        objProcedeGrabarFichero = wGrabar.ShowOpenFileDialog
+        objProcedeGrabarFichero = wGrabar.ShowSaveFileDialog
       End Using
       If Not objProcedeGrabarFichero Is Nothing Then
         '...........................................................................
