@@ -209,6 +209,16 @@ Namespace Tests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub NombreFicheroStringValidationRule_UnaRaizSinCarpetaPadreDaUnResultado()
+            ' A root has no parent directory, so GetDirectoryName gives Nothing.
+            Using regla As New NombreFicheroStringValidationRule(OpcionesDeBusquedaVO.CreateNew)
+                Dim resultado As ResultadoValidacionPersonalizada = regla.Validate(Path.GetPathRoot(carpeta))
+                Assert.False(resultado.IsValid)
+                Assert.Equal(TipoProblemaValidacionE.FileNotFoundException, resultado.TipoProblema)
+            End Using
+        End Sub
+
         ' ---- Authors (UnAutorVO) ----
 
         <Fact>

@@ -186,9 +186,9 @@ Namespace Util.Ficheros.Busquedas
             Dim strRutaFichero As String = System.IO.Path.GetDirectoryName(NombreCompletoFicheroQueSeAnalizaString)
             ' Directories of three characters or fewer are not checked. For example, "c:\a.txt"
             ' gives "c:\" (length 3) and is skipped, while "c:\Datos\a.txt" gives "c:\Datos"
-            ' (length 8), which must exist. A bare "a.txt" gives an empty directory and is also
-            ' skipped.
-            If strRutaFichero.Length > 3 Then
+            ' (length 8), which must exist. A bare "a.txt" gives an empty directory and a root
+            ' such as "c:\" gives Nothing; both are also skipped.
+            If strRutaFichero IsNot Nothing AndAlso strRutaFichero.Length > 3 Then
                 Try
                     Dim di As New IO.DirectoryInfo(strRutaFichero)
                     If di.Exists = False Then
