@@ -863,24 +863,29 @@ Public Class UC_OpenFolder2024
 
         'VEMOS SI ES DIRECTORIO Y/O FICHERO:
         If Not String.IsNullOrWhiteSpace(datos) Then
-            Dim di As New DirectoryInfo(datos)
-            ' Refresh reads the current state of the disk before Exists is checked.
-            di.Refresh()
-            If di.Exists Then
-                ' FullName resolves relative text against the process working directory. For
-                ' example, dropped text "docs" becomes that directory's full path if a "docs"
-                ' folder exists there.
-                GetDirectorioArrastrado = di.FullName
-            Else
-                ' An existing file resolves to its containing folder, so "C:\Temp\a.txt" gives
-                ' "C:\Temp". A path that is neither a folder nor a file leaves the result as
-                ' Nothing.
-                Dim fi As New FileInfo(datos)
-                fi.Refresh()
-                If fi.Exists Then
-                    GetDirectorioArrastrado = fi.DirectoryName
+            Try
+                Dim di As New DirectoryInfo(datos)
+                ' Refresh reads the current state of the disk before Exists is checked.
+                di.Refresh()
+                If di.Exists Then
+                    ' FullName resolves relative text against the process working directory. For
+                    ' example, dropped text "docs" becomes that directory's full path if a "docs"
+                    ' folder exists there.
+                    GetDirectorioArrastrado = di.FullName
+                Else
+                    ' An existing file resolves to its containing folder, so "C:\Temp\a.txt" gives
+                    ' "C:\Temp". A path that is neither a folder nor a file leaves the result as
+                    ' Nothing.
+                    Dim fi As New FileInfo(datos)
+                    fi.Refresh()
+                    If fi.Exists Then
+                        GetDirectorioArrastrado = fi.DirectoryName
+                    End If
                 End If
-            End If
+            Catch ex As Exception
+                ' Text that cannot be read as a path (for example one holding a NUL character)
+                ' is no folder, so the result stays Nothing.
+            End Try
 
             ' This also runs on every DragEnter and DragOver. ZValueChanged therefore fires again
             ' and again while the pointer moves over the box, before any drop, and whether or not

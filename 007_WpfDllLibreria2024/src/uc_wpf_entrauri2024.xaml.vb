@@ -514,14 +514,19 @@ Partial Public Class Uc_Wpf_EntraUri2024
     Private Function AuxExtraerNombreFichero(textorecibido As String) As String
         Dim retorno As String = String.Empty
         If String.IsNullOrWhiteSpace(textorecibido) = False Then
-            Dim objFichero As FileInfo = New FileInfo(textorecibido)
-            ' Refresh reads the file state now rather than a cached one. A folder gives Exists =
-            ' False and is rejected.
-            objFichero.Refresh()
-            If objFichero.Exists = True Then
-                ' FullName turns a relative name into an absolute path.
-                retorno = objFichero.FullName
-            End If
+            Try
+                Dim objFichero As FileInfo = New FileInfo(textorecibido)
+                ' Refresh reads the file state now rather than a cached one. A folder gives Exists =
+                ' False and is rejected.
+                objFichero.Refresh()
+                If objFichero.Exists = True Then
+                    ' FullName turns a relative name into an absolute path.
+                    retorno = objFichero.FullName
+                End If
+            Catch ex As Exception
+                ' Text that cannot be read as a path (for example one holding a NUL character)
+                ' names no file, so the result stays empty.
+            End Try
         End If
         Return retorno
     End Function
