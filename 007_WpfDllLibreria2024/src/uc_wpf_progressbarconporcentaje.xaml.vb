@@ -15,8 +15,8 @@ Public Class UC_Wpf_ProgressBarConPorcentaje
     Private updatePbDelegate As UpdateProgressBarDelegate
 
     ''' <summary>
-    ''' Only the bar write goes through Dispatcher.Invoke. The label assignment after it uses the
-    ''' calling thread.
+    ''' The bar and the label are both written inside Dispatcher.Invoke, so the value may be set
+    ''' from any thread.
     ''' </summary>
     Public Overloads Property Value() As Double
         Get
@@ -29,11 +29,11 @@ Public Class UC_Wpf_ProgressBarConPorcentaje
             Dispatcher.Invoke(
               Sub()
                   ProgressBarBarra.Value = value
+                  ' The raw value is printed, not a share of Maximum, so it reads as a percentage
+                  ' only while the range stays 0 to 100 as set in the XAML. For example, 7.5 gives
+                  ' "07.50 %" and 100 gives "100.00 %".
+                  TextBlockPorcentaje.Text = String.Format("{0,5:00.00} %", value)
               End Sub)
-            ' The raw value is printed, not a share of Maximum, so it reads as a percentage only
-            ' while the range stays 0 to 100 as set in the XAML. For example, 7.5 gives "07.50 %"
-            ' and 100 gives "100.00 %".
-            TextBlockPorcentaje.Text = String.Format("{0,5:00.00} %", value)
         End Set
     End Property
 
