@@ -516,9 +516,9 @@ Partial Public Class Uc_Wpf_SaveFileDialog2024
 
         Get
             ' ZSetError sets DescripcionDelError and only ZResetError or a successful validation
-            ' clear it, so a failure found by ZValidarLaEntrada shows the error button but leaves
-            ' this value False.
-            Return Not String.IsNullOrWhiteSpace(Me.DescripcionDelError)
+            ' clear it. A failure found by ZValidarLaEntrada only shows the error button, so a
+            ' visible error button counts as an error too.
+            Return Not String.IsNullOrWhiteSpace(Me.DescripcionDelError) OrElse Me.ButtonError.Visibility = Visibility.Visible
         End Get
 
     End Property
