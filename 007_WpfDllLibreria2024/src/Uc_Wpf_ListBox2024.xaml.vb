@@ -125,7 +125,7 @@ Public Class Uc_Wpf_ListBox2024
             ZDeserializaJsonOpenFileDialog()
 
         Catch ex As Exception
-            RaiseEvent ZEventoSaveFileSoap(Me, New EventArgs)
+            RaiseEvent ZEventoLoadFileSoap(Me, New EventArgs)
         End Try
 
         e.Handled = True
