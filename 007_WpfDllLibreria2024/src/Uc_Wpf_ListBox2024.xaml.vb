@@ -151,7 +151,7 @@ Public Class Uc_Wpf_ListBox2024
             End If
 
         Catch ex As Exception
-            RaiseEvent ZEventoLoadFileSoap(Me, New EventArgs)
+            RaiseEvent ZEventoSaveFileSoap(Me, New EventArgs)
         End Try
 
         e.Handled = True
