@@ -518,8 +518,11 @@ Public Class UC_OpenFolder2024
         Dim ucDirectorio As UC_OpenFolder2024 = TryCast(target, UC_OpenFolder2024)
         'New valor de la propiedad a modificar en Text del TextBox:
         If e.NewValue Is Nothing Then
-            ' If ZText is set to Nothing, the callback stops here. The TextBox keeps its old text,
-            ' while the ZText getter reports an empty string.
+            ' If ZText is set to Nothing, the TextBox is emptied, as the ZText getter reports an
+            ' empty string, and the callback stops here.
+            If ucDirectorio IsNot Nothing AndAlso ucDirectorio.TextBoxDirectorio IsNot Nothing Then
+                ucDirectorio.TextBoxDirectorio.Text = String.Empty
+            End If
             Exit Sub
         End If
 
