@@ -235,13 +235,18 @@ Public Class Uc_PrestamoVista
         If campoObjEnlazado IsNot Nothing Then
 
             'All Update
-            campoObjEnlazado.PrecioDeLaVivienda = DecimalToStringFormateadoEspañolConverter.ConvertBackToDecimal(TextBoxPrecioDeLaVivienda.Text)
-            campoObjEnlazado.GastosDelPrestamo = DecimalToStringFormateadoEspañolConverter.ConvertBackToDecimal(TextBoxGastos.Text)
-            campoObjEnlazado.CapitalPrestado = DecimalToStringFormateadoEspañolConverter.ConvertBackToDecimal(TextBoxCapitalPrestamo.Text)
-            campoObjEnlazado.InteresAnual = DecimalToStringFormateadoEspañolConverter.ConvertBackToDecimal(TextBoxInteresAnual.Text)
-            ' Convert.ToInt32 rounds half to even (120,5 becomes 120 and 121,5 becomes 122). A
-            ' value outside the Int32 range throws OverflowException.
-            campoObjEnlazado.DuracionPrestamoMeses = Convert.ToInt32(DecimalToStringFormateadoEspañolConverter.ConvertBackToDecimal(TextBoxDuracionPrestamoMeses.Text))
+            ' A box whose text is no valid value (not a number, negative, a term over 600 months)
+            ' stops the calculation here, and the results are not recomputed.
+            Try
+                campoObjEnlazado.PrecioDeLaVivienda = DecimalToStringFormateadoEspañolConverter.ConvertBackToDecimal(TextBoxPrecioDeLaVivienda.Text)
+                campoObjEnlazado.GastosDelPrestamo = DecimalToStringFormateadoEspañolConverter.ConvertBackToDecimal(TextBoxGastos.Text)
+                campoObjEnlazado.CapitalPrestado = DecimalToStringFormateadoEspañolConverter.ConvertBackToDecimal(TextBoxCapitalPrestamo.Text)
+                campoObjEnlazado.InteresAnual = DecimalToStringFormateadoEspañolConverter.ConvertBackToDecimal(TextBoxInteresAnual.Text)
+                ' Convert.ToInt32 rounds half to even (120,5 becomes 120 and 121,5 becomes 122).
+                campoObjEnlazado.DuracionPrestamoMeses = Convert.ToInt32(DecimalToStringFormateadoEspañolConverter.ConvertBackToDecimal(TextBoxDuracionPrestamoMeses.Text))
+            Catch ex As Exception
+                Exit Sub
+            End Try
             campoObjEnlazado.FormaPagoPrestamo = MyComboBoxFormaDeHacerLosPagos.ZValorToCampoEnumerado
             'Recalculado del número de cuotas para que se vea en su TextBox
             Me.AuxRecalcularNumeroDeCuotas()
@@ -410,7 +415,12 @@ Public Class Uc_PrestamoVista
 
         If campoObjEnlazado IsNot Nothing Then
 
-            campoObjEnlazado.GastosDelPrestamo = DecimalToStringFormateadoEspañolConverter.ConvertBackToDecimal(TextBoxGastos.Text)
+            ' Text that is no valid amount leaves the data as it is; the box's rule marks it.
+            Try
+                campoObjEnlazado.GastosDelPrestamo = DecimalToStringFormateadoEspañolConverter.ConvertBackToDecimal(TextBoxGastos.Text)
+            Catch ex As Exception
+                Exit Sub
+            End Try
 
             ' Any change to gastos clears the capital, which disables RCBotonCalcularPrestamo
             ' until a positive capital is entered.
@@ -435,9 +445,13 @@ Public Class Uc_PrestamoVista
 
         If campoObjEnlazado IsNot Nothing Then
 
-            ' Non-numeric text is handed straight to ConvertBackToDecimal, and the result is
-            ' rounded half to even by Convert.ToInt32.
-            campoObjEnlazado.DuracionPrestamoMeses = Convert.ToInt32(DecimalToStringFormateadoEspañolConverter.ConvertBackToDecimal(TextBoxDuracionPrestamoMeses.Text))
+            ' The result is rounded half to even by Convert.ToInt32. Text that is no valid term
+            ' (not a number, negative or over 600 months) leaves the data as it is.
+            Try
+                campoObjEnlazado.DuracionPrestamoMeses = Convert.ToInt32(DecimalToStringFormateadoEspañolConverter.ConvertBackToDecimal(TextBoxDuracionPrestamoMeses.Text))
+            Catch ex As Exception
+                Exit Sub
+            End Try
             campoObjEnlazado.FormaPagoPrestamo = MyComboBoxFormaDeHacerLosPagos.ZValorToCampoEnumerado
             'NumeroDeCuotas
             TextBoxNumeroDeCuotas.Text = DecimalToStringFormateadoEspañolConverter.ConvertToStringEspañol(campoObjEnlazado.NumeroTotalDeCuotas)
