@@ -337,6 +337,8 @@ Public Class FotosComprobarEstandarNombresGalvarel
             Catch ex As Exception
                 Me.TaskStatus = Tasks.TaskStatus.Faulted
                 Me.IsBusy = False
+                ' The report says the walk stopped, so the totals below are not read as complete.
+                Me.ILog.WriteEntryError(String.Format("Grupo de subprocesos - Error, recorrido incompleto [{0}]", ex.Message))
             Finally
                 ' Runs after success and after an exception, so the report always ends with the
                 ' totals and /Eof, and the counters are always released.
@@ -465,7 +467,7 @@ Public Class FotosComprobarEstandarNombresGalvarel
 
         ' Only the files directly in this folder; subfolders are reached through the recursion. A
         ' folder that cannot be read throws here, and the exception reaches the Catch in
-        ' HacerElTrabajo, which sets Faulted.
+        ' HacerElTrabajo, which sets Faulted and writes the error to the report.
         Dim ficheros As FileInfo() = paramDirectorioDI.GetFiles
         Dim TextoEXT As String = "LandavelLog"
 
