@@ -76,7 +76,8 @@ Partial Public Class Uc_FotosComprobarEstandarNombres
             objComprobarFotos.ValorEntradaSeEscribeElLog = True
 
             ' If the token is already cancelled, the work never starts and the Await throws. Once
-            ' the work has started, only the checker can observe the token.
+            ' the work has started, only the checker can observe the token. A start folder that
+            ' cannot be read throws too; the Catch shows the message and no report is built.
             comprobacionEnCurso = True
             Try
                 Await Task.Run(Sub()
@@ -84,6 +85,9 @@ Partial Public Class Uc_FotosComprobarEstandarNombres
                                    objComprobarFotos.ExecuteTrabajo()
 
                                End Sub, tokenCancellation)
+            Catch ex As Exception
+                ControlTextBoxInformesDelProceso.ZTextoInformesAppendLine(ex.Message)
+                Exit Sub
             Finally
                 comprobacionEnCurso = False
                 CommandManager.InvalidateRequerySuggested()
