@@ -409,7 +409,8 @@ Public Class Uc_PrestamoVista
 
     ''' <summary>
     ''' Setting TextBoxGastos.Text from inside this handler raises TextChanged again whenever the
-    ''' formatted text differs. The nesting stops once formatting returns the same text.
+    ''' formatted text differs. The nesting stops once formatting returns the same text. While the
+    ''' user types in the box (it has the keyboard focus) its text is left as typed.
     ''' </summary>
     Private Sub TextBoxGastos_TextChanged(sender As Object, e As TextChangedEventArgs) Handles TextBoxGastos.TextChanged
 
@@ -422,13 +423,18 @@ Public Class Uc_PrestamoVista
                 Exit Sub
             End Try
 
-            ' Any change to gastos clears the capital, which disables RCBotonCalcularPrestamo
-            ' until a positive capital is entered.
+            ' The 0 does not stay: the CapitalPrestado getter gives back price + gastos, so the
+            ' capital box shows price + gastos and a capital typed there by hand is replaced.
             campoObjEnlazado.CapitalPrestado = 0D
             TextBoxCapitalPrestamo.Text = DecimalToStringFormateadoEspañolConverter.ConvertToStringEspañol(campoObjEnlazado.CapitalPrestado)
 
             'Update
-            TextBoxGastos.Text = DecimalToStringFormateadoEspañolConverter.ConvertToStringEspañol(campoObjEnlazado.GastosDelPrestamo)
+            ' Rewriting the text while the user types would move the caret to the start and the
+            ' next keystrokes would land inside the formatted text, so it is formatted only while
+            ' the box does not have the keyboard focus (text set from code).
+            If Not TextBoxGastos.IsKeyboardFocused Then
+                TextBoxGastos.Text = DecimalToStringFormateadoEspañolConverter.ConvertToStringEspañol(campoObjEnlazado.GastosDelPrestamo)
+            End If
 
             TextBoxGastos.Focus()
         End If
