@@ -20,10 +20,9 @@ Public Interface ILogSencillo2020
   Sub WriteEntry(paramFormato As String, ParamArray ParamArgs() As Object)
   Sub WriteEntry(paramEntryType As MyEventLogEntryType, paramLocalizacionDelEvento As String, paramTextoDelEvento As String)
   ''' <summary>
-  ''' A Sub, not a Function returning Task, so callers have no handle to wait on the write or catch
-  ''' its errors.
+  ''' The returned Task lets callers wait on the write and catch its errors.
   ''' </summary>
-  Sub WriteEntryAsyncrono(paramEntryType As MyEventLogEntryType, paramLocalizacionDelEvento As String, paramTextoDelEvento As String)
+  Function WriteEntryAsyncrono(paramEntryType As MyEventLogEntryType, paramLocalizacionDelEvento As String, paramTextoDelEvento As String) As System.Threading.Tasks.Task
 
   ''' <summary>
   ''' CallerFilePath makes the compiler fill in the caller's source file path when the argument is
@@ -34,7 +33,7 @@ Public Interface ILogSencillo2020
   Sub WriteEntryWarning(paramTextoDelEvento As String, <CallerFilePath()> Optional paramRutaCompletaClaseLlamadora As String = Nothing)
 
   Sub WriteEntry(paramLineaLog As LineaLog2020)
-  Sub WriteEntryAsyncrono(paramLineaLog As LineaLog2020)
+  Function WriteEntryAsyncrono(paramLineaLog As LineaLog2020) As System.Threading.Tasks.Task
 
   Sub Flush()
 

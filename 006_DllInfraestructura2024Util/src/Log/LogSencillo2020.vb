@@ -751,12 +751,12 @@ Public Class LogSencillo2020
     ''' <param name="paramLocalizacionDelEvento"></param>
     ''' <param name="paramTextoDelEvento"></param>
     ''' <remarks></remarks>
-    Sub WriteEntryAsyncrono(paramEntryType As MyEventLogEntryType,
+    Function WriteEntryAsyncrono(paramEntryType As MyEventLogEntryType,
                    paramLocalizacionDelEvento As String,
-                   paramTextoDelEvento As String) Implements ILogSencillo2020.WriteEntryAsyncrono
+                   paramTextoDelEvento As String) As System.Threading.Tasks.Task Implements ILogSencillo2020.WriteEntryAsyncrono
         '
         ' si te mandan un texto vacio
-        If String.IsNullOrWhiteSpace(paramTextoDelEvento) Then Exit Sub
+        If String.IsNullOrWhiteSpace(paramTextoDelEvento) Then Return System.Threading.Tasks.Task.CompletedTask
 
         ' Preguntar si el fichero está abierto
         If campoObjEscritor Is Nothing Then
@@ -787,9 +787,9 @@ Public Class LogSencillo2020
         laLinea = New LineaLog2020(paramEntryType, paramLocalizacionDelEvento, paramTextoDelEvento)
 
         ' mandar escribir el log
-        WriteEntryAsyncrono(laLinea)
+        Return WriteEntryAsyncrono(laLinea)
 
-    End Sub
+    End Function
 
 
     ''' <summary>
@@ -1002,14 +1002,13 @@ Public Class LogSencillo2020
     ''' </summary>
     ''' <param name="paramLineaLog"></param>
     ''' <remarks></remarks>
-    Public Overridable Async Sub WriteEntryAsyncrono(paramLineaLog As LineaLog2020) Implements ILogSencillo2020.WriteEntryAsyncrono
+    Public Overridable Async Function WriteEntryAsyncrono(paramLineaLog As LineaLog2020) As System.Threading.Tasks.Task Implements ILogSencillo2020.WriteEntryAsyncrono
         '
         ' comprobar en la entrada
-        If paramLineaLog Is Nothing Then Exit Sub
+        If paramLineaLog Is Nothing Then Exit Function
 
-        ' As an Async Sub this cannot be awaited. The caller gets control back at the first Await,
-        ' and an exception raised after that point reaches the captured synchronization context,
-        ' not the caller.
+        ' The caller gets control back at the first Await. Any exception raised here, also the
+        ' one for a missing writer, ends in the returned Task, which the caller awaits to see it.
         Try
             '
             ' Preguntar si el fichero está abierto
@@ -1060,7 +1059,7 @@ Public Class LogSencillo2020
                 Me.campoSemaforoCopiaSeguridadRealizada, EXTENSION_POR_DEFECTO, Me.campoObjEscritor,
                 contenido, ex)
         End Try
-    End Sub
+    End Function
 
     ''' <summary>
     ''' Escribe la linea y vacia el escritor de forma asincrona

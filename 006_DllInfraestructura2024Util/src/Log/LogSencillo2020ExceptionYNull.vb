@@ -216,11 +216,11 @@ Public Class LogSencillo2020Null
 
     End Sub
 
-    Public Sub WriteEntryAsyncrono(ByVal paramEntryType As MyEventLogEntryType,
+    Public Function WriteEntryAsyncrono(ByVal paramEntryType As MyEventLogEntryType,
                                    ByVal paramLocalizacionDelEvento As String,
-                                   ByVal paramTextoDelEvento As String) Implements ILogSencillo2020.WriteEntryAsyncrono
-
-    End Sub
+                                   ByVal paramTextoDelEvento As String) As System.Threading.Tasks.Task Implements ILogSencillo2020.WriteEntryAsyncrono
+        Return System.Threading.Tasks.Task.CompletedTask
+    End Function
 
     ''' <summary>
     ''' The caller path is filled in at the call site and then ignored.
@@ -245,9 +245,9 @@ Public Class LogSencillo2020Null
 
     End Sub
 
-    Public Overridable Sub WriteEntryAsyncrono(ByVal paramLineaLog As LineaLog2020) Implements ILogSencillo2020.WriteEntryAsyncrono
-
-    End Sub
+    Public Overridable Function WriteEntryAsyncrono(ByVal paramLineaLog As LineaLog2020) As System.Threading.Tasks.Task Implements ILogSencillo2020.WriteEntryAsyncrono
+        Return System.Threading.Tasks.Task.CompletedTask
+    End Function
 
     Public Sub Flush() Implements ILogSencillo2020.Flush
 
