@@ -231,6 +231,35 @@ Namespace Tests
             Assert.Contains("name=Ana", autor.ToListaDeValoresDublinCore())
         End Sub
 
+        <Fact>
+        Public Sub UnAutorVO_UnFicheroGuardadoSeAbreYUnoQueNoEsXmlBienFormadoLanzaExcepcion()
+            Dim fichero As String = Path.Combine(carpeta, "autor.xml")
+            Using autor As UnAutorVO = UnAutorVO.CreateNew()
+                autor.Nombre = "Ana"
+                autor.TipoDeAutor = EnumTipoAutor.Autor
+                autor.XMLSaveFile(fichero)
+            End Using
+
+            Using leido As UnAutorVO = UnAutorVO.CreateNew()
+                leido.XMLOpenFile(fichero)
+                Assert.Equal("Ana", leido.Nombre)
+                Assert.Equal(EnumTipoAutor.Autor, leido.TipoDeAutor)
+
+                ' A truncated file is an error for the caller, not an empty author.
+                File.WriteAllText(fichero, "<UnAutorVO><Nombre>Ana</Nombre>", System.Text.Encoding.Unicode)
+                Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Function() leido.XMLOpenFile(fichero))
+                Assert.IsType(Of System.Xml.XmlException)(ex.InnerException)
+            End Using
+
+            ' UnaUriVO reads its files the same way.
+            Dim ficheroUri As String = Path.Combine(carpeta, "uri.xml")
+            File.WriteAllText(ficheroUri, "<UnaUriVO><UriGenerada>http://a.example</UriGenerada>", System.Text.Encoding.Unicode)
+            Using uri As UnaUriVO = UnaUriVO.CreateNew()
+                Dim exUri As Exception = Assert.ThrowsAny(Of Exception)(Function() uri.XMLOpenFile(ficheroUri))
+                Assert.IsType(Of System.Xml.XmlException)(exUri.InnerException)
+            End Using
+        End Sub
+
     End Class
 
 End Namespace

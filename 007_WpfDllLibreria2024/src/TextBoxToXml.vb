@@ -615,8 +615,8 @@
             End Using
             'Ahora la cadena la llevo al XMLDocumento
             XMLFromCadena(zcadenaEnXML)
-            ' The raw file text is returned even when XMLFromCadena silently stopped on a
-            ' malformed document. A returned string does not prove the fields were loaded.
+            ' A malformed document makes XMLFromCadena throw XmlException, which the general
+            ' Catch below wraps, so no file text is returned for it.
             Return zcadenaEnXML
         Catch ex As IO.FileNotFoundException
             Using miSW As New IO.StringWriter
@@ -871,9 +871,10 @@
         End If
         '
         Reset()
-        ' A malformed document or a bad cast ends reading silently. Fields read before the
-        ' error keep their new values and the rest keep the defaults from Reset. Any other
-        ' error is wrapped in a plain Exception with the original as inner exception.
+        ' A bad cast ends reading silently, and a malformed document is rethrown as its
+        ' XmlException. Fields read before the error keep their new values and the rest keep
+        ' the defaults from Reset. Any other error is wrapped in a plain Exception with the
+        ' original as inner exception.
         Try
             'Abrimos el objeto para lectura de XML'
             Using miStream As New IO.MemoryStream(2048)
@@ -932,6 +933,8 @@
                 End Using
             End Using
         Catch ex As Xml.XmlException
+            'XML mal formado: se relanza para que el llamador lo sepa
+            Throw
         Catch ex As System.InvalidCastException
         Catch ex As Exception
             Using miSW As New IO.StringWriter

@@ -681,8 +681,8 @@ Namespace LayerModelo
                 Using Lector As New System.IO.StreamReader(paramNombreFicheroXML, Me.XMLCodificacion)
                     Documento = Lector.ReadToEnd
                 End Using
-                ' XMLFromCadena silences malformed XML, so this can return the file text while the
-                ' object stays reset.
+                ' Malformed XML makes XMLFromCadena throw XmlException, which the general Catch
+                ' below wraps, so no file text is returned for it.
                 Me.XMLFromCadena(Documento)
                 Return Documento
 
@@ -952,10 +952,9 @@ Namespace LayerModelo
 
             Dim xmlDokument As New System.Xml.XmlDocument
             Try
-                ' Malformed text makes LoadXml throw XmlException, and the Catch below swallows
-                ' it. The method then returns with the object already reset and reports nothing.
-                ' An InvalidCastException is swallowed the same way, possibly after some fields
-                ' were already assigned.
+                ' Malformed text makes LoadXml throw XmlException, and the Catch below rethrows
+                ' it unchanged, with the object already reset. An InvalidCastException is
+                ' swallowed, possibly after some fields were already assigned.
                 xmlDokument.LoadXml(paramUnaCadenaXML)
 
                 'Buscar todos los elementos hijo del raiz que me permitan una ejecución más rápida del programa
@@ -1014,9 +1013,9 @@ Namespace LayerModelo
                                     Writer.WriteLine("Este error se ha producido porque se han modificado los miembros")
                                     Writer.WriteLine("de la enumeración y no se ha modificado el código que los maneja")
                                     Writer.WriteLine("/Eof")
-                                    ' InvalidEnumArgumentException is neither of the two silenced
-                                    ' exception types, so it reaches the general Catch and leaves
-                                    ' the method wrapped in System.Exception.
+                                    ' InvalidEnumArgumentException is neither XmlException nor
+                                    ' InvalidCastException, so it reaches the general Catch and
+                                    ' leaves the method wrapped in System.Exception.
                                     Throw New System.ComponentModel.InvalidEnumArgumentException(Writer.ToString)
                                 End Using
                         End Select
@@ -1093,9 +1092,9 @@ Namespace LayerModelo
                 End While
 
             Catch ex As System.Xml.XmlException
-                'Cuando es un nodo sin elementos
-                'En este caso, no hay que hacer nada
-                Return
+                'Cuando el texto no es XML bien formado o no tiene nodo raíz
+                'Se relanza, para que el llamador sepa que no se ha leído nada
+                Throw
 
             Catch ex As InvalidCastException
                 'Cuando es un nodo sin elementos

@@ -762,8 +762,8 @@ Public Class UnaUriVO
         End If
         '
         Me.Reset()
-        ' Malformed XML ends the parse without an error. Fields read before the bad spot keep
-        ' their new values, and the rest keep the values Reset gave them.
+        ' Malformed XML ends the parse with an XmlException to the caller. Fields read before
+        ' the bad spot keep their new values, and the rest keep the values Reset gave them.
         Try
             Dim ms As New System.IO.MemoryStream(2048)
             ' The string is written as bytes using XMLCodificacion and then rewound, because
@@ -805,8 +805,9 @@ Public Class UnaUriVO
                 End While
             End Using
         Catch exXml As XmlException
-            'No hay un nodo delupa ó el
-            'no existe ningún nodo.
+            'El texto no es XML bien formado o
+            'no existe ningún nodo: se relanza.
+            Throw
         Catch exCast As InvalidCastException
             'Alguno de los elementos no permite
             'el Cast a la propiedad
